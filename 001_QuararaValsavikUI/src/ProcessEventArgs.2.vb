@@ -1,0 +1,8 @@
+''' <summary>
+''' Event data for IProcessStep.StepProcessing, carrying the StepComplete flag.
+''' </summary>
+Public Class ProcessEventArgs
+    Inherits EventArgs
+
+    Public Property StepComplete As Boolean
+End Class

@@ -1,0 +1,11 @@
+''' <summary>
+''' Adds no behaviour; receiver and commandName go straight to CommandBase.
+''' </summary>
+Public Class HideSummaryCommand
+    Inherits Quarara.UI.Core.CommandBase
+
+    Public Sub New(ByVal receiver As Object, ByVal commandName As String)
+        MyBase.New(receiver, commandName)
+    End Sub
+
+End Class

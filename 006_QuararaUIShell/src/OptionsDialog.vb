@@ -1,0 +1,35 @@
+Imports Quarara.Controls.OptionsWindow
+Imports Quarara.UI.Core
+
+Public Class OptionsDialog
+    Inherits Quarara.Controls.OptionsWindow.OptionsForm
+    Implements IOptions
+
+    Private OptionsDialogAppController As IApplicationController
+
+    ReadOnly Property Controller As IApplicationController
+        Get
+            Return OptionsDialogAppController
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Exposes the base form's panel list to callers that only know IOptions.
+    ''' </summary>
+    ReadOnly Property OptionPanels As OptionsPanelList Implements IOptions.OptionPanels
+        Get
+            Return Panels
+        End Get
+    End Property
+
+    Sub New(controller As IApplicationController)
+        ' The base form receives the application's stored settings; Visual Basic requires this
+        ' base constructor call to come first.
+        MyBase.New(My.Settings)
+        ' This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        OptionsDialogAppController = controller
+    End Sub
+
+End Class

@@ -1,0 +1,8 @@
+Namespace Constants
+''' <summary>
+''' Adds nothing, so only the inherited core form names apply.
+''' </summary>
+Public Class AppFormNames
+    Inherits Core.Constants.AppFormNames
+End Class
+End Namespace

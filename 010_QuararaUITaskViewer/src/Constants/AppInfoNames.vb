@@ -1,0 +1,8 @@
+Namespace Constants
+''' <summary>
+''' Adds nothing, so only the inherited core info names apply.
+''' </summary>
+Public Class AppInfoNames
+    Inherits Core.Constants.AppInfoNames
+End Class
+End Namespace

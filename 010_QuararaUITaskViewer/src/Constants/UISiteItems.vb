@@ -1,0 +1,12 @@
+Imports Quarara.UI.Core.UI
+Namespace Constants
+''' <summary>
+''' Names for different sites (usually different workspaces).
+'''  These names identify the workspaces in the default 
+'''  RibbonMainFrameController.
+''' </summary>
+''' <remarks></remarks>
+Public Class UISiteItems
+    Inherits Core.Constants.UISiteItems
+End Class
+End Namespace

@@ -1,0 +1,6 @@
+Public Interface IPresenter
+    ''' <summary>
+    ''' Returns Object, so the identifier may be of any type.
+    ''' </summary>
+    Function GetIdValue() As Object
+End Interface
