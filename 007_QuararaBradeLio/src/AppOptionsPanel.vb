@@ -22,15 +22,15 @@ Public Class AppOptionsPanel : Inherits Quarara.Controls.OptionsWindow.OptionsPa
         ' rows.
         PlugInListView.Items.Clear()
 
-        For Each Plugin As Core.UI.ApplicationModuleInfo In plugIns.Values
-            ' Plugin.ID must contain a comma whose second part holds an "=", or this throws and
-            ' the list stops filling. For "A,B=C" this yields "C".
-            Dim ModT As String = Plugin.ID.Split(CChar(","))(1).Split(CChar("="))(1)
-            Item = New ListViewItem(Plugin.Name)
-            Item.SubItems.Add(Plugin.Description)
-            ' Edit and Remove read this Tag back as a ModuleCatalogItem.
-            Item.Tag = Plugin
-            PlugInListView.Items.Add(Item)
+        For Each Plugin As Core.UI.ModuleCatalogItem In _Presenter.ModuleCatalog(plugIns)
+            ' Removed entries stay in the presenter's catalog until saved but are not listed.
+            If Not Plugin.IsDeleted Then
+                Item = New ListViewItem(Plugin.Name)
+                Item.SubItems.Add(Plugin.Description)
+                ' Edit and Remove read this Tag back as a ModuleCatalogItem.
+                Item.Tag = Plugin
+                PlugInListView.Items.Add(Item)
+            End If
         Next Plugin
 
     End Sub
@@ -40,7 +40,7 @@ Public Class AppOptionsPanel : Inherits Quarara.Controls.OptionsWindow.OptionsPa
 
         If BrowseDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
 
-            Dim FilePath As String() = BrowseDialog.FileName.Split(CChar("\"))
+            Dim FilePath As String() = BrowseDialog.FileName.Split(IO.Path.DirectorySeparatorChar)
             ' Keeps the text before the first dot, so "C:\mods\Foo.Bar.dll" gives "Foo".
             Dim FileName As String() = FilePath(FilePath.Length - 1).Split(CChar("."))
 
@@ -78,6 +78,11 @@ Public Class AppOptionsPanel : Inherits Quarara.Controls.OptionsWindow.OptionsPa
         MyBase.OptionsSaving(sender, e)
         _Presenter.Save()
 
+    End Sub
+
+    Protected Overrides Sub ResetForm(ByVal sender As Object, ByVal e As EventArgs)
+        MyBase.ResetForm(sender, e)
+        _Presenter.Reset()
     End Sub
 
 

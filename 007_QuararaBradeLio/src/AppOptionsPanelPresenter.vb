@@ -1,3 +1,5 @@
+Imports System.Configuration
+Imports System.Data.Common
 Imports System.Windows.Forms
 Imports Quarara.Core.UI.WinForms
 
@@ -6,6 +8,12 @@ Public Class AppOptionsPanelPresenter
     Private PresenterView As AppOptionsPanel
 
     Private PresenterApplicationController As Core.UI.IApplicationController
+
+    ''' <summary>
+    ''' The rows of the catalogue's Modules table, and the entries edited, removed or added since
+    ''' they were read. Save writes each of them.
+    ''' </summary>
+    Private PresenterModuleCatalog As New List(Of Core.UI.ModuleCatalogItem)
 
     Public ReadOnly Property Controller() As Core.UI.IApplicationController
         Get
@@ -16,9 +24,55 @@ Public Class AppOptionsPanelPresenter
     Public Sub New(controller As Quarara.Core.UI.IApplicationController, view As AppOptionsPanel)
         PresenterApplicationController = controller
         PresenterView = view
+        LoadModuleCatalog()
     End Sub
 
+    ''' <summary>
+    ''' One entry per loaded module, keyed by its ID: its catalogue row, or else a new entry made from
+    ''' the module, which joins the catalogue only once edited or removed. The rows of added module
+    ''' files follow.
+    ''' </summary>
+    Public Function ModuleCatalog(plugIns As SortedDictionary(Of String, Core.UI.ApplicationModuleInfo)) As List(Of Core.UI.ModuleCatalogItem)
+        Dim catalog As New List(Of Core.UI.ModuleCatalogItem)
+        For Each Plugin As Core.UI.ApplicationModuleInfo In plugIns.Values
+            Dim appModule As Core.UI.ModuleCatalogItem = PresenterModuleCatalog.Find(Function(item) item.ID = Plugin.ID)
+            If appModule Is Nothing Then
+                appModule = New Core.UI.ModuleCatalogItem(Plugin.ID) With {.Name = Plugin.Name, .Description = Plugin.Description, .EntryPoint = Plugin.EntryPoint}
+                appModule.SetOrig()
+            End If
+            catalog.Add(appModule)
+        Next
+        catalog.AddRange(PresenterModuleCatalog.Where(Function(item) Not plugIns.ContainsKey(item.ID.ToUpper)))
+        Return catalog
+    End Function
+
     Public Sub OnAddButtonClick(ByVal file As String)
+
+        Dim dia As New Form
+        Dim cont As AppEditView
+        Dim appModule As New Quarara.Core.UI.ModuleCatalogItem(file)
+        ' The module joins the catalog before the dialog opens, so a cancelled add must remove it
+        ' again below.
+        PresenterModuleCatalog.Add(appModule)
+        Using stat As New StatusBusy(String.Format("Creating Application Module"), CType(CType(Controller, QuararaApplicationController).GetUISiteByName("MainStatusStripLabel"), Windows.Forms.ToolStripStatusLabel))
+            cont = New AppEditView(Controller, appModule)
+            dia.Width = 400
+            dia.Height = 200
+            dia.StartPosition = FormStartPosition.CenterScreen
+            dia.ShowInTaskbar = False
+            dia.Text = String.Format("Creating Application Module - [NEW]")
+            cont.Dock = DockStyle.Fill
+            dia.Controls.Add(cont)
+        End Using
+        dia.ShowDialog()
+        ' Closing with the window's close box also reports Cancel, so it discards the new module
+        ' too.
+        If dia.DialogResult = Windows.Forms.DialogResult.Cancel Then
+            PresenterModuleCatalog.Remove(appModule)
+        Else
+            appModule.SetOrig()
+        End If
+        PresenterView.FillPlugInListView(CType(Controller, QuararaApplicationController).ModuleLibrary)
 
     End Sub
 
@@ -42,8 +96,12 @@ Public Class AppOptionsPanelPresenter
         dia.ShowDialog()
         ' Closing from the title bar also gives Cancel, and Reset undoes edits already written
         ' through the binding.
+        ' Kept values become the ones a later Cancel returns to.
         If dia.DialogResult = Windows.Forms.DialogResult.Cancel Then
             appModule.Reset()
+        Else
+            appModule.SetOrig()
+            If Not PresenterModuleCatalog.Contains(appModule) Then PresenterModuleCatalog.Add(appModule)
         End If
 
 
@@ -54,11 +112,49 @@ Public Class AppOptionsPanelPresenter
 
     Public Sub OnRemoveButtonClick(ByVal appModule As Quarara.Core.UI.ModuleCatalogItem)
         appModule.Remove()
+        If Not PresenterModuleCatalog.Contains(appModule) Then PresenterModuleCatalog.Add(appModule)
         PresenterView.FillPlugInListView(CType(Controller, QuararaApplicationController).ModuleLibrary)
 
     End Sub
 
     Public Sub Save()
-
+        Using cn As DbConnection = OpenModuleCatalog()
+            For Each appModule As Core.UI.ModuleCatalogItem In PresenterModuleCatalog
+                appModule.Save(cn)
+            Next
+        End Using
     End Sub
+
+    ''' <summary>
+    ''' Drops the changes not saved by reading the catalogue again.
+    ''' </summary>
+    Public Sub Reset()
+        LoadModuleCatalog()
+        PresenterView.FillPlugInListView(CType(Controller, QuararaApplicationController).ModuleLibrary)
+    End Sub
+
+    Private Sub LoadModuleCatalog()
+        PresenterModuleCatalog.Clear()
+        Using cn As DbConnection = OpenModuleCatalog()
+            Using cm As DbCommand = cn.CreateCommand
+                cm.CommandText = "SELECT ID, Name, Description, EntryPoint FROM Modules"
+                Using dr As DbDataReader = cm.ExecuteReader
+                    While dr.Read
+                        PresenterModuleCatalog.Add(New Core.UI.ModuleCatalogItem(dr))
+                    End While
+                End Using
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The application catalogue, as the program's configuration names it.
+    ''' </summary>
+    Private Function OpenModuleCatalog() As DbConnection
+        Dim catalog As ConnectionStringSettings = ConfigurationManager.ConnectionStrings("Quarara.BradeLio.My.MySettings.AppCatalogConnectionString")
+        Dim cn As DbConnection = DbProviderFactories.GetFactory(catalog.ProviderName).CreateConnection()
+        cn.ConnectionString = catalog.ConnectionString
+        cn.Open()
+        Return cn
+    End Function
 End Class

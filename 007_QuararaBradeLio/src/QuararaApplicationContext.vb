@@ -51,6 +51,26 @@ Public Class QuararaApplicationContext
         End If
         Return settingValue
     End Function
+    ''' <summary>
+    ''' Besides the module folders, makes the application catalogue from AppCatalog.sql beside the
+    ''' program when its file is absent.
+    ''' </summary>
+    Public Overrides Sub ValidateSupportingApplicationFolders()
+        MyBase.ValidateSupportingApplicationFolders()
+        Dim catalog As ConnectionStringSettings = ConfigurationManager.ConnectionStrings("Quarara.BradeLio.My.MySettings.AppCatalogConnectionString")
+        Dim catalogBuilder As New Data.Common.DbConnectionStringBuilder With {.ConnectionString = catalog.ConnectionString}
+        If IO.File.Exists(CStr(catalogBuilder("Data Source"))) Then Return
+        Using cn As Data.Common.DbConnection = Data.Common.DbProviderFactories.GetFactory(catalog.ProviderName).CreateConnection()
+            cn.ConnectionString = catalog.ConnectionString
+            cn.Open()
+            Using cm As Data.Common.DbCommand = cn.CreateCommand()
+                cm.CommandText = IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AppCatalog.sql"))
+                cm.ExecuteNonQuery()
+            End Using
+        End Using
+        Logger.Info($"Application catalogue {catalogBuilder("Data Source")} created.")
+    End Sub
+
     Public Overrides Sub SetUpMainForm()
         MyBase.SetUpMainForm()
         ' MainForm must be a Form, or DirectCast throws.
@@ -67,6 +87,8 @@ Public Class QuararaApplicationContext
             Dim aboutItem As ToolStripMenuItem = manager.InsertDropdownMenuItem(aboutMenuItem, "HelpAboutMenuItem",
                                                                                     $"&About {My.Application.Info.ProductName}")
             AddHandler aboutItem.Click, AddressOf OnShowAbout
+            ' The main form gives its tool bar's Help button no command; this one runs ShowAbout.
+            ApplicationController.GetUISiteByName(Of ToolStrip)("MainToolbarStrip").Items("HelpToolStripButton").Tag = New ShowAboutCommand(Me, "ShowAbout")
         End If
 
 
@@ -137,6 +159,10 @@ Public Class QuararaApplicationContext
             .ModuleList = modList
             .ShowDialog()
         End With
+    End Sub
+
+    Public Sub ShowAbout()
+        OnShowAbout(Me, EventArgs.Empty)
     End Sub
 
     Public Overrides Sub OnShowOptions(sender As Object, e As System.EventArgs)

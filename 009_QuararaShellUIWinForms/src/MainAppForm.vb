@@ -72,25 +72,25 @@ Public Class MainAppForm
         End Get
     End Property
 
-    Public ReadOnly Property MainNavigationWorkspace As WorkspaceBase Implements IMainForm.MainNavigationWorkspace
+    Public ReadOnly Property MainNavigationWorkspace As IWorkspace Implements IMainForm.MainNavigationWorkspace
         Get
             Return NavigationWorkSpace
         End Get
     End Property
 
-    Public ReadOnly Property MainAppSummaryWorkspace As WorkspaceBase Implements IMainForm.MainAppSummaryWorkspace
+    Public ReadOnly Property MainAppSummaryWorkspace As IWorkspace Implements IMainForm.MainAppSummaryWorkspace
         Get
             Return MainSummaryWorkSpace
         End Get
     End Property
 
-    Public ReadOnly Property MainAppWorkspace As WorkspaceBase Implements IMainForm.MainAppWorkspace
+    Public ReadOnly Property MainAppWorkspace As IWorkspace Implements IMainForm.MainAppWorkspace
         Get
             Return MainApplicationWorkspace
         End Get
     End Property
 
-    Public ReadOnly Property MainAppTaskWorkspace As WorkspaceBase Implements IMainForm.MainAppTaskWorkspace
+    Public ReadOnly Property MainAppTaskWorkspace As IWorkspace Implements IMainForm.MainAppTaskWorkspace
         Get
             Return MainTaskWorkSpace
         End Get

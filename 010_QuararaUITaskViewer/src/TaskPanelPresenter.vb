@@ -1,5 +1,5 @@
 Imports System.Windows.Forms
-Imports Quarara.UI.Core
+Imports Quarara.Core.UI
 Public Class TaskPanelPresenter
     Inherits PresenterBase
 

@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class TaskPanelView
-    Inherits Quarara.UI.Core.ViewBase
+    Inherits Quarara.Core.UI.WinForms.ViewBase
 
     'Form reemplaza a Dispose para limpiar la lista de componentes.
     <System.Diagnostics.DebuggerNonUserCode()> _

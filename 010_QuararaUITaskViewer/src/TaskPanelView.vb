@@ -1,5 +1,6 @@
 Imports System.Windows.Forms
-Imports Quarara.UI.Core
+Imports Quarara.Core.UI
+Imports Quarara.Core.UI.WinForms
 Public Class TaskPanelView
     Inherits ViewBase
     Private Const ViewLabel = "Task Panel Viewer Panel"

@@ -1,16 +1,29 @@
 Imports System.Windows.Forms
-Imports Quarara.UI.Core.Constants
-Imports Quarara.UI.Core
+Imports Quarara.Core.UI.Constants
+Imports Quarara.Core.UI
 
 Public Class TaskViewerController
     Inherits ModuleControllerBase
 
-    Private ControllerModuleID As Guid
+    Private ControllerModuleID As Guid = New Guid("{6E0B7C1A-3F52-4D8E-9B27-5C1A0E4F7D93}")
     Public Overrides ReadOnly Property ModuleID As System.Guid
         Get
             Return ControllerModuleID
         End Get
     End Property
+
+    ''' <summary>
+    ''' The task panel shows from the start.
+    ''' </summary>
+    Public Overrides ReadOnly Property LifeCycle As ModuleLifeCycle
+        Get
+            Return ModuleLifeCycle.Start
+        End Get
+    End Property
+
+    Public Sub New(ByVal appController As IApplicationController)
+        MyBase.New(appController)
+    End Sub
 
     Public Overrides Sub Run()
         MyBase.Run()

@@ -1,5 +1,5 @@
 Imports System.ComponentModel.Composition
-Imports Quarara.UI.Core
+Imports Quarara.Core.UI
 
 ''' <summary>
 ''' MEF exports this class as an IModuleInitializer, carrying these three metadata entries.

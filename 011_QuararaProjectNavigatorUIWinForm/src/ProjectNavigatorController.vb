@@ -77,7 +77,7 @@ Public Class ProjectNavigatorController
 
     Public Overrides ReadOnly Property LifeCycle As ModuleLifeCycle
         Get
-            Return ModuleLifeCycle.AddOnDemand
+            Return ModuleLifeCycle.Start
         End Get
     End Property
 
@@ -212,6 +212,7 @@ Public Class ProjectNavigatorController
         AddModuleCommand(New AddProjectCommand(Me, "ShowAddExistingProject"))
         AddModuleCommand(New RemoveProjectCommand(Me, "RemoveProject"))
         AddModuleCommand(New RefreshProjectTreeCommand(Me, "RefreshProjectTree"))
+        AddModuleCommand(New ModifyProjectNodeCommand(Me, "ShowModifyExistingProject"))
     End Sub
 
     Protected Overrides Sub AddViews()

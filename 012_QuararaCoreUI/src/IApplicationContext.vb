@@ -25,6 +25,16 @@ Public Interface IApplicationContext
 
     Function GetApplicationSetting(Of T)(settingKey As String) As T
 
+    Sub ShowSplashScreen()
+    Sub ValidateSupportingApplicationFolders()
+    Sub RegisterApplicationExtensionModules()
+    Sub SetUpMainForm()
+    Sub RegisterAboutScreen()
+    Sub RegisterOptionsScreen()
+    Sub OnShowAbout(sender As Object, e As EventArgs)
+    Sub OnShowOptions(sender As Object, e As EventArgs)
+    Sub CloseSplashScreen()
+
     Sub Initialize()
     Sub Run()
 End Interface

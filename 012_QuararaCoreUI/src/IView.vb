@@ -1,5 +1,6 @@
 Public Interface IView
     Property Presenter As IPresenter
+    ReadOnly Property ModuleController As IModuleController
     ReadOnly Property ID As String
     ReadOnly Property ViewTitle As String
     Property ContainingWorkspace As IWorkspace

@@ -4,4 +4,6 @@
 Public Enum ModuleLifeCycle
     [Static]
     [Dynamic]
+    Start
+    AddOnDemand
 End Enum

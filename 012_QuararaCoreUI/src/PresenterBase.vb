@@ -20,7 +20,7 @@ Public Class PresenterBase
     ''' The getter throws PresenterBaseException when no controller was given, rather than
     ''' returning Nothing.
     ''' </summary>
-    Public Overridable Property ModuleController As IModuleController
+    Public Overridable Property ModuleController As IModuleController Implements IPresenter.ModuleController
         Get
             If Me.PresenterModuleController IsNot Nothing Then
                 Return Me.PresenterModuleController

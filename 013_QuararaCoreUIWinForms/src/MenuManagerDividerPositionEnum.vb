@@ -8,4 +8,12 @@ Public Enum MenuManagerDividerPositionEnum
   None
   Before
   After
+  ''' <summary>
+  ''' The divider goes below the item, as After does.
+  ''' </summary>
+  Below = After
+  ''' <summary>
+  ''' The item follows a divider, as Before places it.
+  ''' </summary>
+  MenuItemAfterDivider = Before
 End Enum

@@ -78,7 +78,7 @@ Partial Public Class ViewBase
     ''' Views are equal only with the same runtime type and a non-Nothing id; without a
     ''' presenter or id a view equals nothing, not even itself.
     ''' </summary>
-    Public Overrides Function Equals(obj As Object) As Boolean
+    Public Overrides Function Equals(obj As Object) As Boolean Implements IView.Equals
         ' Design mode uses reference equality before any id lookup.
         If DesignMode Then
             Return MyBase.Equals(obj)
@@ -95,7 +95,7 @@ Partial Public Class ViewBase
     ''' <summary>
     ''' Hashes the id so views equal by id hash alike; without an id the reference hash is used.
     ''' </summary>
-    Public Overrides Function GetHashCode() As Integer
+    Public Overrides Function GetHashCode() As Integer Implements IView.GetHashCode
         If DesignMode Then
             Return MyBase.GetHashCode()
         End If
@@ -111,7 +111,7 @@ Partial Public Class ViewBase
     ''' <summary>
     ''' Without an id the base control text is returned, so ID falls back to it too.
     ''' </summary>
-    Public Overrides Function ToString() As String
+    Public Overrides Function ToString() As String Implements IView.ToString
         Dim IdValue = GetIdValue()
         If IdValue Is Nothing Then
             Return MyBase.ToString()

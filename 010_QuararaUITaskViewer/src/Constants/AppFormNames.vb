@@ -3,6 +3,6 @@ Namespace Constants
 ''' Adds nothing, so only the inherited core form names apply.
 ''' </summary>
 Public Class AppFormNames
-    Inherits Core.Constants.AppFormNames
+    Inherits Core.UI.Constants.AppFormNames
 End Class
 End Namespace

@@ -3,6 +3,6 @@ Namespace Constants
 ''' Adds nothing, so only the inherited core info names apply.
 ''' </summary>
 Public Class AppInfoNames
-    Inherits Core.Constants.AppInfoNames
+    Inherits Core.UI.Constants.AppInfoNames
 End Class
 End Namespace

@@ -4,7 +4,7 @@ Namespace Constants
 ''' </summary>
 ''' <remarks></remarks>
 Public Class AppModuleNames
-    Inherits Core.Constants.AppModuleNames
+    Inherits Core.UI.Constants.AppModuleNames
     ''' <summary>
     ''' Adds this module's name to the inherited core module names.
     ''' </summary>

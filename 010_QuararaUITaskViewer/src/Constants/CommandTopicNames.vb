@@ -6,7 +6,7 @@ Namespace Constants
 ''' </summary>
 ''' <remarks></remarks>
 Public Class CommandTopicNames
-    Inherits Core.Constants.CommandTopicNames
+    Inherits Core.UI.Constants.CommandTopicNames
 End Class
 
 End Namespace

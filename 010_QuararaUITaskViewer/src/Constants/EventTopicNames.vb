@@ -5,6 +5,6 @@ Namespace Constants
 ''' </summary>
 ''' <remarks></remarks>
 Public Class EventTopicNames
-    Inherits Core.Constants.EventTopicNames
+    Inherits Core.UI.Constants.EventTopicNames
 End Class
 End Namespace

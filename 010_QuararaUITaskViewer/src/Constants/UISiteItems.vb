@@ -1,4 +1,4 @@
-Imports Quarara.UI.Core.UI
+Imports Quarara.Core.UI
 Namespace Constants
 ''' <summary>
 ''' Names for different sites (usually different workspaces).
@@ -7,6 +7,6 @@ Namespace Constants
 ''' </summary>
 ''' <remarks></remarks>
 Public Class UISiteItems
-    Inherits Core.Constants.UISiteItems
+    Inherits Core.UI.Constants.UISiteItems
 End Class
 End Namespace

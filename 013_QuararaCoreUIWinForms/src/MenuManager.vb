@@ -112,6 +112,21 @@ Public Class MenuManager
     End Function
 
     ''' <summary>
+    ''' Adds a 'first level' item with no shortcut, image or command to a 'top-level' menu item
+    ''' </summary>
+    Public Function AddDropdownMenuItem(ByVal dropdownmenuroot As ToolStripMenuItem, ByVal menutoaddname As String, ByVal menutoaddtext As String) As ToolStripMenuItem
+        Return AddDropdownMenuItem(dropdownmenuroot, menutoaddname, menutoaddtext, Keys.None, Nothing, Nothing)
+    End Function
+
+    ''' <summary>
+    ''' Inserts a 'first level' item with no shortcut, image or command at the top of a 'top-level'
+    ''' menu item
+    ''' </summary>
+    Public Function InsertDropdownMenuItem(ByVal dropdownmenuroot As ToolStripMenuItem, ByVal menutoaddname As String, ByVal menutoaddtext As String) As ToolStripMenuItem
+        Return InsertDropdownMenuItem(dropdownmenuroot, menutoaddname, menutoaddtext, Keys.None, Nothing, Nothing, 0)
+    End Function
+
+    ''' <summary>
     ''' Inserts a 'first level' item to a 'top-level' menu item
     ''' </summary>
     ''' <param name="dropdownmenuroot"></param>

@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports Quarara.Controls.OptionsWindow
 Imports System.ComponentModel
-Imports Quarara.UI.Core
+Imports Quarara.Core.UI
 Imports System.Drawing
 
 

@@ -1,6 +1,11 @@
 Imports Quarara.Controls.OptionsWindow
-Imports Quarara.UI.Core
+Imports Quarara.Core.UI
+Imports System.ComponentModel.Composition
 
+''' <summary>
+''' The application's options form; the context composes it as the IOptionsForm.
+''' </summary>
+<Export(GetType(IOptionsForm))>
 Public Class OptionsDialog
     Inherits Quarara.Controls.OptionsWindow.OptionsForm
     Implements IOptions
@@ -22,14 +27,12 @@ Public Class OptionsDialog
         End Get
     End Property
 
-    Sub New(controller As IApplicationController)
+    Sub New()
         ' The base form receives the application's stored settings; Visual Basic requires this
         ' base constructor call to come first.
         MyBase.New(My.Settings)
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
-
-        OptionsDialogAppController = controller
     End Sub
 
 End Class

@@ -2,7 +2,7 @@
 ''' Adds no behaviour; receiver and commandName go straight to CommandBase.
 ''' </summary>
 Public Class HideTaskInfoCommand
-    Inherits Quarara.UI.Core.CommandBase
+    Inherits Quarara.Core.UI.CommandBase
 
     Public Sub New(ByVal receiver As Object, ByVal commandName As String)
         MyBase.New(receiver, commandName)

@@ -2,7 +2,7 @@
 ''' Commands in this file that carry no Project add no state and keep the base class behaviour.
 ''' </summary>
 Public Class AddProjectCommand
-  Inherits Core.CommandBase
+  Inherits Core.UI.CommandBase
   Public Sub New(ByVal receiver As Object, ByVal commandname As String)
     MyBase.New(receiver, commandname)
   End Sub
@@ -10,7 +10,7 @@ Public Class AddProjectCommand
 End Class
 
 Public Class CollapseAllTreeNodesCommand
-  Inherits Core.CommandBase
+  Inherits Core.UI.CommandBase
   Public Sub New(ByVal receiver As Object, ByVal commandname As String)
     MyBase.New(receiver, commandname)
   End Sub
@@ -18,7 +18,7 @@ Public Class CollapseAllTreeNodesCommand
 End Class
 
 Public Class ExpandAllTreeNodesCommand
-  Inherits Core.CommandBase
+  Inherits Core.UI.CommandBase
   Public Sub New(ByVal receiver As Object, ByVal commandname As String)
     MyBase.New(receiver, commandname)
   End Sub
@@ -26,7 +26,7 @@ Public Class ExpandAllTreeNodesCommand
 End Class
 
 Public Class ModifyProjectNodeCommand
-  Inherits Core.CommandBase
+  Inherits Core.UI.CommandBase
 
   Private _Project As ProjectNavigatorItem = Nothing
 
@@ -54,14 +54,14 @@ Public Class ModifyProjectNodeCommand
 End Class
 
 Public Class NewProjectCommand
-  Inherits Core.CommandBase
+  Inherits Core.UI.CommandBase
   Public Sub New(ByVal receiver As Object, ByVal commandname As String)
     MyBase.New(receiver, commandname)
   End Sub
 
 End Class
 Public Class RefreshProjectTreeCommand
-  Inherits Core.CommandBase
+  Inherits Core.UI.CommandBase
   Public Sub New(ByVal receiver As Object, ByVal commandname As String)
     MyBase.New(receiver, commandname)
   End Sub
@@ -69,7 +69,7 @@ Public Class RefreshProjectTreeCommand
 End Class
 
 Public Class RemoveProjectCommand
-  Inherits Core.CommandBase
+  Inherits Core.UI.CommandBase
 
   Private _Project As ProjectNavigatorItem = Nothing
 

@@ -1,6 +1,5 @@
 ''' <summary>
-''' Read-only snapshot of one catalog entry, created only inside this assembly. For plugins,
-''' EntryPoint is the fixed text "Plugin".
+''' Read-only snapshot of one catalog entry. For plugins, EntryPoint is the fixed text "Plugin".
 ''' </summary>
 Public Class ApplicationModuleInfo
 
@@ -24,7 +23,7 @@ Public Class ApplicationModuleInfo
     ''' </summary>
     Public ReadOnly Property EntryPoint As String = String.Empty
 
-    Friend Sub New(ByVal id As String, ByVal name As String, ByVal description As String, ByVal entrypoint As String)
+    Public Sub New(ByVal id As String, ByVal name As String, ByVal description As String, ByVal entrypoint As String)
         Me.ID = id
         Me.Name = name
         Me.Description = description

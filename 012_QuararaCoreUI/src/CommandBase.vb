@@ -12,7 +12,7 @@ Public Class CommandBase
         End Get
     End Property
 
-    Protected ReadOnly Property CommandName As String
+    Public ReadOnly Property CommandName As String Implements ICommand.CommandName
         Get
             Return _CommandName
         End Get

@@ -4,26 +4,25 @@ Imports System.ComponentModel.Composition.Primitives
 Imports System.Windows.Forms
 ''' <summary>
 ''' Central registry of named UI parts and modules, with one dictionary per kind, so the same name
-''' may be reused across kinds. Derived classes supply the module catalog, Initialize and Run.
+''' may be reused across kinds. Modules come from the application context's composer; derived
+''' classes supply Initialize and Run.
 ''' </summary>
-Public MustInherit Class ApplicationControllerBase
+Public MustInherit Class ApplicationController
     Implements IApplicationController
 
-    Public Overridable Property ShellApp As IShellApplication Implements IApplicationController.ShellApp
+    Protected Sub New(ByVal context As IApplicationContext)
+        Me.ControllerApplicationContext = context
+    End Sub
+
+    Public Overridable ReadOnly Property ApplicationContext As IApplicationContext Implements IApplicationController.ApplicationContext
         Get
-            Return Me.ControllerShellApplication
+            Return Me.ControllerApplicationContext
         End Get
-        Protected Set(ByVal value As IShellApplication)
-            Me.ControllerShellApplication = value
-        End Set
     End Property
 
-    Public Overridable ReadOnly Property ShellForm As IShellForm Implements IApplicationController.ShellForm
+    Public Overridable ReadOnly Property ModuleLibrary As SortedDictionary(Of String, ApplicationModuleInfo) Implements IApplicationController.ModuleLibrary
         Get
-            If ShellApp IsNot Nothing Then
-                Return ShellApp.ShellForm
-            End If
-            Return Nothing
+            Return Me.ApplicationContext.ModuleLibrary
         End Get
     End Property
 
@@ -38,9 +37,16 @@ Public MustInherit Class ApplicationControllerBase
     End Property
 
     Public Overridable Function LoadAppModuleInstance(ByVal key As String) As IModuleController Implements IApplicationController.LoadAppModuleInstance
-        ' Returns Nothing when no catalog is set. The controller is not registered here; only Add
-        ' fills the loaded-modules dictionary.
-        If (Me.RegisteredAppModuleCatalog IsNot Nothing) Then Return Me.RegisteredAppModuleCatalog.InstantiateModuleController(key)
+        ' The key is the PlugInID of an exported initializer; Nothing when none matches. The
+        ' controller is not registered here; only Add fills the loaded-modules dictionary.
+        For Each app_plugin As Lazy(Of IModuleInitializer, IPlugInMetaData) In Me.ApplicationContext.Composer.Container.GetExports(Of IModuleInitializer, IPlugInMetaData)()
+            If (app_plugin.Metadata.PlugInID.Equals(key)) Then
+                ' The controller is passed before Load so the module can reach the registry while
+                ' loading.
+                app_plugin.Value.SetAppController(Me)
+                Return app_plugin.Value.Load()
+            End If
+        Next
         Return Nothing
     End Function
 
@@ -52,31 +58,26 @@ Public MustInherit Class ApplicationControllerBase
     End Function
 
     ''' <summary>
-    ''' Unknown names throw KeyNotFoundException from the dictionary indexer instead of returning
-    ''' Nothing, and the same holds for every lookup below.
+    ''' Unknown names give Nothing, and the same holds for every lookup below.
     ''' </summary>
-    Public Overridable Function GetFormByName(ByVal name As String) As Form Implements IApplicationController.GetFormByName
-        Return Me.ControllerForms(name)
-    End Function
-
     Public Overridable Function GetWorkspaceByName(ByVal name As String) As IWorkspace Implements IApplicationController.GetWorkspaceByName
-        Return Me.ControllerWorkspaces(name)
+        Return Lookup(Me.ControllerWorkspaces, name)
     End Function
 
     Public Overridable Function GetWorkpanelByName(ByVal name As String) As IView Implements IApplicationController.GetWorkpanelByName
-        Return Me.ControllerWorkpanels(name)
+        Return Lookup(Me.ControllerWorkpanels, name)
     End Function
 
     Public Overridable Function GetUISiteByName(ByVal name As String) As Object Implements IApplicationController.GetUISiteByName
-        Return Me.ControllerUISites(name)
+        Return Lookup(Me.ControllerUISites, name)
     End Function
 
     Public Overridable Function GetItemByName(ByVal name As String) As Object Implements IApplicationController.GetItemByName
-        Return Me.ControllerItems(name)
+        Return Lookup(Me.ControllerItems, name)
     End Function
 
     Public Overridable Function GetAppModuleByName(ByVal name As String) As IModuleController Implements IApplicationController.GetAppModuleByName
-        Return Me.ControllerLoadedAppModules(name)
+        Return Lookup(Me.ControllerLoadedAppModules, name)
     End Function
 
     Public Overridable Function GetByName(ByVal objectType As System.Type, ByVal name As String) As Object Implements IApplicationController.GetByName
@@ -84,20 +85,38 @@ Public MustInherit Class ApplicationControllerBase
         ' exactly. Asking for Button, for example, searches the general items, not the UI sites.
         Select Case objectType.Name
             Case GetType(IView).Name
-                Return Me.ControllerWorkpanels(name)
+                Return Lookup(Me.ControllerWorkpanels, name)
             Case GetType(IWorkspace).Name
-                Return Me.ControllerWorkspaces(name)
+                Return Lookup(Me.ControllerWorkspaces, name)
             Case GetType(IModuleController).Name
-                Return Me.ControllerLoadedAppModules(name)
+                Return Lookup(Me.ControllerLoadedAppModules, name)
             Case GetType(Windows.Forms.Form).Name
-                Return Me.ControllerForms(name)
+                Return Lookup(Me.ControllerForms, name)
             Case GetType(MenuStrip).Name, GetType(StatusStrip).Name, _
             GetType(ToolStrip).Name, GetType(ToolStripMenuItem).Name, _
             GetType(ToolStripStatusLabel).Name, GetType(Windows.Forms.Control).Name
-                Return Me.ControllerUISites(name)
+                Return Lookup(Me.ControllerUISites, name)
             Case Else
-                Return Me.ControllerItems(name)
+                Return Lookup(Me.ControllerItems, name)
         End Select
+    End Function
+
+    Public Overridable Function GetUISiteByName(Of UISiteType)(ByVal name As String) As UISiteType Implements IApplicationController.GetUISiteByName
+        Return CType(Me.GetUISiteByName(name), UISiteType)
+    End Function
+
+    Public Overridable Function GetItemByName(Of ItemType)(ByVal name As String) As ItemType Implements IApplicationController.GetItemByName
+        Return CType(Me.GetItemByName(name), ItemType)
+    End Function
+
+    Public Overridable Function Add(Of ItemType)(ByVal name As String, ByVal item As Object) As ItemType Implements IApplicationController.Add
+        Return CType(Me.Add(name, item), ItemType)
+    End Function
+
+    Private Shared Function Lookup(Of ItemType)(ByVal items As Dictionary(Of String, ItemType), ByVal name As String) As ItemType
+        Dim item As ItemType = Nothing
+        items.TryGetValue(name, item)
+        Return item
     End Function
 
     Public Overridable Function GetByName(Of ItemType)(ByVal name As String) As ItemType Implements IApplicationController.GetByName
@@ -109,7 +128,7 @@ Public MustInherit Class ApplicationControllerBase
         ' Interfaces are tested first and in this order, so an object that is both IView and
         ' IWorkspace is stored only as a workpanel. A name already in the chosen dictionary throws
         ' ArgumentException, and a Nothing item throws at item.GetType.
-        If TypeOf item Is Quarara.UI.Core.IView Then
+        If TypeOf item Is IView Then
             Me.ControllerWorkpanels.Add(name, CType(item, IView))
             Return Me.ControllerWorkpanels(name)
         ElseIf TypeOf item Is IWorkspace Then
@@ -202,7 +221,7 @@ Public MustInherit Class ApplicationControllerBase
         If (module_controller IsNot Nothing) AndAlso (Not module_controller.Equals(Me.CurrentModule)) Then
             'Deactivate Previous module
             Me.ControllerCurrentModule = module_controller
-            For Each appModule As Quarara.UI.Core.IModuleController In Me.ControllerLoadedAppModules.Values
+            For Each appModule As IModuleController In Me.ControllerLoadedAppModules.Values
                 ' Every other loaded module that is not static is deactivated, whether or not it
                 ' was active.
                 If (Not Me.ControllerStaticModules.Contains(appModule)) AndAlso (Not appModule.Equals(Me.CurrentModule)) Then appModule.DeactivateModule()
@@ -222,11 +241,11 @@ Public MustInherit Class ApplicationControllerBase
         End If
     End Sub
 
-    Public MustOverride ReadOnly Property RegisteredAppModuleCatalog() As ApplicationModuleCatalog Implements IApplicationController.RegisteredAppModuleCatalog
+    Public Overridable Sub Initialize() Implements IApplicationController.Initialize
+    End Sub
 
-    Public MustOverride Sub Initialize() Implements IApplicationController.Initialize
-
-    Public MustOverride Sub Run() Implements IApplicationController.Run
+    Public Overridable Sub Run() Implements IApplicationController.Run
+    End Sub
 
     Public ReadOnly Property CurrentModule As IModuleController Implements IApplicationController.CurrentModule
         Get
@@ -234,7 +253,7 @@ Public MustInherit Class ApplicationControllerBase
         End Get
     End Property
 
-    Private ControllerShellApplication As IShellApplication = Nothing
+    Private ControllerApplicationContext As IApplicationContext = Nothing
 
     Private ControllerForms As Dictionary(Of String, Form) = New Dictionary(Of String, Form)
     Private ControllerWorkspaces As Dictionary(Of String, IWorkspace) = New Dictionary(Of String, IWorkspace)

@@ -1,0 +1,2 @@
+' log4net reads its configuration from the log4net section of the application's .config file.
+<Assembly: log4net.Config.XmlConfigurator()>
