@@ -76,19 +76,19 @@ Friend Class AnalysisRunEditSpecificationPresenter
 			' (Includes). ValueSet is cleared only when the kind changes. For example,
 			' GreaterTHAN to LessThan keeps the values, but GreaterTHAN to Between clears
 			' them.
-			Case ComparatorType.GreaterTHAN, ComparatorType.GreaterThanEqualTo, ComparatorType.LessThan, ComparatorType.LessThanEqualTo, ComparatorType.EqualTo, ComparatorType.NotEqual
+			Case ComparatorType.GreaterTHAN, ComparatorType.GreaterThanOrEqualTo, ComparatorType.LessThan, ComparatorType.LessThanOrEqualTo, ComparatorType.EqualTo, ComparatorType.NotEqualTo
 
-				If _Specification.ComparisonTypeID.Equals(ComparatorType.GreaterTHAN) Or _Specification.ComparisonTypeID.Equals(ComparatorType.LessThanEqualTo) Or _Specification.ComparisonTypeID.Equals(ComparatorType.NotEqual) Or _Specification.ComparisonTypeID.Equals(ComparatorType.LessThan) Or _Specification.ComparisonTypeID.Equals(ComparatorType.EqualTo) Or _Specification.ComparisonTypeID.Equals(ComparatorType.GreaterThanEqualTo) Then
+				If _Specification.ComparisonTypeID.Equals(ComparatorType.GreaterTHAN) Or _Specification.ComparisonTypeID.Equals(ComparatorType.LessThanOrEqualTo) Or _Specification.ComparisonTypeID.Equals(ComparatorType.NotEqualTo) Or _Specification.ComparisonTypeID.Equals(ComparatorType.LessThan) Or _Specification.ComparisonTypeID.Equals(ComparatorType.EqualTo) Or _Specification.ComparisonTypeID.Equals(ComparatorType.GreaterThanOrEqualTo) Then
 				Else
 					_Specification.ValueSet = String.Empty
 				End If
-			Case ComparatorType.Between, ComparatorType.NotBetween
-				If _Specification.ComparisonTypeID.Equals(ComparatorType.Between) Or _Specification.ComparisonTypeID.Equals(ComparatorType.NotBetween) Then
+			Case ComparatorType.InRange, ComparatorType.NotInRange
+				If _Specification.ComparisonTypeID.Equals(ComparatorType.InRange) Or _Specification.ComparisonTypeID.Equals(ComparatorType.NotInRange) Then
 				Else
 					_Specification.ValueSet = String.Empty
 				End If
-			Case ComparatorType.Includes, ComparatorType.NotIncludes
-				If _Specification.ComparisonTypeID.Equals(ComparatorType.Includes) Or _Specification.ComparisonTypeID.Equals(ComparatorType.NotIncludes) Then
+			Case ComparatorType.InList, ComparatorType.NotInList
+				If _Specification.ComparisonTypeID.Equals(ComparatorType.InList) Or _Specification.ComparisonTypeID.Equals(ComparatorType.NotInList) Then
 				Else
 					_Specification.ValueSet = String.Empty
 				End If
@@ -114,7 +114,7 @@ Friend Class AnalysisRunEditSpecificationPresenter
 
 		' A new field clears the values only for list comparisons. Single and range values are
 		' kept.
-		If _Specification.ComparisonTypeID = ComparatorType.Includes Or _Specification.ComparisonTypeID = ComparatorType.NotIncludes Then
+		If _Specification.ComparisonTypeID = ComparatorType.InList Or _Specification.ComparisonTypeID = ComparatorType.NotInList Then
 			_Specification.ValueSet = String.Empty
 		End If
 	End Sub

@@ -154,18 +154,18 @@ Public Class AnalysisRunEditSpecificationView
         ' Replaces the previous sub-view so only one comparator editor is ever shown.
         ComparatorPanel.Controls.Clear()
         Select Case comparatorType
-            Case ComparatorType.Between,
+            Case ComparatorType.NotEqualTo,
                 ComparatorType.EqualTo,
                 ComparatorType.GreaterThan,
-                ComparatorType.GreaterThanorEqual,
+                ComparatorType.GreaterThanOrEqualTo,
                 ComparatorType.LessThan,
-                ComparatorType.LessThanorEqual
+                ComparatorType.LessThanOrEqualTo
                 comparatorView = New ValueComparatorTypeView(_Presenter.Specification)
-            Case ComparatorType.Includes,
-                ComparatorType.Excludes
+            Case ComparatorType.InRange,
+                ComparatorType.NotInRange
                 comparatorView = New TextRangeValueComparatorTypeView(_Presenter.Specification)
-            Case ComparatorType.NotIncludes,
-                ComparatorType.NotExcludes
+            Case ComparatorType.InList,
+                ComparatorType.NotInList
                 comparatorView = New ListComparatorTypeView(_Presenter.Specification)
 
         End Select

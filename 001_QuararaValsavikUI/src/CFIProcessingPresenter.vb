@@ -133,7 +133,10 @@ Public Class CFIProcessingPresenter
     Friend Sub OnProcessButtonPressed(plotList As IList, selectedProcesses As Boolean())
         Try
             ' An empty plot list does nothing here and shows no message.
+            ' The old path's driver, mod00_ProcessData.vb, is out of the build (see README).
+#If OLD_PROCESSING Then
             If plotList.Count > 0 Then ProcessData_Main(ModuleController, plotList, selectedProcesses)
+#End If
         Catch ex As Exception
             Dim errorMessage = String.Empty
             If ex.InnerException IsNot Nothing Then

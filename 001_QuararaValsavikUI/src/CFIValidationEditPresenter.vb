@@ -59,11 +59,11 @@ Public Class CFIValidationEditPresenter
         Dim thisList As SortedBindingList(Of IAppColumn) = New SortedBindingList(Of IAppColumn)(New List(Of IAppColumn))
         For Each col As IAppColumn In _activeColumns
             Select Case selectedCategory
-                Case SubjectType.Individual
+                Case SubjectType.Plot
                     If col.TableID > 0 And col.TableID < 5 Then thisList.Add(col)
-                Case SubjectType.Respondant
+                Case SubjectType.Regen
                     If col.TableID > 7 And col.TableID < 12 Then thisList.Add(col)
-                Case SubjectType.Household
+                Case SubjectType.Tree
                     If col.TableID > 4 And col.TableID < 8 Then thisList.Add(col)
             End Select
         Next

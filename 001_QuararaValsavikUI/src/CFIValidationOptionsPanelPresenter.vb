@@ -62,13 +62,13 @@ Public Class CFIValidationOptionsPanelPresenter
     ''' </summary>
     Public Function setRuleCategory(ByVal rule As ICFIValidation) As Integer 'get table id based on the column id, then set the category of the rule if needed
         If _AppColumns.ContainsKey(rule.ColumnID) AndAlso _AppColumns.ItemByKey(rule.ColumnID).Active Then
-            If rule.TableID > 0 AndAlso rule.TableID < 5 Then rule.Category = SubjectType.Individual
-            If rule.TableID > 4 AndAlso rule.TableID < 8 Then rule.Category = SubjectType.Household
-            If rule.TableID > 7 AndAlso rule.TableID < 12 Then rule.Category = SubjectType.Respondant
-            If rule.TableID > 11 Then rule.Category = SubjectType.Interview
+            If rule.TableID > 0 AndAlso rule.TableID < 5 Then rule.Category = SubjectType.Plot
+            If rule.TableID > 4 AndAlso rule.TableID < 8 Then rule.Category = SubjectType.Tree
+            If rule.TableID > 7 AndAlso rule.TableID < 12 Then rule.Category = SubjectType.Regen
+            If rule.TableID > 11 Then rule.Category = SubjectType.Fuels
             Return rule.TableID
         Else
-            rule.Category = SubjectType.Any
+            rule.Category = SubjectType.InActive
             Return 0
         End If
 

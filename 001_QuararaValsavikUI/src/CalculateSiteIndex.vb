@@ -14,7 +14,7 @@ Public Class CalculateSiteIndex
 
 #Region "Constructors"
 
-    Public Sub New(controller As Quarara.Core.UI.IModuleController, processor As Quarara.Business.Valsavik.Plot.IProcessor)
+    Public Sub New(controller As Quarara.Core.UI.IModuleController, processor As IProcessor)
         MyBase.New(controller, processor)
     End Sub
 

@@ -1140,10 +1140,10 @@ Public Class CalculateVolumes
     ' Board-foot and cubic volumes use separate calculators because their minimum length,
     ' merchantable length and top height differ.
     With calculator
-      With .MerchantabilityRules
-        .minlen = natParameters.MerchantabilityRulesMinimumLengthBdFt  'minimum saw log length for board foot calculation
-        .merchl = natParameters.MerchantabilityRulesMerchantableLengthBdFt  'merchantable log length for board foot calculation
-      End With
+      Dim merchRules As MerchantabilityRules = .MerchantabilityRules
+      merchRules.minlen = natParameters.MerchantabilityRulesMinimumLengthBdFt  'minimum saw log length for board foot calculation
+      merchRules.merchl = natParameters.MerchantabilityRulesMerchantableLengthBdFt  'merchantable log length for board foot calculation
+      .MerchantabilityRules = merchRules
       .VolumeEquation = natParameters.VolumeEquation
       .Forest = natParameters.Forest
       ' BDHT replaces the primary top height copied from the parameters.
@@ -1209,10 +1209,10 @@ Public Class CalculateVolumes
       End If
 
       'set merch rules to supplied value
-      With .MerchantabilityRules
-        .minlen = natParameters.MerchantabilityRulesMinimumLengthCuFt  'minimum log length for cubic foot calculation
-        .merchl = natParameters.MerchantabilityRulesMerchantableLengthCuFt  'merchantable log length for cubic foot calculation
-      End With
+      Dim merchRules As MerchantabilityRules = .MerchantabilityRules
+      merchRules.minlen = natParameters.MerchantabilityRulesMinimumLengthCuFt  'minimum log length for cubic foot calculation
+      merchRules.merchl = natParameters.MerchantabilityRulesMerchantableLengthCuFt  'merchantable log length for cubic foot calculation
+      .MerchantabilityRules = merchRules
       ' If the species is multistemmed change the formclass to Zero
       If iStemCount > 1 And Not .VolumeEquation.Contains("BEHW") Then
         .GirardFormClass = 0

@@ -49,7 +49,7 @@ Public Class EnableValidationsView
 
         For Each validItem As ICFIValidation In validCollection
             ' Group-category validations are never listed, even when disabled.
-            If Not validItem.Enabled AndAlso Not validItem.Category.Equals(SubjectType.Group) Then
+            If Not validItem.Enabled AndAlso Not validItem.Category.Equals(SubjectType.InActive) Then
 
                 ' The first column shows the enum member name of the category.
                 Dim validListItem As New ListViewItem(System.Enum.GetName(validItem.Category.GetType(), validItem.Category))

@@ -889,7 +889,7 @@ Public Module FDRDataProvider
                     Else
                         'Semantic error occurs when a new header record is encountered after a plotheader has already been encountered before.
                         Dim errormessage As String = "A plot header record has already been processed."
-                        Dim newlogitem As IStatusLogItem = New PlotStatusLogItem("Second Header", errormessage, StatusLogItemStatusType.Failure)
+                        Dim newlogitem As IStatusLogItem = New PlotStatusLogItem("Second Header", errormessage, StatusLogItemStatusType.Fail)
                         ' A second header line stops processing of the rest of this file, while
                         ' lines processed before it stay saved.
                         plotlogentry.AddLogItem(newlogitem)
@@ -930,7 +930,7 @@ Public Module FDRDataProvider
                     ' A tree line without a numeric tree number is logged and skipped, and
                     ' processing continues with the next line.
                     If String.IsNullOrEmpty(dataline(TreeMeasurementIndex.TreeNumber)) OrElse Not IsNumeric(dataline(TreeMeasurementIndex.TreeNumber)) Then
-                        Dim newlogitem As IStatusLogItem = New TreeStatusLogItem(String.Format("{0} Missing Tree Number", dataline(TreeMeasurementIndex.TreeID)), "Data upload for record aborted.", StatusLogItemStatusType.Failure)
+                        Dim newlogitem As IStatusLogItem = New TreeStatusLogItem(String.Format("{0} Missing Tree Number", dataline(TreeMeasurementIndex.TreeID)), "Data upload for record aborted.", StatusLogItemStatusType.Fail)
                         branchtreelog.AddLogItem(newlogitem)
                     Else
                         ' Consecutive lines for the same tree number reuse the tree object. A tree
@@ -969,7 +969,7 @@ Public Module FDRDataProvider
                         reglogentry = CType(uploadlog.StatusLogItems(String.Format("{0}-{1}", regenlogentry.ID, dataline(RegenMeasurementIndex.RegenKey))), RegenStatusLogCategory)
                         ' A RegenKey already seen in this file keeps its first upload, and this
                         ' line is logged as a failure and not saved.
-                        Dim newlogitem As IStatusLogItem = New RegenStatusLogItem(String.Format("{0} Contains Duplicate Data", dataline(RegenMeasurementIndex.RegenKey)), "Duplicate data upload aborted.", StatusLogItemStatusType.Failure)
+                        Dim newlogitem As IStatusLogItem = New RegenStatusLogItem(String.Format("{0} Contains Duplicate Data", dataline(RegenMeasurementIndex.RegenKey)), "Duplicate data upload aborted.", StatusLogItemStatusType.Fail)
                         reglogentry.AddLogItem(newlogitem)
                         Exit Select
                     End If
@@ -1004,7 +1004,7 @@ Public Module FDRDataProvider
     Private Function LoadUploadFileData(ByVal controller As Quarara.Core.UI.IModuleController, ByVal datafilepath As String, ByVal logcategory As Quarara.Valsavik.UI.StatusLogging.DataFileStatusLogCategory) As String
         ' The item starts as Failure and is always added in Finally, so a failed read also shows
         ' in the log.
-        Dim logentry As IStatusLogItem = New DataFileStatusLogItem("Access", String.Empty, StatusLogItemStatusType.Failure)
+        Dim logentry As IStatusLogItem = New DataFileStatusLogItem("Access", String.Empty, StatusLogItemStatusType.Fail)
         Dim recorddata As String = String.Empty
         Dim recordmessage As String = String.Empty
 
@@ -1039,7 +1039,7 @@ Public Module FDRDataProvider
     End Function
     'Parses readdata and adds each line to a list
     Private Function GetUploadDataLines(ByVal controller As Quarara.Core.UI.IModuleController, ByVal data As String, ByVal logcategory As Quarara.Valsavik.UI.StatusLogging.DataFileStatusLogCategory) As String()
-        Dim logentry As IStatusLogItem = New DataFileStatusLogItem("Data Presence", String.Empty, StatusLogItemStatusType.Failure)
+        Dim logentry As IStatusLogItem = New DataFileStatusLogItem("Data Presence", String.Empty, StatusLogItemStatusType.Fail)
         Dim datalines() As String = Nothing
         Dim logmessage As String
 
@@ -1072,7 +1072,7 @@ Public Module FDRDataProvider
     End Function
     'Returns the data file format version from the header record
     Private Function GetUploadFormatVersion(ByVal controller As Quarara.Core.UI.IModuleController, ByVal versiondata As String, ByVal logcategory As Quarara.Valsavik.UI.StatusLogging.DataFileStatusLogCategory) As Single
-        Dim logentry As IStatusLogItem = New DataFileStatusLogItem("Get Version", String.Empty, StatusLogItemStatusType.Failure)
+        Dim logentry As IStatusLogItem = New DataFileStatusLogItem("Get Version", String.Empty, StatusLogItemStatusType.Fail)
         Dim versiondataparts() As String = versiondata.Split(DATA_FIELD_DELIMITER)
         ' A first line with fewer than three fields throws here, before the Try, so no version log
         ' item is added.
@@ -1095,7 +1095,7 @@ Public Module FDRDataProvider
     End Function
     'Checks that the upload file version matches the required version
     Private Sub CheckUploadFileVersion(ByVal controller As Quarara.Core.UI.IModuleController, ByVal versiondata As Single, ByVal logcategory As Quarara.Valsavik.UI.StatusLogging.DataFileStatusLogCategory)
-        Dim logentry As IStatusLogItem = New DataFileStatusLogItem("Check Version", String.Empty, StatusLogItemStatusType.Failure)
+        Dim logentry As IStatusLogItem = New DataFileStatusLogItem("Check Version", String.Empty, StatusLogItemStatusType.Fail)
 
         ' The comparison is numeric, so "2", "2.0" and "2.00" all pass.
         If versiondata <> REQUIRED_DATA_FILE_VERSION Then
@@ -1129,7 +1129,7 @@ Public Module FDRDataProvider
     Private Sub CheckUploadRecordType(ByVal controller As Quarara.Core.UI.IModuleController, ByVal typedata As String, ByVal linenumber As Integer, ByVal logcategory As DataLineStatusLogCategory)
         Dim typevalue As Integer = Integer.MinValue
         Dim errormessage As String = String.Empty
-        Dim logentry As IStatusLogItem = New DataFileStatusLogItem(String.Format("Record {0} Type Check", linenumber), String.Empty, StatusLogItemStatusType.Failure)
+        Dim logentry As IStatusLogItem = New DataFileStatusLogItem(String.Format("Record {0} Type Check", linenumber), String.Empty, StatusLogItemStatusType.Fail)
         Dim validtype As Boolean
         Try
             ' An empty or non-numeric record type is logged as invalid and stops processing of the
@@ -1281,7 +1281,7 @@ Public Module FDRDataProvider
             savepload.Name &= "-" & "Plot data saved to database."
         Catch ex As Exception
             'If the plot save failed then throw an exception. This can occur if the database can not be saved to or there is a validation error.
-            Dim newlogitem As IStatusLogItem = New PlotStatusLogItem("Measurement Data Save", "Plot measurements not saved to database. " & ex.Message, StatusLogItemStatusType.Failure)
+            Dim newlogitem As IStatusLogItem = New PlotStatusLogItem("Measurement Data Save", "Plot measurements not saved to database. " & ex.Message, StatusLogItemStatusType.Fail)
             savepload.AddLogItem(newlogitem)
             savepload.Name &= "-" & "Plot data save aborted."
             plotlogentry.Name &= "-" & "Plot data upload aborted."
@@ -1299,13 +1299,13 @@ Public Module FDRDataProvider
         ' after it (IsNumeric guards the CInt), then non-numeric year. Each failure logs and skips
         ' only this line.
         If String.IsNullOrEmpty(period) Then
-            Dim newlogitem As IStatusLogItem = New TreeStatusLogItem(String.Format("{0} Missing Measurement Date", recordvalues(TreeMeasurementIndex.TreeID)), "Record data upload aborted.", StatusLogItemStatusType.Failure)
+            Dim newlogitem As IStatusLogItem = New TreeStatusLogItem(String.Format("{0} Missing Measurement Date", recordvalues(TreeMeasurementIndex.TreeID)), "Record data upload aborted.", StatusLogItemStatusType.Fail)
             treelogentry.AddLogItem(newlogitem)
         ElseIf IsNumeric(period) AndAlso bfacade.GetPeriodsForProject(bfacade.CFIProject.ProjectID).GetPeriodForYear(CInt(period)).PeriodYear > CInt(period) Then
-            Dim newlogitem As IStatusLogItem = New TreeStatusLogItem(String.Format("{0} Invalid Measurement Date", recordvalues(TreeMeasurementIndex.TreeID)), "Record data upload aborted.", StatusLogItemStatusType.Failure)
+            Dim newlogitem As IStatusLogItem = New TreeStatusLogItem(String.Format("{0} Invalid Measurement Date", recordvalues(TreeMeasurementIndex.TreeID)), "Record data upload aborted.", StatusLogItemStatusType.Fail)
             treelogentry.AddLogItem(newlogitem)
         ElseIf Not IsNumeric(period) Then
-            Dim newlogitem As IStatusLogItem = New TreeStatusLogItem(String.Format("{0} Invalid Measurement Date", recordvalues(TreeMeasurementIndex.TreeID)), "Record data upload aborted.", StatusLogItemStatusType.Failure)
+            Dim newlogitem As IStatusLogItem = New TreeStatusLogItem(String.Format("{0} Invalid Measurement Date", recordvalues(TreeMeasurementIndex.TreeID)), "Record data upload aborted.", StatusLogItemStatusType.Fail)
             treelogentry.AddLogItem(newlogitem)
         Else
             Dim periodlogentry As TreePeriodsStatusLogCategory = Nothing
@@ -1317,7 +1317,7 @@ Public Module FDRDataProvider
                 periodlogentry = New TreePeriodsStatusLogCategory(period, treelogentry, uploadlog)
                 fieldlogentry = New TreeFieldsStatusLogCategory(periodlogentry, uploadlog)
             Else
-                Dim newlogitem As IStatusLogItem = New TreeStatusLogItem(String.Format("Measurement data for {0} period already uploaded.", period), String.Format("Record {0} data upload aborted.", recordvalues(TreeMeasurementIndex.TreeID)), StatusLogItemStatusType.Failure)
+                Dim newlogitem As IStatusLogItem = New TreeStatusLogItem(String.Format("Measurement data for {0} period already uploaded.", period), String.Format("Record {0} data upload aborted.", recordvalues(TreeMeasurementIndex.TreeID)), StatusLogItemStatusType.Fail)
                 treelogentry.AddLogItem(newlogitem)
                 Exit Sub
             End If
@@ -1348,7 +1348,7 @@ Public Module FDRDataProvider
                 saveload.Name &= "-" & "Period data saved to database."
             Catch ex As Exception
                 'If the tree save failed the error is logged. This can occur if the database can not be saved to or there is a validation error.
-                Dim newlogitem As IStatusLogItem = New TreeStatusLogItem("Measurement Period Save", ex.Message, StatusLogItemStatusType.Failure)
+                Dim newlogitem As IStatusLogItem = New TreeStatusLogItem("Measurement Period Save", ex.Message, StatusLogItemStatusType.Fail)
                 saveload.AddLogItem(newlogitem)
                 saveload.Name &= "-" & "Period data save aborted."
                 periodlogentry.Name = String.Concat(treelogentry.Name, "-Period data upload aborted.")
@@ -1365,10 +1365,10 @@ Public Module FDRDataProvider
         ' A regeneration line needs a species code and IDBH, both non-negative. Otherwise it is
         ' logged and not saved.
         If String.IsNullOrEmpty(recordvalues(RegenMeasurementIndex.SpeciesCode)) OrElse String.IsNullOrEmpty(recordvalues(RegenMeasurementIndex.IDBH)) Then
-            Dim newlogitem As IStatusLogItem = New RegenStatusLogItem(String.Format("{0} Invalid Regen Record", recordvalues(RegenMeasurementIndex.RegenKey)), "Record data upload aborted.", StatusLogItemStatusType.Failure)
+            Dim newlogitem As IStatusLogItem = New RegenStatusLogItem(String.Format("{0} Invalid Regen Record", recordvalues(RegenMeasurementIndex.RegenKey)), "Record data upload aborted.", StatusLogItemStatusType.Fail)
             regenlogentry.AddLogItem(newlogitem)
         ElseIf CInt(recordvalues(RegenMeasurementIndex.SpeciesCode)) < 0 OrElse CInt(recordvalues(RegenMeasurementIndex.IDBH)) < 0 Then
-            Dim newlogitem As IStatusLogItem = New RegenStatusLogItem(String.Format("{0} Invalid Regen Record", recordvalues(RegenMeasurementIndex.RegenKey)), "Record data upload aborted.", StatusLogItemStatusType.Failure)
+            Dim newlogitem As IStatusLogItem = New RegenStatusLogItem(String.Format("{0} Invalid Regen Record", recordvalues(RegenMeasurementIndex.RegenKey)), "Record data upload aborted.", StatusLogItemStatusType.Fail)
             regenlogentry.AddLogItem(newlogitem)
         Else
             fieldlogentry = New RegenFieldsStatusLogCategory(regenlogentry, uploadlog)
@@ -1394,7 +1394,7 @@ Public Module FDRDataProvider
                 saveload.Name &= "-" & "Regen data saved to database."
             Catch ex As Exception
                 'If the regen save failed the error is logged. This can occur if the database can not be saved to or there is a validation error.
-                Dim newlogitem As IStatusLogItem = New RegenStatusLogItem("Regen Measurement Save", ex.Message, StatusLogItemStatusType.Failure)
+                Dim newlogitem As IStatusLogItem = New RegenStatusLogItem("Regen Measurement Save", ex.Message, StatusLogItemStatusType.Fail)
                 saveload.AddLogItem(newlogitem)
                 saveload.Name &= "-" & "Regen data save aborted."
                 regenlogentry.Name = String.Concat(fieldlogentry.Name, "-Regen data upload aborted.")
@@ -1620,11 +1620,11 @@ Public Module FDRDataProvider
                             ' and the whole file stops through the caller.
                             logmessage = String.Format("No measurement data at position {0} in data file.", datafieldloc)
                             logentry.LogText = logmessage
-                            logentry.Status = StatusLogItemStatusType.Failure
+                            logentry.Status = StatusLogItemStatusType.Fail
                             Throw New FDRDataProviderException(logmessage, ex)
                         Catch ex As Exception
                             logmessage = String.Format("Error processing data file at position {0}.", datafieldloc)
-                            logentry.Status = StatusLogItemStatusType.Failure
+                            logentry.Status = StatusLogItemStatusType.Fail
                             Throw New FDRDataProviderException(logmessage, ex)
                         Finally
                             ' Rows with a null table ID read before any row with a table are not
@@ -1720,11 +1720,11 @@ Public Module FDRDataProvider
                             ' caller logs and skips only this line.
                             logmessage = String.Format("No measurement data for at position {0} in data file.", treedatafieldloc)
                             logentry.LogText = logmessage
-                            logentry.Status = StatusLogItemStatusType.Failure
+                            logentry.Status = StatusLogItemStatusType.Fail
                             Throw New FDRDataProviderException(logmessage, ex)
                         Catch ex As Exception
                             logmessage = String.Format("Error processing data file at position {0}.", treedatafieldloc)
-                            logentry.Status = StatusLogItemStatusType.Failure
+                            logentry.Status = StatusLogItemStatusType.Fail
                             Throw New FDRDataProviderException(logmessage, ex)
                         Finally
                             If treemeasureddatatable <> 0 Then
@@ -1792,11 +1792,11 @@ Public Module FDRDataProvider
                         Catch ex As System.IndexOutOfRangeException
                             logmessage = String.Format("No measurement data for at position {0} in data file.", regendatafieldloc)
                             logentry.LogText = logmessage
-                            logentry.Status = StatusLogItemStatusType.Failure
+                            logentry.Status = StatusLogItemStatusType.Fail
                             Throw New FDRDataProviderException(logmessage, ex)
                         Catch ex As Exception
                             logmessage = String.Format("Error processing data file at position {0}.", regendatafieldloc)
-                            logentry.Status = StatusLogItemStatusType.Failure
+                            logentry.Status = StatusLogItemStatusType.Fail
                             Throw New FDRDataProviderException(logmessage, ex)
                         Finally
                             If regenmeasureddatatable <> 0 Then

@@ -232,7 +232,7 @@ Public Class MeasurementRecordPresenter
 
         Dim itemCounter As Integer = 0
         'Loop thru the periods
-        For Each year As Integer In CType(_MeasuredItem.Measurements.Keys, System.Collections.Generic.Dictionary(Of Integer, System.Collections.Generic.Dictionary(Of String, String)).KeyCollection)
+        For Each year As Integer In CType(_MeasuredItem.Measurements.Keys, System.Collections.Generic.SortedDictionary(Of Integer, System.Collections.Generic.Dictionary(Of String, String)).KeyCollection)
             'Display this period only if it is the current, last or tertiary measurement
             If year.Equals(CType(ModuleController, VALSAVIKController).CFIProject.Periods.CurrentMeasurementPeriod.PeriodYear) OrElse
                 year.Equals(CType(ModuleController, VALSAVIKController).CFIProject.Periods.LastMeasurementPeriod.PeriodYear) OrElse

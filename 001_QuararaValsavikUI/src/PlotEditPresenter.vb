@@ -416,13 +416,13 @@ Public Class PlotEditPresenter
             lvitem = New ListViewItem(itm.Description)
             lvitem.Tag = itm.LookupKey
             If showgroups Then
-                lvgroup = New ListViewGroup(itm.Period.ToString, itm.Period.ToString)
+                lvgroup = New ListViewGroup(CObj(itm).PeriodYear.ToString, CObj(itm).PeriodYear.ToString)
                 If Not ctrl.Groups.Contains(lvgroup) Then
                     ctrl.Groups.Add(lvgroup)
                 End If
                 ' Each item joins the group whose key is its Period text, for example every row
                 ' with period 2 goes into group "2".
-                lvitem.Group = ctrl.Groups.Item(itm.Period.ToString)
+                lvitem.Group = ctrl.Groups.Item(CObj(itm).PeriodYear.ToString)
             End If
 
             ctrl.Items.Add(lvitem)

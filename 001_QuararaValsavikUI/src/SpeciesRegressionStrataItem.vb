@@ -176,7 +176,7 @@ Public Class SpeciesRegressionStrataItem
             Case "NOTINRANGE"
                 Return ComparatorType.NotInRange
             Case Else
-                Return ComparatorType.None
+                Return Nothing
         End Select
 
     End Function

@@ -685,7 +685,7 @@ Public Module TreeProcessingExtensions
     Public Function IsLive(tree As ITree, periodYear As Integer, trackingType As TreeTrackingType) As Boolean
         Dim codeList As Integer() : Dim measurementAsInteger As Integer = -1
         Select Case trackingType
-            Case TreeTrackingType.ClassCode
+            Case TreeTrackingType.[Class]
                 codeList = TreeClassLiveCodes.ToArray()
                 ' A blank class reads as Unknown (-1), which is in no live list, so an unrecorded
                 ' tree is not live.
@@ -749,7 +749,7 @@ Public Module TreeProcessingExtensions
     Public Function GetLifeStage(tree As ITree, periodYear As Integer, trackingType As TreeTrackingType) As TreeLifeStage
         Dim liveList, harvestList, mortalityList As Integer() : Dim measurementAsInteger As Integer = -1
         Select Case trackingType
-            Case TreeTrackingType.ClassCode
+            Case TreeTrackingType.[Class]
                 liveList = TreeClassLiveCodes.ToArray()
                 harvestList = TreeClassHarvestCodes.ToArray()
                 mortalityList = TreeClassMortalityCodes.ToArray()

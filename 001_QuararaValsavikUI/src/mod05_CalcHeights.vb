@@ -78,13 +78,13 @@ Public Module mod05_CalcHeights
             Dim EstimatedHeight As Double = 0
             Dim TreeStatus = 0
 
-            If whichstatus = Business.Valsavik.Inventory.TreeTrackingType.Trees Then
+            If whichstatus = Business.Valsavik.Inventory.TreeTrackingType.Status Then
                 If String.IsNullOrEmpty(currentTree.Measurements(MeasurementID).Item("TreeStatus")) = True Or CType(currentTree.Measurements(MeasurementID).Item("TreeStatus"), Integer) < 0 Then
                     TreeStatus = -1
                 Else
                     TreeStatus = CType(currentTree.Measurements(MeasurementID).Item("TreeStatus"), Integer)
                 End If
-            ElseIf whichstatus = Business.Valsavik.Inventory.TreeTrackingType.Stems Then
+            ElseIf whichstatus = Business.Valsavik.Inventory.TreeTrackingType.[Class] Then
 
                 If String.IsNullOrEmpty(currentTree.Measurements(MeasurementID).Item("TreeClass")) = True Or CType(currentTree.Measurements(MeasurementID).Item("TreeClass"), Integer) < 0 Then
                     TreeStatus = -1

@@ -86,11 +86,11 @@ Public Module mod15_Calc_PlotSumm
 			whLive = "1,2,3"
 			whHvst = "5"
 			whMort = "4"
-		ElseIf whichstatus = TreeTrackingType.TreeClass Then			'Class
+		ElseIf whichstatus = TreeTrackingType.[Class] Then			'Class
 			whLive = "1,2,3,4,9"
 			whHvst = "5"
 			whMort = "6,7,8"
-		ElseIf whichstatus = TreeTrackingType.TreeHistory Then			 'History
+		ElseIf whichstatus = TreeTrackingType.History Then			 'History
 			whLive = "0,5"
 			whHvst = "1"
 			whMort = "2,3,4"

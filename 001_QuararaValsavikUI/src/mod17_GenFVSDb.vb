@@ -618,7 +618,7 @@ Public Module mod17_GenFVSDb
                 Case "History"
 
                     strHistory = "0"
-                    If whichstatus = TreeTrackingType.Class_status Then
+                    If whichstatus = TreeTrackingType.[Class] Then
                         Select Case CInt(atree.Measurements.Item(TreeMeasurementIndex).Item("TreeClass"))
                             Case 1, 2, 3, 4, 9
                                 strHistory = "0"
@@ -629,7 +629,7 @@ Public Module mod17_GenFVSDb
                             Case Else
                                 strHistory = "9"
                         End Select
-                    ElseIf whichstatus = TreeTrackingType.TreeStatus Then
+                    ElseIf whichstatus = TreeTrackingType.Status Then
                         Select Case CInt(atree.Measurements.Item(TreeMeasurementIndex).Item("TreeStatus"))
                             Case 1, 2, 3, 4
                                 strHistory = "0"
@@ -638,7 +638,7 @@ Public Module mod17_GenFVSDb
                             Case Else
                                 strHistory = "9"
                         End Select
-                    ElseIf whichstatus = TreeTrackingType.TreeHistory Then
+                    ElseIf whichstatus = TreeTrackingType.History Then
                         Select Case CInt(atree.Measurements.Item(TreeMeasurementIndex).Item("TreeHistory"))
                             Case 0
                                 ' Measured First time

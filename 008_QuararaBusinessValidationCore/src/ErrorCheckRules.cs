@@ -49,8 +49,8 @@ namespace Quarara.Business.Validation.Core
         void SetTarget(object objecttocheck);
         void AddCheck(ErrorCheckHandler handler, string fieldName);
         void AddCheck(ErrorCheckHandler handler, IErrorCheckArgs args);
-        void CheckRules(string fieldname);
-        void CheckRules();
+        bool CheckRules(string fieldname);
+        bool CheckRules();
         IBrokenErrorCheckRulesCollection GetBrokenErrorCheckRules();
         Dictionary<string, List<ErrorCheckMethod>> GetErrorCheckRulesList();
 
@@ -62,6 +62,8 @@ namespace Quarara.Business.Validation.Core
         private object RulesTarget;
 
         private Dictionary<string, List<ErrorCheckMethod>> RulesErrorCheckRulesList;
+
+        private BrokenErrorCheckRulesCollection RulesBrokenErrorChecks;
 
         public ErrorCheckRules(object objectToCheck)
         {
@@ -122,7 +124,8 @@ namespace Quarara.Business.Validation.Core
             this.GetChecksForField(args.FieldName).Add(new ErrorCheckMethod(RuntimeHelpers.GetObjectValue(RulesTarget), handler, args));
         }
 
-        public virtual void CheckRules(string fieldname)
+        /// <summary>Runs the checks of one field; returns IsValid afterwards.</summary>
+        public virtual bool CheckRules(string fieldname)
         {
             if (this.ErrorCheckRulesList.ContainsKey(fieldname))
             {
@@ -142,9 +145,11 @@ namespace Quarara.Business.Validation.Core
                     }
                 }
             }
+            return this.IsValid;
         }
 
-        public virtual void CheckRules()
+        /// <summary>Runs every check; returns IsValid afterwards.</summary>
+        public virtual bool CheckRules()
         {
             foreach (KeyValuePair<string, List<ErrorCheckMethod>> pair in this.ErrorCheckRulesList)
             {
@@ -161,6 +166,7 @@ namespace Quarara.Business.Validation.Core
                     }
                 }
             }
+            return this.IsValid;
         }
 
         public virtual bool IsValid

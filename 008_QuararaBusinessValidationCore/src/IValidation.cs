@@ -27,7 +27,7 @@ namespace Quarara.Business.Validation.Core
         bool IsDeleted { get; set; }
         bool IsDirty { get; set; }
         bool IsNew { get; set; }
-        OleDbConnection DbConnection { get; }
+        System.Data.Common.DbConnection DbConnection { get; }
         IValidationCollection ConditionCollection { get; set; }
         XmlNode ToXMLNode(XmlDocument doc, string prefix, string ns);
         void Reset();

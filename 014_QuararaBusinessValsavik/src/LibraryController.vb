@@ -142,7 +142,7 @@ Public Class LibraryController
         MyBase.Run(controllerInfo)
 
         '# initialize
-        ControllerValidationService = New CFIValidationService
+        ControllerValidationService = New CFIValidationServiceInitializer().GetService(controllerInfo.ErrorCheckingServiceName)
 
         '*********************************
         '* Add any text error code laoding
@@ -197,7 +197,7 @@ Public Class LibraryController
                 theReturnQueryDefinition = New AnalysisRunQueryDefinition
             Case GetType(AppColumn).Name
                 theReturnQueryDefinition = New AppColumnQueryDefinition
-            Case GetType(Species.SpeciesInventory).Name
+            Case GetType(Species).Name
                 theReturnQueryDefinition = New SpeciesQueryDefinition
         End Select
 

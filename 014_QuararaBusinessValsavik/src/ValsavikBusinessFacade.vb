@@ -383,7 +383,7 @@ Public Class ValsavikBusinessFacade
     ''' </summary>
     Function DefineSpecies(contoller As ILibraryController, speciesCode As Short) As ISpecies _
         Implements IValsavikBusinessFacade.DefineSpecies
-        Return ProjectManagement.DefineSpecies(contoller, speciesCode)
+        Return Species.DefineSpecies(contoller, speciesCode)
     End Function
 
 #End Region

@@ -18,7 +18,7 @@ Public Class CFIValidationService
         Dim newList As IErrorCheckRules = Nothing
         If targetObject Is Nothing Then Throw New ArgumentNullException("targetObject", String.Format("Parameter required for {0}.NewErrorCheckRules", Me.GetType().Name))
         If Not ErrorCheckRulesLists.ContainsKey(targetObject.GetType().Name) Then
-            newList = New ErrorCheckRules(targetObject)
+            newList = New CFIErrorCheckRules(targetObject)
             ErrorCheckRulesLists.Add(targetObject.GetType().Name, newList)
         Else
             newList = CType(ErrorCheckRulesLists(targetObject.GetType().Name), ErrorCheckRules)
@@ -71,7 +71,7 @@ Public Class CFIValidationService
         If typeList.Length > 0 Then
             For Each item As Type In typeList
                 If Not ErrorCheckRulesLists.ContainsKey(item.Name) Then
-                    errorCheckRulesList = New ErrorCheckRules(lkup)
+                    errorCheckRulesList = New CFIErrorCheckRules(lkup)
                     ErrorCheckRulesLists.Add(item.Name, errorCheckRulesList)
                 End If
                 ' Matching is by simple type name, so any type named Plot, Tree, Regen or

@@ -294,7 +294,7 @@ Public Class Validation
     ''' <summary>
     ''' Set only by the reader constructor and by Reset.
     ''' </summary>
-    ReadOnly Property DbConnection() As OleDbConnection Implements ICFIValidation.DbConnection
+    ReadOnly Property DbConnection() As Common.DbConnection Implements ICFIValidation.DbConnection
         Get
             Return Me._DbConnection
         End Get
@@ -633,7 +633,7 @@ Public Class Validation
     ''' <summary>
     ''' Sets the orginial values to the current values.
     ''' </summary>
-    Public Sub SetOriginals() Implements ICFIValidation.SetOriginal
+    Public Sub SetOriginals() Implements ICFIValidation.SetOriginal, ICFIValidation.SetOriginals
         ' After this call, Reset returns the rule to these values. Insert and Update do not call
         ' it.
         Me.ID_orig = Me.ValidationID

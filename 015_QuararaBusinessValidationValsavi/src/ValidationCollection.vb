@@ -26,7 +26,7 @@ Public Class ValidationCollection
     ''' True when a removal is still pending or any remaining rule reports IsDirty. The deleted
     ''' rules themselves are not checked.
     ''' </summary>
-    Public ReadOnly Property isDirty() As Boolean
+    Public ReadOnly Property isDirty() As Boolean Implements IValidationCollection.isDirty
         Get
             If Me.DeletedList.Count > 0 Then
                 Return True
@@ -40,7 +40,7 @@ Public Class ValidationCollection
     ''' <summary>
     ''' Linear scan that stops at the first rule with this ID; returns False when there is none.
     ''' </summary>
-    Public Function Contains(ByVal validationID As Guid) As Boolean
+    Public Function Contains(ByVal validationID As Guid) As Boolean Implements IValidationCollection.Contains
         Dim isfound As Boolean = False
         For Each arRule As Validation In Me
             If arRule.ValidationID.Equals(validationID) Then
@@ -91,7 +91,7 @@ Public Class ValidationCollection
     ''' Looks the rule up by ID, then removes it through the Friend overload so the removal is
     ''' tracked for the next save.
     ''' </summary>
-    Public Overloads Sub Remove(ByVal validationID As Guid)
+    Public Overloads Sub Remove(ByVal validationID As Guid) Implements IValidationCollection.Remove
         Dim foundItem As ICFIValidation = Nothing
         For Each Item As ICFIValidation In Me
             If Item.ValidationID.Equals(validationID) Then
@@ -117,7 +117,7 @@ Public Class ValidationCollection
     ''' not that element. A supplied doc must have no root element yet, because XmlDocument
     ''' allows only one.
     ''' </summary>
-    Public Overloads Function ToXMLNode(ByVal doc As XmlDocument, ByVal prefix As String, ByVal ns As String) As XmlNode
+    Public Overloads Function ToXMLNode(ByVal doc As XmlDocument, ByVal prefix As String, ByVal ns As String) As XmlNode Implements IValidationCollection.ToXMLNode
         Dim myDoc As XmlDocument = Nothing
         Dim ModelNode As XmlNode = Nothing
         If doc Is Nothing Then
@@ -134,7 +134,7 @@ Public Class ValidationCollection
         Return myDoc
     End Function
     'Reenable Rules when created.
-    Public Sub ToEnable()
+    Public Sub ToEnable() Implements IValidationCollection.ToEnable
         If Not Me.Count.Equals(0) Then
             For Each Item As ICFIValidation In Me
                 Item.Enabled = True

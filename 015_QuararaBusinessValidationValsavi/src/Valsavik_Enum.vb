@@ -6,10 +6,14 @@ Public Enum ErrorCheckedRecordType
     Tree = 1
     Regen = 2
     Fuels = 3
+    TreeCalculation = 4
+    PrimaryRecord = 5
 End Enum
 Public Interface IErrorCheckedObject
     ReadOnly Property RecordType() As ErrorCheckedRecordType
     ReadOnly Property RecordID() As Guid
+    ReadOnly Property BrokenErrorChecks() As Quarara.Business.Validation.Core.IBrokenErrorCheckRulesCollection
+    ReadOnly Property IsValid() As Boolean
 End Interface
 ''' <summary>
 ''' Numbered from 1, so its values do not line up with ErrorCheckedRecordType.

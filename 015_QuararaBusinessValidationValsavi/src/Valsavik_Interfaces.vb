@@ -1,6 +1,18 @@
 Imports Quarara.Business.Validation.Core
 
 ''' <summary>
+''' A validation rule of this module: adds the subject category and types its child conditions
+''' as ICFIValidationCollection.
+''' </summary>
+Public Interface ICFIValidation
+    Inherits IValidation
+    Property Category As SubjectType
+    Shadows Property ConditionCollection As ICFIValidationCollection
+    Sub OnPropertyChanged(ByVal fieldname As String)
+    Sub SetOriginal()
+End Interface
+
+''' <summary>
 ''' Shadows the base members so they return ICFIValidation; ValidationCollection implements both
 ''' forms.
 ''' </summary>

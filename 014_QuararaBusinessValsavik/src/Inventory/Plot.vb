@@ -76,7 +76,7 @@ Namespace Inventory
 
 #Region "Properties"
 
-        Public ReadOnly Property PlotID As Guid Implements IPlot.PlotID
+        Public ReadOnly Property PlotID As Guid Implements IPlot.PlotID, IMeasurementRecord.RecordID, IErrorCheckedObject.RecordID
             Get
                 Return _PlotID
             End Get
@@ -404,9 +404,15 @@ Namespace Inventory
             End Get
         End Property
 
-        Public ReadOnly Property BrokenErrorChecks As IBrokenErrorCheckRulesCollection Implements IPlot.BrokenErrorChecks
+        Public ReadOnly Property BrokenErrorChecks As IBrokenErrorCheckRulesCollection Implements IPlot.BrokenErrorChecks, IErrorCheckedObject.BrokenErrorChecks
             Get
                 Return ErrorCheckRules.GetBrokenErrorCheckRules()
+            End Get
+        End Property
+
+        Public ReadOnly Property IsValid As Boolean Implements IErrorCheckedObject.IsValid
+            Get
+                Return BrokenErrorChecks.Count = 0
             End Get
         End Property
 
@@ -779,6 +785,26 @@ Namespace Inventory
                 .ExecuteNonQuery()
 
             End With
+
+        End Sub
+
+        ''' <summary>
+        ''' Flags the plot row as deleted; the row stays in the table.
+        ''' </summary>
+        Private Sub Delete()
+
+            Using cn As New OleDbConnection(_Controller.DatabaseConnectionString)
+                cn.Open()
+
+                Using cm As OleDbCommand = cn.CreateCommand
+                    cm.CommandType = CommandType.Text
+                    cm.CommandText = _Controller.QueryDefinitionFactory(Me).DeleteText()
+                    cm.Parameters.AddWithValue("PlotID", _PlotID)
+                    cm.Parameters.AddWithValue("Delete", _isDeleted)
+                    cm.ExecuteNonQuery()
+                End Using
+
+            End Using
 
         End Sub
 

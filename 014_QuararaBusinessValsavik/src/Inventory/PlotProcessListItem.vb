@@ -121,7 +121,7 @@ Namespace Inventory
             End Set
         End Property
         Private _PlotID As Guid = Guid.Empty
-        Public ReadOnly Property PlotID As Guid Implements IPlot.PlotID
+        Public ReadOnly Property PlotID As Guid Implements IPlot.PlotID, IMeasurementRecord.RecordID, IErrorCheckedObject.RecordID
             Get
                 Return _PlotID
             End Get
@@ -239,25 +239,25 @@ Namespace Inventory
         End Property
 
         Private _isDeleted As Boolean = False
-        Public ReadOnly Property IsDeleted() As Boolean Implements IMeasurementRecord.IsDeleted, IProcessListItem.IsDeleted
+        Public ReadOnly Property IsDeleted() As Boolean Implements IMeasurementRecord.IsDeleted
             Get
                 Return _isDeleted
             End Get
         End Property
         Private _isPurged As Boolean = False
-        Public ReadOnly Property IsPurged As Boolean Implements IProcessListItem.IsPurged
+        Public ReadOnly Property IsPurged As Boolean
             Get
                 Return _isPurged
             End Get
         End Property
         Private _isDirty As Boolean = False
-        Public ReadOnly Property IsDirty() As Boolean Implements IMeasurementRecord.IsDirty, IProcessListItem.IsDirty
+        Public ReadOnly Property IsDirty() As Boolean Implements IMeasurementRecord.IsDirty
             Get
                 Return _isDirty
             End Get
         End Property
         Private _isNew As Boolean = True
-        Public ReadOnly Property IsNew() As Boolean Implements IMeasurementRecord.IsNew, IProcessListItem.IsNew
+        Public ReadOnly Property IsNew() As Boolean Implements IMeasurementRecord.IsNew
             Get
                 Return _isNew
             End Get
@@ -329,6 +329,11 @@ Namespace Inventory
                 Return ErrorCheckRules.GetBrokenErrorCheckRules()
             End Get
         End Property
+        Public ReadOnly Property IsValid As Boolean Implements IErrorCheckedObject.IsValid
+            Get
+                Return BrokenErrorChecks.Count = 0
+            End Get
+        End Property
         Private Sub AddErrorChecks()
             CType(_Controller.ValidationService, IValidationService).AddErrorChecks(ErrorCheckRules)
         End Sub
@@ -357,10 +362,10 @@ Namespace Inventory
             If UseErrorChecking = True Then ErrorCheckRules.CheckRules()
             Return _rowsRemain
         End Function
-        Public Sub Remove() Implements IMeasurementRecord.Remove, IDisposable.Dispose
+        Public Sub Remove() Implements IMeasurementRecord.Remove
             Throw New NotImplementedException("Remove method not implemented.")
         End Sub
-        Public Sub Save() Implements IMeasurementRecord.Save, IProcessListItem.Save
+        Public Sub Save() Implements IMeasurementRecord.Save
             ' Checks run in this order: purge, delete, insert, update, so a purged record is never
             ' also deleted. If the chosen branch throws, the flags below stay as they were.
             If IsPurged = True And IsNew = False Then

@@ -659,7 +659,7 @@ Public Class Regen
     Private _isDirty As Boolean
     Private _isNew As Boolean
 
-    Public ReadOnly Property RegenKey() As Guid Implements IRegen.RegenKey
+    Public ReadOnly Property RegenKey() As Guid Implements IRegen.RegenKey, Validation.Valsavik.IErrorCheckedObject.RecordID
         Get
             Return _RegenID
         End Get
@@ -824,6 +824,11 @@ Public Class Regen
     Public ReadOnly Property BrokenErrorChecks As Validation.Core.IBrokenErrorCheckRulesCollection Implements IRegen.BrokenErrorChecks, Validation.Valsavik.IErrorCheckedObject.BrokenErrorChecks
         Get
             Return ErrorCheckRules.GetBrokenErrorCheckRules
+        End Get
+    End Property
+    Public ReadOnly Property IsValid As Boolean Implements Validation.Valsavik.IErrorCheckedObject.IsValid
+        Get
+            Return BrokenErrorChecks.Count = 0
         End Get
     End Property
     Private Sub AddErrorChecks()

@@ -300,7 +300,7 @@ Namespace Inventory
             End Get
         End Property
 
-        Public ReadOnly Property RegenKey As Guid Implements IRegen.RegenKey
+        Public ReadOnly Property RegenKey As Guid Implements IRegen.RegenKey, IErrorCheckedObject.RecordID
             Get
                 Return _RegenID
             End Get
@@ -358,9 +358,15 @@ Namespace Inventory
             End Get
         End Property
 
-        Public ReadOnly Property BrokenErrorChecks As IBrokenErrorCheckRulesCollection Implements IRegen.BrokenErrorChecks
+        Public ReadOnly Property BrokenErrorChecks As IBrokenErrorCheckRulesCollection Implements IRegen.BrokenErrorChecks, IErrorCheckedObject.BrokenErrorChecks
             Get
                 Return ErrorCheckRules.GetBrokenErrorCheckRules()
+            End Get
+        End Property
+
+        Public ReadOnly Property IsValid As Boolean Implements IErrorCheckedObject.IsValid
+            Get
+                Return BrokenErrorChecks.Count = 0
             End Get
         End Property
 #End Region

@@ -52,7 +52,7 @@ Public Class Tree
     Private ChangingMeasurementPeriodYear As Integer
 
 #Region " Properties "
-    Public ReadOnly Property TreeID As Guid Implements ITree.TreeID, IMeasurementRecord.RecordID
+    Public ReadOnly Property TreeID As Guid Implements ITree.TreeID, IMeasurementRecord.RecordID, IErrorCheckedObject.RecordID
         Get
             Return _TreeID
         End Get
@@ -116,7 +116,7 @@ Public Class Tree
         Get
             ' Resolved from SpeciesCode on every read, so it follows code changes. The _Species
             ' field only keeps the last result.
-            _Species = DefineSpecies(_Controller, SpeciesCode)
+            _Species = Species.DefineSpecies(_Controller, SpeciesCode)
             Return _Species
         End Get
     End Property
@@ -220,12 +220,12 @@ Public Class Tree
             Return _ErrorChecks
         End Get
     End Property
-    Public ReadOnly Property BrokenErrorChecks As IBrokenErrorCheckRulesCollection Implements ITree.BrokenErrorChecks
+    Public ReadOnly Property BrokenErrorChecks As IBrokenErrorCheckRulesCollection Implements ITree.BrokenErrorChecks, IErrorCheckedObject.BrokenErrorChecks
         Get
             Return ErrorCheckRules.GetBrokenErrorCheckRules()
         End Get
     End Property
-    Public ReadOnly Property IsValid As Boolean Implements ITree.IsValid
+    Public ReadOnly Property IsValid As Boolean Implements ITree.IsValid, IErrorCheckedObject.IsValid
         Get
             ' Assumes the validation service returns the concrete ErrorCheckRules class; any other
             ' implementation makes this cast throw InvalidCastException.
@@ -709,18 +709,14 @@ Public Class Tree
 
     Private Sub InsertCalculation(cn As OleDb.OleDbConnection, aperiod As IProjectPeriod)
 
-        Dim calculationID As Guid = System.Guid.NewGuid
+        Dim calculationID As Guid = New Guid(GetMeasurementForPeriod(aperiod.PeriodYear, "MeasurementID"))
         Using cm As OleDb.OleDbCommand = cn.CreateCommand
             With cm
                 .CommandType = CommandType.StoredProcedure
                 .CommandText = "VALSAVIK_AddTreeCalculation"
                 .Parameters.AddWithValue("TreeCalculationID", calculationID)
-                .Parameters.AddWithValue("TreeID", _TreeID)
-                .Parameters.AddWithValue("PeriodID", aperiod.PeriodID)
-                .Parameters.AddWithValue("PeriodNumber", aperiod.Number)
+                .Parameters.AddWithValue("TreeMeasKey", GetMeasurementForPeriod(aperiod.PeriodYear, "TreeMeasKey"))
                 .Parameters.AddWithValue("CreatedDate", CreatedDate)
-                .Parameters.AddWithValue("UpdatedDate", UpdatedDate)
-                .Parameters.AddWithValue("UpdUser", LastUpdateUser)
                 .ExecuteNonQuery()
             End With
         End Using
@@ -786,11 +782,8 @@ Public Class Tree
                 .CommandType = CommandType.StoredProcedure
                 periodtablename = _Controller.TableInfo.TreeCalculations
                 .CommandText = "VALSAVIK_UpdateTreeCalculation"
-                .Parameters.AddWithValue("TreeID", _TreeID)
-                .Parameters.AddWithValue("PeriodID", aperiod.PeriodID)
-                .Parameters.AddWithValue("PeriodNumber", aperiod.Number)
+                .Parameters.AddWithValue("TreeMeasKey", GetMeasurementForPeriod(aperiod.PeriodYear, "TreeMeasKey"))
                 _Controller.TableInfo.AddParameters(_TreeCalculatedPeriods, cm, periodtablename, aperiod.PeriodYear)
-                .Parameters.AddWithValue("CreatedDate", CreatedDate)
                 .Parameters.AddWithValue("UpdatedDate", UpdatedDate)
                 .Parameters.AddWithValue("UpdUser", LastUpdateUser)
                 .Parameters.AddWithValue("RetrievalID", retrievalID)

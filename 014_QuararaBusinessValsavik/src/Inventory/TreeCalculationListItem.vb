@@ -56,8 +56,12 @@ Partial Public Class TreeCalculationListItem
     Private _errorCheckedRecordType As ErrorCheckedRecordType = _
         Quarara.Business.Validation.Valsavik.ErrorCheckedRecordType.TreeCalculation
 
+    Private _TreeLifeCycleState As Integer
+    Private _Species As ISpecies
+
     ' Error checking
     Private _ErrorChecks As IErrorCheckRules
+    Private UseErrorChecking As Boolean
 
 #End Region
 
@@ -149,7 +153,7 @@ Partial Public Class TreeCalculationListItem
         End Set
     End Property
 
-    Public ReadOnly Property TreeID As System.Guid Implements ITree.TreeID
+    Public ReadOnly Property TreeID As System.Guid Implements ITree.TreeID, IMeasurementRecord.RecordID, IErrorCheckedObject.RecordID
         Get
             Return _TreeID
         End Get
@@ -207,12 +211,12 @@ Partial Public Class TreeCalculationListItem
         Get
             ' Looked up on every read, so it follows the current SpeciesCode; _Species only holds
             ' the latest result.
-            _Species = DefineSpecies(_Controller, SpeciesCode)
+            _Species = Species.DefineSpecies(_Controller, SpeciesCode)
             Return _Species
         End Get
     End Property
 
-    Public ReadOnly Property IsValid As Boolean Implements ITree.IsValid
+    Public ReadOnly Property IsValid As Boolean Implements ITree.IsValid, IErrorCheckedObject.IsValid
         Get
             Return _isValid
         End Get
@@ -413,7 +417,7 @@ Partial Public Class TreeCalculationListItem
 
 #Region "IErrorCheckedObject Interface"
 
-    Public ReadOnly Property BrokenErrorChecks As IBrokenErrorCheckRulesCollection Implements ITree.BrokenErrorChecks
+    Public ReadOnly Property BrokenErrorChecks As IBrokenErrorCheckRulesCollection Implements ITree.BrokenErrorChecks, IErrorCheckedObject.BrokenErrorChecks
         Get
             ' Reading this creates the rule set even when UseErrorChecking is False.
             Return ErrorCheckRules.GetBrokenErrorCheckRules

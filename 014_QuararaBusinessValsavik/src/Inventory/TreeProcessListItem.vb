@@ -72,7 +72,7 @@ Public Class TreeProcessListItem
     ''' </summary>
     ''' <returns>Value of <see cref="_TreeID"/></returns>
     ''' <remarks>Used to identify this record across the system.</remarks>
-    Public ReadOnly Property TreeID As Guid Implements ITree.TreeID
+    Public ReadOnly Property TreeID As Guid Implements ITree.TreeID, IMeasurementRecord.RecordID, IErrorCheckedObject.RecordID
         Get
             Return _TreeID
         End Get
@@ -169,7 +169,7 @@ Public Class TreeProcessListItem
     ''' Implements the <see cref="ITree.IsValid"/> property.
     ''' </summary>
     ''' <returns>Value of <see cref="_isValid"/></returns>
-    Public ReadOnly Property IsValid As Boolean Implements ITree.IsValid
+    Public ReadOnly Property IsValid As Boolean Implements ITree.IsValid, IErrorCheckedObject.IsValid
         Get
             Return _isValid
         End Get
@@ -418,7 +418,7 @@ Public Class TreeProcessListItem
         ' Each year gets its own new dictionary, so later edits to the live field dictionaries
         ' leave the snapshot unchanged. The strings themselves are immutable and can be shared.
         _TreeCalculatedPeriodsCopy.Clear()
-        For Each year In _TreeCalculatedPeriods.Keys
+        For Each year As Integer In _TreeCalculatedPeriods.Keys
             Dim fields As New Dictionary(Of String, String)
             _TreeCalculatedPeriodsCopy.Add(year, fields)
             For Each field In _TreeCalculatedPeriods(year).Keys
@@ -438,7 +438,7 @@ Public Class TreeProcessListItem
 
         ' Only years and fields held in the snapshot are compared. Entries added to the live data
         ' later are not seen as changes, and an empty snapshot gives False.
-        For Each year In _TreeCalculatedPeriodsCopy.Keys
+        For Each year As Integer In _TreeCalculatedPeriodsCopy.Keys
             For Each field In _TreeCalculatedPeriodsCopy(year).Keys
                 ' Every snapshotted year and field must still exist in the live data, or this
                 ' lookup throws KeyNotFoundException.
@@ -499,7 +499,7 @@ Public Class TreeProcessListItem
         End Get
     End Property
 
-    Public ReadOnly Property BrokenErrorChecks As IBrokenErrorCheckRulesCollection Implements ITree.BrokenErrorChecks
+    Public ReadOnly Property BrokenErrorChecks As IBrokenErrorCheckRulesCollection Implements ITree.BrokenErrorChecks, IErrorCheckedObject.BrokenErrorChecks
         Get
             ' Reading this creates the rule set on first use, even when error checking was not
             ' requested at construction.
@@ -791,7 +791,7 @@ Public Class TreeProcessListItem
     ''' </summary>
     ''' <param name="cn">An open database connection</param>
     Private Sub InsertCalculations(cn As OleDbConnection)
-        For Each year In _TreeCalculatedPeriods.Keys
+        For Each year As Integer In _TreeCalculatedPeriods.Keys
             ' Each calculated year must map to a period the controller knows, because the period's
             ' ID and number are what get stored.
             Dim projectperiod As IProjectPeriod = _Controller.MeasurementPeriods.GetPeriodForYear(year)
@@ -813,9 +813,9 @@ Public Class TreeProcessListItem
     ''' the database is aware of.</param>
     Private Sub InsertCalculation(cn As OleDbConnection, aperiod As IProjectPeriod)
 
-        ' A new ID is made on every call. This method does not check whether the tree already has
-        ' a row for the period.
-        Dim treecalculationid As Guid = Guid.NewGuid
+        ' The row takes the ID of the period's measurement. This method does not check whether
+        ' the tree already has a row for the period.
+        Dim treecalculationid As Guid = New Guid(GetMeasurementForPeriod(aperiod.PeriodYear, "MeasurementID"))
 
         Using cm = cn.CreateCommand
             With cm
@@ -824,14 +824,10 @@ Public Class TreeProcessListItem
                 ' Positional binding applies here too, so the order must match the procedure's
                 ' parameter list.
                 .Parameters.AddWithValue("TreeCalculationID", treecalculationid)
-                .Parameters.AddWithValue("TreeID", _TreeID)
-                .Parameters.AddWithValue("PeriodID", aperiod.PeriodID)
-                .Parameters.AddWithValue("PeriodNumber", aperiod.Number)
+                .Parameters.AddWithValue("TreeMeasKey", GetMeasurementForPeriod(aperiod.PeriodYear, "TreeMeasKey"))
                 ' The audit values are those read by Fetch or the creation-day defaults; nothing
                 ' here refreshes them.
                 .Parameters.AddWithValue("CreatedDate", CreatedDate)
-                .Parameters.AddWithValue("UpdatedDate", UpdatedDate)
-                .Parameters.AddWithValue("UpdUser", LastUpdateUser)
 
                 .ExecuteNonQuery()
             End With
@@ -862,14 +858,11 @@ Public Class TreeProcessListItem
                 .CommandType = CommandType.StoredProcedure
                 optable = _Controller.TableInfo.TreeCalculations
                 .CommandText = "VALSAVIK_UpdateTreeCalculation"
-                .Parameters.AddWithValue("TreeID", _TreeID)
-                .Parameters.AddWithValue("PeriodID", aperiod.PeriodID)
-                .Parameters.AddWithValue("PeriodNumber", aperiod.Number)
-                ' The calculated fields go between PeriodNumber and the audit values. With
+                .Parameters.AddWithValue("TreeMeasKey", GetMeasurementForPeriod(aperiod.PeriodYear, "TreeMeasKey"))
+                ' The calculated fields go between TreeMeasKey and the audit values. With
                 ' positional binding, their order must match the procedure's parameters.
                 _Controller.TableInfo.AddParameters(_TreeCalculatedPeriods, cm, optable, aperiod.PeriodYear)
 
-                .Parameters.AddWithValue("CreatedDate", CreatedDate)
                 .Parameters.AddWithValue("UpdatedDate", UpdatedDate)
                 .Parameters.AddWithValue("UpdUser", LastUpdateUser)
                 ' retrievalid stays 0 for every call.

@@ -114,6 +114,10 @@ Namespace Inventory
             Return sqlStr
         End Function
 
+        Public Function ListText() As String Implements IQueryDefinition.ListText
+            Throw New NotImplementedException
+        End Function
+
         ''' <summary>
         ''' TreeMeasurementID goes into the MeasurementID column and PeriodID into ProjectPeriodID.
         ''' Bind values in the order declared here.

@@ -82,6 +82,14 @@ Namespace ProjectManagement
             Return sqlStr
         End Function
 
+        Public Function PurgeText() As String Implements IQueryDefinition.PurgeText
+            Throw New NotImplementedException
+        End Function
+
+        Public Function ListText() As String Implements IQueryDefinition.ListText
+            Throw New NotImplementedException
+        End Function
+
 #End Region
 
 #Region "Other Methods"

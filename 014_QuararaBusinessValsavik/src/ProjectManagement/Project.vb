@@ -312,6 +312,22 @@ Namespace ProjectManagement
             _isDeleted = True
         End Sub
 
+        ''' <summary>
+        ''' The project row is made with the project database, outside this library (CreateText
+        ''' is empty), so saving a project writes nothing, as for periods.
+        ''' </summary>
+        Private Sub Insert()
+
+        End Sub
+
+        Private Sub Update()
+
+        End Sub
+
+        Private Sub Delete()
+
+        End Sub
+
         Private Sub Fetch(ByVal projectID As Guid)
             ' One connection serves both the project query and the tracking procedure. Periods and
             ' plots open their own connections after this one closes.

@@ -22,6 +22,22 @@ Namespace ProjectManagement
             Return sb.ToString()
         End Function
 
+        Public Function UpdateText() As String Implements IQueryDefinition.UpdateText
+            Throw New NotImplementedException
+        End Function
+
+        Public Function DeleteText() As String Implements IQueryDefinition.DeleteText
+            Throw New NotImplementedException
+        End Function
+
+        Public Function PurgeText() As String Implements IQueryDefinition.PurgeText
+            Throw New NotImplementedException
+        End Function
+
+        Public Function ListText() As String Implements IQueryDefinition.ListText
+            Throw New NotImplementedException
+        End Function
+
         Public Function ProjectPeriodsListText() As String
             Dim sb As New StringBuilder()
             sb.AppendLine("PARAMETERS ProjectID Guid; ")

@@ -1,0 +1,209 @@
+Imports Mono.Data.Sqlite
+Imports Quarara.BradeLio
+Imports Quarara.Core.UI
+Imports Quarara.ProjectNavigator.UI.WinForms
+Imports Quarara.Valsavik.UI
+
+''' <summary>
+''' The CFI module (001) as the project navigator opens and closes it. Each test links copies of
+''' the sample project database in the catalogue, runs the program's Main and works the navigator
+''' once the main window shows. Message boxes are answered OK from a timer and their titles kept.
+''' </summary>
+<TestFixture, Apartment(Threading.ApartmentState.STA)>
+Public Class ValsavikModuleTests
+
+    Private Shared ReadOnly SampleProjectID As New Guid("0F8FAD5B-D9CB-469F-A165-70867728950E")
+    Private Shared ReadOnly SecondProjectID As New Guid("6B8D0F2A-4C6E-4A8B-9D1F-3A5C7E9B1D3F")
+
+    Private WithEvents DialogTimer As New Timer With {.Interval = 100}
+    Private Messages As New List(Of String)
+    Private Databases As New List(Of String)
+
+    <SetUp>
+    Public Sub LinkSampleProjects()
+        Messages.Clear()
+        File.Delete("AppCatalog.db")
+        Using cn As New SqliteConnection("Data Source=AppCatalog.db")
+            cn.Open()
+            Using cm = cn.CreateCommand()
+                cm.CommandText = File.ReadAllText("AppCatalog.sql")
+                cm.ExecuteNonQuery()
+            End Using
+            LinkProject(cn, SampleProjectID, String.Empty)
+            LinkProject(cn, SecondProjectID, "UPDATE Projects SET ProjectID = @id, Description = 'Birch Creek CFI'; UPDATE ProjectMeasurementPeriods SET ProjectID = @id; UPDATE Plots SET ProjectID = @id;")
+        End Using
+    End Sub
+
+    <TearDown>
+    Public Sub DeleteDatabases()
+        SqliteConnection.ClearAllPools()
+        For Each db In Databases
+            File.Delete(db)
+        Next
+        Databases.Clear()
+    End Sub
+
+    ''' <summary>
+    ''' Makes a project database from the sample scripts, changed by the given SQL (@id is the
+    ''' project ID), and adds its link to the catalogue.
+    ''' </summary>
+    Private Sub LinkProject(catalog As SqliteConnection, projectID As Guid, change As String)
+        Dim root = New DirectoryInfo(TestContext.CurrentContext.TestDirectory)
+        While Not Directory.Exists(Path.Combine(root.FullName, "014_QuararaBusinessValsavik"))
+            root = root.Parent
+        End While
+        Dim db = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".mdb")
+        Databases.Add(db)
+        Using cn As New SqliteConnection("Data Source=" & db)
+            cn.Open()
+            Using cm = cn.CreateCommand()
+                For Each script In {"ProjectDatabase.sql", "SampleData.sql"}
+                    cm.CommandText = File.ReadAllText(Path.Combine(root.FullName, "014_QuararaBusinessValsavik", "src", "Schema", script))
+                    cm.ExecuteNonQuery()
+                Next
+                If change <> String.Empty Then
+                    cm.CommandText = change
+                    cm.Parameters.AddWithValue("@id", projectID.ToString.ToUpper)
+                    cm.ExecuteNonQuery()
+                End If
+            End Using
+        End Using
+        Using cm = catalog.CreateCommand()
+            cm.CommandText = "INSERT INTO Projects VALUES (@id, 'Quarara.Valsavik.UI', 'System.Data.OleDb', @cs, '')"
+            cm.Parameters.AddWithValue("@id", projectID.ToString.ToUpper)
+            cm.Parameters.AddWithValue("@cs", "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db)
+            cm.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Runs the program until drive has worked its main window, which then closes.
+    ''' </summary>
+    Private Sub RunProgram(drive As Action(Of IMainForm))
+        Dim failure As Exception = Nothing
+        Dim started As EventHandler = Nothing
+        started = Sub(sender, e)
+                      Dim main As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) TypeOf f Is IMainForm AndAlso f.Visible)
+                      If main Is Nothing Then Return
+                      RemoveHandler Application.Idle, started
+                      main.BeginInvoke(Sub()
+                                           Try
+                                               drive(DirectCast(main, IMainForm))
+                                           Catch ex As Exception
+                                               failure = ex
+                                           Finally
+                                               main.Close()
+                                           End Try
+                                       End Sub)
+                  End Sub
+        Dim failed As Threading.ThreadExceptionEventHandler = Sub(sender, e)
+                                                                   failure = If(failure, e.Exception)
+                                                                   For Each f As Form In Application.OpenForms.Cast(Of Form).Reverse.ToArray
+                                                                       f.Close()
+                                                                   Next
+                                                               End Sub
+        AddHandler Application.Idle, started
+        AddHandler Application.ThreadException, failed
+        DialogTimer.Start()
+        AppDomain.CurrentDomain.ExecuteAssembly(GetType(AboutBox).Assembly.Location)
+        DialogTimer.Stop()
+        RemoveHandler Application.ThreadException, failed
+        Assert.That(failure, [Is].Null)
+    End Sub
+
+    Private Sub DialogTimer_Tick(sender As Object, e As EventArgs) Handles DialogTimer.Tick
+        Dim box As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso f.GetType.Name = "MessageBoxForm")
+        If box Is Nothing Then Return
+        DialogTimer.Stop()
+        Messages.Add(box.Text)
+        box.BeginInvoke(Sub()
+                            box.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+                            DialogTimer.Start()
+                        End Sub)
+    End Sub
+
+    Private Shared Function Navigator(main As IMainForm) As ProjectNavigatorView
+        Return DirectCast(main.MainNavigationWorkspace, Control).Controls.OfType(Of ProjectNavigatorView).Single
+    End Function
+
+    Private Shared Function ProjectNode(main As IMainForm, projectID As Guid) As TreeNode
+        Dim tree = DirectCast(Navigator(main).Controls.Find("ProjectNavigatorTreeView", True).Single, TreeView)
+        Dim nodes As New Stack(Of TreeNode)(tree.Nodes.Cast(Of TreeNode))
+        While nodes.Count > 0
+            Dim node = nodes.Pop
+            If TypeOf node.Tag Is ProjectNavigatorItem AndAlso CType(node.Tag, ProjectNavigatorItem).ID = projectID.ToString.ToUpper Then Return node
+            For Each child As TreeNode In node.Nodes
+                nodes.Push(child)
+            Next
+        End While
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' What a left click on the project's node does.
+    ''' </summary>
+    Private Shared Sub OpenProject(main As IMainForm, projectID As Guid)
+        Dim navigatorPresenter = DirectCast(Navigator(main).Presenter, ProjectNavigatorPresenter)
+        navigatorPresenter.OnProjectNavigatorTreeViewNodeLeftClicked(CType(ProjectNode(main, projectID).Tag, ProjectNavigatorItem))
+    End Sub
+
+    Private Shared Function Banners(main As IMainForm) As String()
+        Return DirectCast(main.MainAppWorkspace, Control).Controls.OfType(Of CFIMainView).Select(Function(v) v.MainBannerTitle).ToArray
+    End Function
+
+    Private Shared Function InventoryMenus(main As IMainForm) As Integer
+        Return main.MainAppReportsMenu.DropDownItems.Cast(Of ToolStripItem).Count(Function(i) i.Name = "ReportsInventoryMenuItem")
+    End Function
+
+    <Test>
+    Public Sub SelectingTheSampleProjectOpensItsMainView()
+        Dim banner As String = Nothing
+        Dim tabs As String() = Nothing
+        Dim menus As Integer = 0
+        RunProgram(Sub(main)
+                       OpenProject(main, SampleProjectID)
+                       Dim view = DirectCast(main.MainAppWorkspace.CurrentView, CFIMainView)
+                       banner = view.MainBannerTitle
+                       tabs = view.CFIProjectTabSpace.TabPages.Cast(Of TabPage).Select(Function(p) p.Text).ToArray
+                       menus = InventoryMenus(main)
+                   End Sub)
+
+        Assert.That(Messages, [Is].Empty)
+        Assert.That(banner, [Is].EqualTo("Cedar River Reservation - Cedar River CFI"))
+        Assert.That(tabs, [Is].EqualTo({"Inventory", "Processing", "Analysis"}))
+        Assert.That(menus, [Is].EqualTo(1))
+    End Sub
+
+    <Test>
+    Public Sub AnotherProjectReopensTheModuleAndRemovingItsLinkClosesIt()
+        Dim current As String = Nothing
+        Dim menus As Integer = 0
+        Dim closedModule As IModuleController = Nothing
+        Dim left As String() = Nothing
+        Dim menusAfterReselect As Integer = 0
+        RunProgram(Sub(main)
+                       OpenProject(main, SampleProjectID)
+                       OpenProject(main, SecondProjectID)
+                       current = DirectCast(main.MainAppWorkspace.CurrentView, CFIMainView).MainBannerTitle
+                       menus = InventoryMenus(main)
+
+                       Dim nav = Navigator(main)
+                       DirectCast(nav.Controls.Find("ProjectNavigatorTreeView", True).Single, TreeView).SelectedNode = ProjectNode(main, SecondProjectID)
+                       DirectCast(nav.Controls.Find("ProjectNavigatorToolStrip", True).Single, ToolStrip).Items("RemoveProjectToolStripButton").PerformClick()
+                       closedModule = main.AppController.GetAppModuleByName(SecondProjectID.ToString.ToUpper)
+                       left = Banners(main)
+                       ' The workspace already shows the project left open; selecting it again
+                       ' must not add its menus twice.
+                       OpenProject(main, SampleProjectID)
+                       menusAfterReselect = InventoryMenus(main)
+                   End Sub)
+
+        Assert.That(current, [Is].EqualTo("Cedar River Reservation - Birch Creek CFI"))
+        Assert.That(menus, [Is].EqualTo(1))
+        Assert.That(Messages, [Is].EqualTo({"Remove Project Link"}))
+        Assert.That(closedModule, [Is].Null)
+        Assert.That(left, [Is].EqualTo({"Cedar River Reservation - Cedar River CFI"}))
+        Assert.That(menusAfterReselect, [Is].EqualTo(1))
+    End Sub
+
+End Class
