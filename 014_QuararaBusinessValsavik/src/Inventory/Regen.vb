@@ -414,8 +414,8 @@ Public Class Regen
         _UpdDate = Today
         _UpdUser = "appuser"
         ' Built the same way as in InsertRegen, so the insert and update calls send the same key
-        ' for the same values.
-        Dim RegenKey As String = String.Format("{0}-{1:00}-{2}-{3}-{4}", _RegenPlotKey, _Controller.CurrentMeasurementPeriod.Number, _RegenLogElements.Item("MinorPlot"), _RegenLogElements.Item("SpeciesCode"), _RegenLogElements.Item("IDBH"))
+        ' for the same values; the period number is that of the record's own period.
+        Dim RegenKey As String = String.Format("{0}-{1:00}-{2}-{3}-{4}", _RegenPlotKey, Period.GetPeriod(_Controller, _PeriodID).Number, _RegenLogElements.Item("MinorPlot"), _RegenLogElements.Item("SpeciesCode"), _RegenLogElements.Item("IDBH"))
 
         Using cm As OleDb.OleDbCommand = cn.CreateCommand
             With cm
