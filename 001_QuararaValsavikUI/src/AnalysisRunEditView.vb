@@ -245,10 +245,10 @@ Partial Public Class AnalysisRunEditView
         Select Case CType(sender, OkCancelApplyButtonPanel).ButtonPressed
             Case OkCancelApplyButtonPanel.PressedButton.OK
                 If IsInDialog Then
-                    ' The dialog result is set before the save and close, so whoever shows the
-                    ' dialog sees OK even if the form is closed explicitly right after.
-                    ParentForm.DialogResult = DialogResult.OK
+                    ' The run is saved before the dialog result is set: under Mono, setting it
+                    ' raises FormClosing at once, and that reloads the run list.
                     _Presenter.SaveRun()
+                    ParentForm.DialogResult = DialogResult.OK
                     CloseView()
                     CType(Parent, Form).Close()
 

@@ -250,7 +250,7 @@ INSERT INTO AnalysisProjects (ProjectID, Description, TUNSize, TUNFileName, REFF
 ('0F8FAD5B-D9CB-469F-A165-70867728950E', 'Cedar River CFI analysis', 1200, 'CR_CFI.TUN', 'CR_CFI.REF', 'CFIData', 'CFIAnalysis', '2004-01-05 00:00:00', '2004-01-05 00:00:00', 'AppUser', 0);
 
 INSERT INTO AnalysisProjectGenerators (ID, ProjectID, FileName) VALUES
-('AA7758CD-20AF-56EB-86CA-F4703014F822', '0F8FAD5B-D9CB-469F-A165-70867728950E', 'CFIREPORTS.EXE');
+('AA7758CD-20AF-56EB-86CA-F4703014F822', '0F8FAD5B-D9CB-469F-A165-70867728950E', 'CFIReports.exe');
 
 INSERT INTO AnalysisRuns (RunID, ProjectID, Title, Description, SelectedMeasurementYear, VolumeKey, VolumeSelection, ReportOption, MeasurementUnit, PlotSelectionBasis, PlotList, SeedlingMaxDBH, SaplingMaxDBH, PoletimberMaxDBH, SmallSawMaxDBH, LargeSawMaxDBH, FootNote1, FootNote2, Created, Updated, UpdUser, RetrievalID) VALUES
 ('99F6AB7A-0D48-533C-865E-D4DA4D6D106F', '0F8FAD5B-D9CB-469F-A165-70867728950E', 'Forested plots 2014', 'Volume by species on forested plots', 2014, 0, 1, 2, 0, 1, '', 1, 5, 9, 21, 41, 'Cedar River CFI', 'Second measurement', '2015-02-02 00:00:00', '2015-02-02 00:00:00', 'AppUser', 0);

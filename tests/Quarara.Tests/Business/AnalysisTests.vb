@@ -10,7 +10,7 @@ Public Class AnalysisTests
         Dim stored = Facade.NewAnalysisProject(SampleDatabase.SampleProjectID)
         Assert.That(stored.IsNew, [Is].False)
         Assert.That(stored.TUNFileName, [Is].EqualTo("CR_CFI.TUN"))
-        Assert.That(stored.Generators.ContainsFileName("CFIREPORTS.EXE"), [Is].True)
+        Assert.That(stored.Generators.ContainsFileName("CFIReports.exe"), [Is].True)
 
         Dim projectID = Guid.NewGuid()
         Dim project = Facade.NewAnalysisProject(projectID)
