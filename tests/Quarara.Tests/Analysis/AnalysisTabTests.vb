@@ -226,4 +226,52 @@ Public Class AnalysisTabTests
         Assert.That(shown, Does.Contain("Plot numbers        1 2"))
     End Sub
 
+    ''' <summary>
+    ''' Plot 2 alone is 50 to 60 years old in 2014; with an FVS grouping the run's group takes the
+    ''' All_Plots stands of its plots.
+    ''' </summary>
+    <Test>
+    Public Sub ARangeKeepsThePlotsInItAndTheirFVSStandsJoinTheRunsGroup()
+        ' The program keeps its connections in WAL mode; another mode would wait for them.
+        Using cn As New SqliteConnection("Data Source=" & Database & ";Journal Mode=WAL")
+            cn.Open()
+            Using cm = cn.CreateCommand()
+                cm.CommandText = "INSERT INTO FVS_StandInit (Stand_ID, PlotNumber, Groups) VALUES ('PLT000001', 1, 'All_Plots'), ('PLT000002', 2, 'All_Plots')"
+                cm.ExecuteNonQuery()
+            End Using
+        End Using
+        SelectRun(SampleRun)
+        WhenShown(SampleRun & " - Analysis Run", Sub(dialog)
+                                                     ShowTab(dialog, "TabPage2")
+                                                     AddSpecification(dialog, "PlotMeasurements", "StandAge", ComparatorType.InRange,
+                                                                      Sub(editor)
+                                                                          FindControl(Of TextBox)(editor, "TextBoxMin").Text = "50"
+                                                                          FindControl(Of TextBox)(editor, "TextBoxMax").Text = "60"
+                                                                      End Sub)
+                                                     ClickButton(dialog, "OK")
+                                                 End Sub)
+        Click("EditRunToolStripButton")
+        SelectRun(SampleRun)
+        WhenShown("Gen FVS", Sub(box)
+                                 AllControls(box).OfType(Of TextBox).Single.Text = "Y"
+                                 ClickButton(box, "OK")
+                             End Sub)
+        Click("RunFTNToolStripButton")
+
+        Assert.That(File.ReadAllLines(Path.Combine(Folder, "CFIAnalysis", SampleRun, "CFIAnalysisRun.plt")), [Is].EqualTo({"2"}))
+        Dim grouped As New List(Of String)
+        Using cn As New SqliteConnection("Data Source=" & Database & ";Journal Mode=WAL")
+            cn.Open()
+            Using cm = cn.CreateCommand()
+                cm.CommandText = "SELECT Stand_ID FROM FVS_StandInit WHERE Groups = 'Forested_plots_2014'"
+                Using dr = cm.ExecuteReader()
+                    While dr.Read()
+                        grouped.Add(dr.GetString(0))
+                    End While
+                End Using
+            End Using
+        End Using
+        Assert.That(grouped, [Is].EqualTo({"PLT000002"}))
+    End Sub
+
 End Class
