@@ -20,7 +20,6 @@ Public Class AnalysisTabTests
     Private Folder As String
     Private Analysis As CFIAnalysisView
     Private Controller As VALSAVIKController
-    Private ReadOnly Messages As New List(Of String)
 
     <SetUp>
     Public Sub OpenTheAnalysisTab()
@@ -51,7 +50,6 @@ Public Class AnalysisTabTests
         main.CFIProjectTabSpace.SelectedIndex = 2
         Analysis = AllControls(main).OfType(Of CFIAnalysisView).Single
         Controller = DirectCast(Context.ApplicationController.GetAppModuleByName(SampleProjectID.ToString.ToUpper), VALSAVIKController)
-        Messages.Clear()
     End Sub
 
     <TearDown>
@@ -195,12 +193,13 @@ Public Class AnalysisTabTests
 
     <Test>
     Public Sub RunWritesItsFilesRunsTheGeneratorAndShowsItsReport()
+        Dim messages As New List(Of String)
         WhenShown("Run Analysis Run: Error", Sub(box)
-                                                 Messages.Add(box.Text)
+                                                 messages.Add(box.Text)
                                                  ClickButton(box, "OK")
                                              End Sub)
         Click("RunFTNToolStripButton")
-        Assert.That(Messages, [Is].EqualTo({"Run Analysis Run: Error"}))
+        Assert.That(messages, [Is].EqualTo({"Run Analysis Run: Error"}))
 
         SelectRun(SampleRun)
         WhenShown("Gen FVS", Sub(box)
