@@ -7,7 +7,6 @@ Public Enum ErrorCheckedRecordType
     Regen = 2
     Fuels = 3
     TreeCalculation = 4
-    PrimaryRecord = 5
 End Enum
 Public Interface IErrorCheckedObject
     ReadOnly Property RecordType() As ErrorCheckedRecordType

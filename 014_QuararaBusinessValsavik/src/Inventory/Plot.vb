@@ -446,6 +446,9 @@ Namespace Inventory
                 cn.Open()
                 LoadPeriods(cn, PlotID)
             End Using
+            ' The lists of the fresh PlotID, empty, as a fetched plot without trees has them.
+            _PlotTrees = Inventory.PlotTrees.GetPlotTrees(_Controller, PlotID)
+            _PlotRegen = PlotRegenList.GetPlotRegenList(_Controller, PlotID)
             ' Rules are registered and then run against the loaded state, so BrokenErrorChecks is
             ' current as soon as the object is built.
             AddErrorChecks()

@@ -318,7 +318,7 @@ Namespace Inventory
             If _PlotMeasurements(_lastPeriod).Keys.Contains(fieldName) = True Then Return True
             Return False
         End Function
-        Private ReadOnly _errorCheckedRecordType As ErrorCheckedRecordType = ErrorCheckedRecordType.PrimaryRecord
+        Private ReadOnly _errorCheckedRecordType As ErrorCheckedRecordType = ErrorCheckedRecordType.Plot
         Private ReadOnly Property ErrorCheckedObjectRecordType As ErrorCheckedRecordType Implements IErrorCheckedObject.RecordType
             Get
                 Return _errorCheckedRecordType

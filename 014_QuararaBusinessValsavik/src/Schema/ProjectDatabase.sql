@@ -817,3 +817,32 @@ INSERT INTO SavedQueries (Name, SQL) VALUES ('PRESUP_DeleteAnalysisProjectGenera
 DELETE AnalysisProjectGenerators.ID
 FROM AnalysisProjectGenerators
 WHERE (((AnalysisProjectGenerators.ID)=[ID]));');
+
+-- Inventory reports and field data recorder (FDR): report layout (ReportColumns: the columns of each
+-- report section and line group with their listing and tally formats, and the ReportLinesPerPage
+-- row; ReportHeaders: the column header lines), the FDR file layout (CFIFielderColumns: one row per
+-- field of each record type, in file order) and which codes the recorder shows.
+CREATE TABLE ReportColumns (
+    ReportSection TEXT(50) COLLATE NOCASE,
+    ReportGroup SHORT,
+    ReportIndex SHORT,
+    ColumnID GUID,
+    FieldFormat TEXT(255),
+    TallyFormat TEXT(255));
+
+CREATE TABLE ReportHeaders (
+    ReportSection TEXT(50) COLLATE NOCASE,
+    ReportGroup SHORT,
+    LineNumber SHORT,
+    Header TEXT(255));
+
+CREATE TABLE CFIFielderColumns (
+    RecordType SHORT,
+    DataOrder SHORT,
+    ColumnID GUID,
+    DataLabel TEXT(8),
+    DataType SHORT,
+    DataLock SHORT,
+    ShowPastData BIT NOT NULL DEFAULT 0);
+
+ALTER TABLE AppColumnCodes ADD COLUMN ShowInFDR BIT NOT NULL DEFAULT 0;

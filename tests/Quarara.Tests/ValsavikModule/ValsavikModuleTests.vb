@@ -142,7 +142,7 @@ Public Class ValsavikModuleTests
     ''' <summary>
     ''' What a left click on the project's node does.
     ''' </summary>
-    Private Shared Sub OpenProject(main As IMainForm, projectID As Guid)
+    Friend Shared Sub OpenProject(main As IMainForm, projectID As Guid)
         Dim navigatorPresenter = DirectCast(Navigator(main).Presenter, ProjectNavigatorPresenter)
         navigatorPresenter.OnProjectNavigatorTreeViewNodeLeftClicked(CType(ProjectNode(main, projectID).Tag, ProjectNavigatorItem))
     End Sub
