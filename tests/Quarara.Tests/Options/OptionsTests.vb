@@ -21,6 +21,9 @@ Public Class OptionsTests
         Dim work As String = Path.Combine(Path.GetTempPath(), "OptionsTests")
         If Directory.Exists(work) Then Directory.Delete(work, True)
         Environment.CurrentDirectory = Directory.CreateDirectory(work).FullName
+        ' Mono's file dialog opens in the folder it last showed, or else on the desktop; a missing
+        ' desktop makes it stop on an error box.
+        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
     End Sub
 
     <TearDown>
