@@ -40,6 +40,8 @@ Public Class CFIAnalysisProjectOptionsPanel
     End Sub
     Protected Overrides Sub ResetForm(sender as Object, e As EventArgs)
         MyBase.ResetForm(sender, e)
+        ' A stored project is read again, which drops the changes; a new one has nothing stored.
+        If Not Me.PanelProject.IsNew Then Me.PanelProject.Reset()
         ' Cleared first so the list rebinds to the project's generators; assigning the same
         ' collection again would not refresh it.
         Me.GeneratorListBox.DataSource = Nothing
@@ -59,6 +61,11 @@ Public Class CFIAnalysisProjectOptionsPanel
             New Binding("Text", Me.AnalysisProjectBindingSource, "TUNFileSize", True))
         Me.REFFileTextBox.DataBindings.Add( _
             New Binding("Text", Me.AnalysisProjectBindingSource, "REFFileName", True))
+        ' Mono drops the formattingEnabled argument; set as given, so text that is no number is
+        ' left as it was instead of throwing.
+        For Each boundControl As Control In {ProjectDescriptionLabel, CFIDataPathTextBox, ProjectPathTextBox, TUNFileNameTextBox, TUNSizeTextBox, REFFileTextBox}
+            boundControl.DataBindings("Text").FormattingEnabled = True
+        Next
 
         Me.FillGeneratorList()
     End Sub
@@ -85,6 +92,8 @@ Public Class CFIAnalysisProjectOptionsPanel
     Private Sub PanelProject_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs) Handles PanelProject.PropertyChanged
         ' Any change to the project marks the options as updated.
         Me.OptionsUpdated = True
+        ' Mono's bindings do not read a changed property again by themselves.
+        Me.AnalysisProjectBindingSource.ResetBindings(False)
     End Sub
     ''' <summary>Handles browse button events for locating data and executables for dialect specific technologies.</summary>
     Private Sub CFIDataBrowseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CFIDataBrowseButton.Click

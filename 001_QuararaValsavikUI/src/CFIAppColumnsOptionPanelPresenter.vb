@@ -38,10 +38,14 @@ Public Class CFIAppColumnsOptionPanelPresenter
     End Sub
 
     ''' <summary>
-    ''' Rebuilds the tree from the current in-memory states without reloading them, so unsaved
-    ''' changes stay.
+    ''' Puts the stored active states back into the columns, which the module shares, then
+    ''' rebuilds the tree from them.
     ''' </summary>
     Public Sub reset()
+        Dim storedColumns As IAppColumns = Controller.BusinessFacade.NewAppColumns
+        For Each col As IAppColumn In _Columns
+            col.Active = storedColumns.ItemByKey(col.AppColumnID).Active
+        Next
         _View.FillAppColumnsTreeView()
     End Sub
 

@@ -53,7 +53,7 @@ Public Class CFIValidationEditPresenter
     'Populates the fieldname dropdown based on the validation type selected by the user.
     Public Sub FieldNamesByCategory(selectedCategory As SubjectType)
 
-        ' Uses the same TableID ranges as the options panel's setRuleCategory. Interview, Any
+        ' Uses the same TableID ranges as the options panel's setRuleCategory. Fuels, InActive
         ' and other categories match no case here, so the combo box gets an empty list. Only
         ' active columns are considered.
         Dim thisList As SortedBindingList(Of IAppColumn) = New SortedBindingList(Of IAppColumn)(New List(Of IAppColumn))
@@ -61,9 +61,9 @@ Public Class CFIValidationEditPresenter
             Select Case selectedCategory
                 Case SubjectType.Plot
                     If col.TableID > 0 And col.TableID < 5 Then thisList.Add(col)
-                Case SubjectType.Regen
-                    If col.TableID > 7 And col.TableID < 12 Then thisList.Add(col)
                 Case SubjectType.Tree
+                    If col.TableID > 7 And col.TableID < 12 Then thisList.Add(col)
+                Case SubjectType.Regen
                     If col.TableID > 4 And col.TableID < 8 Then thisList.Add(col)
             End Select
         Next

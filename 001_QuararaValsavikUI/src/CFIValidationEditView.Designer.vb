@@ -272,7 +272,7 @@ Partial Class CFIValidationEditView
         '
         Me.TableLayoutPanel1.SetColumnSpan(Me.CheckValueTextBox, 3)
         Me.CheckValueTextBox.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.IValidationBindingSource, "CheckValue", True, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged))
-        Me.CheckValueTextBox.DataBindings.Add(New System.Windows.Forms.Binding("Tag", Me.IValidationBindingSource, "CheckValue", True))
+        Me.CheckValueTextBox.DataBindings.Add(New System.Windows.Forms.Binding("Tag", Me.IValidationBindingSource, "CheckValue", True, System.Windows.Forms.DataSourceUpdateMode.Never))
         Me.CheckValueTextBox.Dock = System.Windows.Forms.DockStyle.Top
         Me.CheckValueTextBox.Enabled = False
         Me.CheckValueTextBox.Location = New System.Drawing.Point(83, 93)
@@ -339,7 +339,7 @@ Partial Class CFIValidationEditView
         Me.EnableCheckBox.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left)  _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.EnableCheckBox.AutoSize = True
-        Me.EnableCheckBox.DataBindings.Add(New System.Windows.Forms.Binding("CheckState", Me.IValidationBindingSource, "Enabled", True))
+        Me.EnableCheckBox.DataBindings.Add(New System.Windows.Forms.Binding("Checked", Me.IValidationBindingSource, "Enabled", True))
         Me.EnableCheckBox.Enabled = False
         Me.EnableCheckBox.Location = New System.Drawing.Point(514, 341)
         Me.EnableCheckBox.Name = "EnableCheckBox"

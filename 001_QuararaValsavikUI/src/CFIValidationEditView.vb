@@ -25,6 +25,13 @@ Public Class CFIValidationEditView
     Public Sub New(ByVal controller As Core.UI.IModuleController, ByVal valid As ICFIValidation)
         ' This call is required by the designer.
         InitializeComponent()
+        ' Mono leaves FormattingEnabled False whatever the designer passes; set as the designer has
+        ' it, so a value a control cannot show or parse is left as it was instead of throwing.
+        For Each boundControl As Control In {CustomValidationMessageTextBox, CategoryComboBox, FieldNameComboBox, CheckTypeComboBox, DescriptionTextBox, CheckValueTextBox, TextBox1, TextBox2, EnableCheckBox}
+            For Each controlBinding As Binding In boundControl.DataBindings
+                controlBinding.FormattingEnabled = True
+            Next
+        Next
         _Presenter = New CFIValidationEditPresenter(controller, Me, valid)
         ' Add any initialization after the InitializeComponent() call.
         FillCategoryComboBox()

@@ -55,16 +55,16 @@ Public Class CFIValidationOptionsPanelPresenter
     End Sub
 
     ''' <summary>
-    ''' Maps TableID ranges to a category: 1–4 Individual, 5–7 Household, 8–11 Respondant, 12
-    ''' and up Interview. An unknown or inactive column gives Any and returns 0. With an active
-    ''' column and a TableID of 0 or less, Category is left unchanged and TableID is returned.
-    ''' Example: TableID 6 sets Household and returns 6.
+    ''' Maps TableID ranges to a category: 1–4 Plot, 5–7 Regen, 8–11 Tree, 12 and up Fuels. An
+    ''' unknown or inactive column gives InActive and returns 0. With an active column and a
+    ''' TableID of 0 or less, Category is left unchanged and TableID is returned. Example:
+    ''' TableID 6 sets Regen and returns 6.
     ''' </summary>
     Public Function setRuleCategory(ByVal rule As ICFIValidation) As Integer 'get table id based on the column id, then set the category of the rule if needed
         If _AppColumns.ContainsKey(rule.ColumnID) AndAlso _AppColumns.ItemByKey(rule.ColumnID).Active Then
             If rule.TableID > 0 AndAlso rule.TableID < 5 Then rule.Category = SubjectType.Plot
-            If rule.TableID > 4 AndAlso rule.TableID < 8 Then rule.Category = SubjectType.Tree
-            If rule.TableID > 7 AndAlso rule.TableID < 12 Then rule.Category = SubjectType.Regen
+            If rule.TableID > 4 AndAlso rule.TableID < 8 Then rule.Category = SubjectType.Regen
+            If rule.TableID > 7 AndAlso rule.TableID < 12 Then rule.Category = SubjectType.Tree
             If rule.TableID > 11 Then rule.Category = SubjectType.Fuels
             Return rule.TableID
         Else

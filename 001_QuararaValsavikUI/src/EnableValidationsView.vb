@@ -48,7 +48,7 @@ Public Class EnableValidationsView
         ValidationsListView.Items.Clear()
 
         For Each validItem As ICFIValidation In validCollection
-            ' Group-category validations are never listed, even when disabled.
+            ' InActive-category validations are never listed, even when disabled.
             If Not validItem.Enabled AndAlso Not validItem.Category.Equals(SubjectType.InActive) Then
 
                 ' The first column shows the enum member name of the category.

@@ -4,6 +4,7 @@ Imports Quarara.Business.Valsavik
 Imports Quarara.Business.Valsavik.Analysis
 Imports Quarara.Business.Valsavik.Inventory
 Imports Quarara.Business.Valsavik.ProjectManagement
+Imports Quarara.Controls.OptionsWindow
 Imports Quarara.Core.UI
 
 ''' <summary>
@@ -22,6 +23,7 @@ Public Class VALSAVIKController
     Private ControllerBusinessFacade As IValsavikBusinessFacade = Nothing
     Private ControllerAppColumns As IAppColumns = Nothing
     Private ControllerCFIMainView As CFIMainView = Nothing
+    Private ControllerOptionsPanels As OptionsPanel() = {}
 
 #End Region
 
@@ -201,7 +203,27 @@ Public Class VALSAVIKController
     Protected Overrides Sub OnActivated()
         Dim workspace As IWorkspace = AppController.GetWorkspaceByName("MainApplicationWorkspace")
         If workspace.CurrentView IsNot ControllerCFIMainView Then workspace.ShowView(ControllerCFIMainView)
+        ' The options form shows the option panels of the active project only.
+        Dim optionsForm As IOptionsForm = AppController.GetByName(Of IOptionsForm)("MainOptionsDialog")
+        If optionsForm IsNot Nothing Then
+            For Each panel As OptionsPanel In ControllerOptionsPanels
+                If Not optionsForm.Panels.Contains(panel) Then optionsForm.Panels.Add(panel)
+            Next
+        End If
         MyBase.OnActivated()
+    End Sub
+
+    ''' <summary>
+    ''' Runs when another project is selected and when the module closes.
+    ''' </summary>
+    Protected Overrides Sub OnDeactivated()
+        Dim optionsForm As IOptionsForm = AppController.GetByName(Of IOptionsForm)("MainOptionsDialog")
+        If optionsForm IsNot Nothing Then
+            For Each panel As OptionsPanel In ControllerOptionsPanels
+                optionsForm.Panels.Remove(panel)
+            Next
+        End If
+        MyBase.OnDeactivated()
     End Sub
 
     Public Sub OnMenuItemClicked(ByVal sender As Object, ByVal e As System.EventArgs) Implements IVALSAVIKController.OnMenuItemClicked
@@ -237,6 +259,8 @@ Public Class VALSAVIKController
     Protected Overrides Sub AddViews()
         ControllerCFIMainView = New CFIMainView(Me)
         AppController.GetWorkspaceByName("MainApplicationWorkspace").AddView(ControllerCFIMainView, DockStyle.Fill)
+        ControllerOptionsPanels = {New CFIAppColumnsOptionsPanel(Me), New CFIValidationOptionsPanel(Me),
+                                   New CFIAnalysisProjectOptionsPanel(ControllerBusinessFacade.NewAnalysisProject(ProjectID))}
     End Sub
 
     Protected Overrides Sub ExtendMenu()

@@ -1,6 +1,7 @@
 Imports Quarara.BradeLio
 Imports Quarara.Core.UI
 Imports Quarara.Core.UI.WinForms
+Imports Quarara.ProjectNavigator.UI.WinForms
 Imports Mono.Data.Sqlite
 
 ''' <summary>
@@ -102,5 +103,52 @@ Public Module ProgramStart
     Public Function AllControls(owner As Control) As IEnumerable(Of Control)
         Return owner.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function
+
+    ''' <summary>
+    ''' Runs the program's Main until drive has worked its main window, which then closes. A failure
+    ''' anywhere closes every window, so the program ends and the test reports it.
+    ''' </summary>
+    Public Sub RunProgram(drive As Action(Of IMainForm))
+        Dim failure As Exception = Nothing
+        Dim started As EventHandler = Nothing
+        started = Sub(sender, e)
+                      Dim main As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) TypeOf f Is IMainForm AndAlso f.Visible)
+                      If main Is Nothing Then Return
+                      RemoveHandler Application.Idle, started
+                      main.BeginInvoke(Sub()
+                                           Try
+                                               drive(DirectCast(main, IMainForm))
+                                           Catch ex As Exception
+                                               failure = If(failure, ex)
+                                           End Try
+                                           main.Close()
+                                       End Sub)
+                  End Sub
+        Dim failed As Threading.ThreadExceptionEventHandler = Sub(sender, e)
+                                                                   failure = If(failure, e.Exception)
+                                                                   For Each f As Form In Application.OpenForms.Cast(Of Form).Reverse.ToArray
+                                                                       f.Close()
+                                                                   Next
+                                                               End Sub
+        AddHandler Application.Idle, started
+        AddHandler Application.ThreadException, failed
+        AppDomain.CurrentDomain.ExecuteAssembly(GetType(AboutBox).Assembly.Location)
+        RemoveHandler Application.ThreadException, failed
+        Assert.That(failure, [Is].Null)
+    End Sub
+
+    Public Function AllNodes(nodes As TreeNodeCollection) As IEnumerable(Of TreeNode)
+        Return nodes.Cast(Of TreeNode).SelectMany(Function(n) {n}.Concat(AllNodes(n.Nodes)))
+    End Function
+
+    ''' <summary>
+    ''' What a left click on the project's node in the navigator does.
+    ''' </summary>
+    Public Sub OpenProject(main As IMainForm, projectID As Guid)
+        Dim navigator = DirectCast(main.MainNavigationWorkspace, Control).Controls.OfType(Of ProjectNavigatorView).Single
+        Dim tree = FindControl(Of TreeView)(navigator, "ProjectNavigatorTreeView")
+        Dim project = AllNodes(tree.Nodes).Select(Function(n) TryCast(n.Tag, ProjectNavigatorItem)).First(Function(p) p IsNot Nothing AndAlso p.ID = projectID.ToString.ToUpper)
+        DirectCast(navigator.Presenter, ProjectNavigatorPresenter).OnProjectNavigatorTreeViewNodeLeftClicked(project)
+    End Sub
 
 End Module
