@@ -31,39 +31,6 @@ Public Class OptionsTests
         Environment.CurrentDirectory = TestContext.CurrentContext.TestDirectory
     End Sub
 
-    ''' <summary>
-    ''' Runs the program until drive has worked its main window, which then closes. A failure
-    ''' anywhere closes every window, so the program ends and the test reports it.
-    ''' </summary>
-    Private Sub RunProgram(drive As Action(Of IMainForm))
-        Dim failure As Exception = Nothing
-        Dim started As EventHandler = Nothing
-        started = Sub(sender, e)
-                      Dim main As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) TypeOf f Is IMainForm AndAlso f.Visible)
-                      If main Is Nothing Then Return
-                      RemoveHandler Application.Idle, started
-                      main.BeginInvoke(Sub()
-                                           Try
-                                               drive(DirectCast(main, IMainForm))
-                                           Catch ex As Exception
-                                               failure = If(failure, ex)
-                                           End Try
-                                           main.Close()
-                                       End Sub)
-                  End Sub
-        Dim failed As Threading.ThreadExceptionEventHandler = Sub(sender, e)
-                                                                   failure = If(failure, e.Exception)
-                                                                   For Each f As Form In Application.OpenForms.Cast(Of Form).Reverse.ToArray
-                                                                       f.Close()
-                                                                   Next
-                                                               End Sub
-        AddHandler Application.Idle, started
-        AddHandler Application.ThreadException, failed
-        AppDomain.CurrentDomain.ExecuteAssembly(GetType(AboutBox).Assembly.Location)
-        RemoveHandler Application.ThreadException, failed
-        Assert.That(failure, [Is].Null)
-    End Sub
-
     Private Shared Function OptionsMenuItem(main As IMainForm) As ToolStripItem
         Return main.MainAppToolsMenu.DropDownItems("ToolsOptionsMenuItem")
     End Function

@@ -26,7 +26,7 @@ Public Class InventoryReportsTests
         NewCatalogue({SampleDatabase.SampleProjectID.ToString.ToUpper, SampleDatabase.JetConnectionString(Database)})
         Context = StartProgram(0)
         DirectCast(Context.MainForm, Form).Show()
-        ValsavikModuleTests.OpenProject(Context.MainForm, SampleDatabase.SampleProjectID)
+        OpenProject(Context.MainForm, SampleDatabase.SampleProjectID)
         ' A job that fails says so in a message box, which is answered so that the test can end.
         For Each title In {"Report Generation Error", "FDR Processing Error"}
             WhenShown(title, Sub(box) ClickButton(box, "OK"))

@@ -77,38 +77,15 @@ Public Class ValsavikModuleTests
     End Sub
 
     ''' <summary>
-    ''' Runs the program until drive has worked its main window, which then closes.
+    ''' Runs the program (ProgramStart.RunProgram), answering its message boxes meanwhile.
     ''' </summary>
-    Private Sub RunProgram(drive As Action(Of IMainForm))
-        Dim failure As Exception = Nothing
-        Dim started As EventHandler = Nothing
-        started = Sub(sender, e)
-                      Dim main As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) TypeOf f Is IMainForm AndAlso f.Visible)
-                      If main Is Nothing Then Return
-                      RemoveHandler Application.Idle, started
-                      main.BeginInvoke(Sub()
-                                           Try
-                                               drive(DirectCast(main, IMainForm))
-                                           Catch ex As Exception
-                                               failure = ex
-                                           Finally
-                                               main.Close()
-                                           End Try
-                                       End Sub)
-                  End Sub
-        Dim failed As Threading.ThreadExceptionEventHandler = Sub(sender, e)
-                                                                   failure = If(failure, e.Exception)
-                                                                   For Each f As Form In Application.OpenForms.Cast(Of Form).Reverse.ToArray
-                                                                       f.Close()
-                                                                   Next
-                                                               End Sub
-        AddHandler Application.Idle, started
-        AddHandler Application.ThreadException, failed
+    Private Sub RunAnsweringMessages(drive As Action(Of IMainForm))
         DialogTimer.Start()
-        AppDomain.CurrentDomain.ExecuteAssembly(GetType(AboutBox).Assembly.Location)
-        DialogTimer.Stop()
-        RemoveHandler Application.ThreadException, failed
-        Assert.That(failure, [Is].Null)
+        Try
+            RunProgram(drive)
+        Finally
+            DialogTimer.Stop()
+        End Try
     End Sub
 
     Private Sub DialogTimer_Tick(sender As Object, e As EventArgs) Handles DialogTimer.Tick
@@ -127,25 +104,9 @@ Public Class ValsavikModuleTests
     End Function
 
     Private Shared Function ProjectNode(main As IMainForm, projectID As Guid) As TreeNode
-        Dim tree = DirectCast(Navigator(main).Controls.Find("ProjectNavigatorTreeView", True).Single, TreeView)
-        Dim nodes As New Stack(Of TreeNode)(tree.Nodes.Cast(Of TreeNode))
-        While nodes.Count > 0
-            Dim node = nodes.Pop
-            If TypeOf node.Tag Is ProjectNavigatorItem AndAlso CType(node.Tag, ProjectNavigatorItem).ID = projectID.ToString.ToUpper Then Return node
-            For Each child As TreeNode In node.Nodes
-                nodes.Push(child)
-            Next
-        End While
-        Return Nothing
+        Dim tree = FindControl(Of TreeView)(Navigator(main), "ProjectNavigatorTreeView")
+        Return AllNodes(tree.Nodes).First(Function(n) TypeOf n.Tag Is ProjectNavigatorItem AndAlso CType(n.Tag, ProjectNavigatorItem).ID = projectID.ToString.ToUpper)
     End Function
-
-    ''' <summary>
-    ''' What a left click on the project's node does.
-    ''' </summary>
-    Friend Shared Sub OpenProject(main As IMainForm, projectID As Guid)
-        Dim navigatorPresenter = DirectCast(Navigator(main).Presenter, ProjectNavigatorPresenter)
-        navigatorPresenter.OnProjectNavigatorTreeViewNodeLeftClicked(CType(ProjectNode(main, projectID).Tag, ProjectNavigatorItem))
-    End Sub
 
     Private Shared Function Banners(main As IMainForm) As String()
         Return DirectCast(main.MainAppWorkspace, Control).Controls.OfType(Of CFIMainView).Select(Function(v) v.MainBannerTitle).ToArray
@@ -160,7 +121,7 @@ Public Class ValsavikModuleTests
         Dim banner As String = Nothing
         Dim tabs As String() = Nothing
         Dim menus As Integer = 0
-        RunProgram(Sub(main)
+        RunAnsweringMessages(Sub(main)
                        OpenProject(main, SampleProjectID)
                        Dim view = DirectCast(main.MainAppWorkspace.CurrentView, CFIMainView)
                        banner = view.MainBannerTitle
@@ -181,7 +142,7 @@ Public Class ValsavikModuleTests
         Dim closedModule As IModuleController = Nothing
         Dim left As String() = Nothing
         Dim menusAfterReselect As Integer = 0
-        RunProgram(Sub(main)
+        RunAnsweringMessages(Sub(main)
                        OpenProject(main, SampleProjectID)
                        OpenProject(main, SecondProjectID)
                        current = DirectCast(main.MainAppWorkspace.CurrentView, CFIMainView).MainBannerTitle
