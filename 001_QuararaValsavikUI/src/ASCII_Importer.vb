@@ -289,21 +289,21 @@ Module ASCII_Importer
             .Item("Cut_Treatment") = measurementdata(PlotMeasurementIndex.CutTreatment)
             .Item("Followup_Date") = measurementdata(PlotMeasurementIndex.FollowupDate)
             .Item("Followup_Treatment") = measurementdata(PlotMeasurementIndex.FollowupTreatment)
-            .Item("Forest_Classification") = measurementdata(PlotMeasurementIndex.ForestClassification)
-            .Item("Measurement_Date") = MeasurementDate.ToString
-            .Item("Plot_Remarks") = measurementdata(PlotMeasurementIndex.PlotRemarks)
-            .Item("Plot_Status") = plotdata(PlotHeaderIndex.PlotStatus)
-            .Item("Stand_Age") = measurementdata(PlotMeasurementIndex.StandAge)
+            .Item("ForestClassification") = measurementdata(PlotMeasurementIndex.ForestClassification)
+            .Item("MeasurementDate") = MeasurementDate.ToString
+            .Item("PlotRemarks") = measurementdata(PlotMeasurementIndex.PlotRemarks)
+            .Item("PlotStatus") = plotdata(PlotHeaderIndex.PlotStatus)
+            .Item("StandAge") = measurementdata(PlotMeasurementIndex.StandAge)
             .Item("Stand_Class") = measurementdata(PlotMeasurementIndex.StandClass)
             .Item("Stockability_Pct") = measurementdata(PlotMeasurementIndex.StockabilityPct)
 
             .Item("Canopy_Closure_East") = measurementdata(PlotMeasurementIndex.CanopyClosureEast)
             .Item("Canopy_Closure_North") = measurementdata(PlotMeasurementIndex.CanopyClosureNorth)
-            .Item("Canopy_Closure_PC") = measurementdata(PlotMeasurementIndex.CanopyClosurePC)
+            .Item("CanopyClosure") = measurementdata(PlotMeasurementIndex.CanopyClosurePC)
             .Item("Canopy_Closure_South") = measurementdata(PlotMeasurementIndex.CanopyClosureSouth)
             .Item("Canopy_Closure_West") = measurementdata(PlotMeasurementIndex.CanopyClosureWest)
             .Item("Fuel_Model") = measurementdata(PlotMeasurementIndex.FuelModel)
-            .Item("Stockability_Factor") = measurementdata(PlotMeasurementIndex.Stockability_Factor)
+            .Item("StockabilityFactor") = measurementdata(PlotMeasurementIndex.Stockability_Factor)
             .Item("Stand_Problem") = measurementdata(PlotMeasurementIndex.StandProblem)
 
         End With
@@ -323,44 +323,47 @@ Module ASCII_Importer
 
             ' Each period is turned into its PeriodYear key before writing. If two periods shared
             ' a year, the later block would overwrite fields of the earlier one.
-            periodYear = CFIDBF.TertiaryMeasurementPeriod.PeriodYear
-            .Item(periodYear).Item("BDFT_Defect") = measurementdata(TreeMeasurementIndex.BDFTDefectTertiary)
-            .Item(periodYear).Item("IDBH") = measurementdata(TreeMeasurementIndex.IDBHTertiary)
-            .Item(periodYear).Item("Total_Height") = measurementdata(TreeMeasurementIndex.TotalHeightTertiary)
-            .Item(periodYear).Item("Tree_Age") = measurementdata(TreeMeasurementIndex.TreeAgeTertiary)
-            .Item(periodYear).Item("Tree_History") = measurementdata(TreeMeasurementIndex.TreeHistoryTertiary)
+            ' A project of two periods has no tertiary period.
+            If CFIDBF.TertiaryMeasurementPeriod IsNot Nothing Then
+                periodYear = CFIDBF.TertiaryMeasurementPeriod.PeriodYear
+                .Item(periodYear).Item("BDFTDefect") = measurementdata(TreeMeasurementIndex.BDFTDefectTertiary)
+                .Item(periodYear).Item("IDBH") = measurementdata(TreeMeasurementIndex.IDBHTertiary)
+                .Item(periodYear).Item("TotalHeight") = measurementdata(TreeMeasurementIndex.TotalHeightTertiary)
+                .Item(periodYear).Item("TreeAge") = measurementdata(TreeMeasurementIndex.TreeAgeTertiary)
+                .Item(periodYear).Item("TreeHistory") = measurementdata(TreeMeasurementIndex.TreeHistoryTertiary)
+            End If
 
             periodYear = CFIDBF.LastMeasurementPeriod.PeriodYear
-            .Item(periodYear).Item("BDFT_Defect") = measurementdata(TreeMeasurementIndex.BDFTDefectLast)
-            .Item(periodYear).Item("Crown_Ratio") = measurementdata(TreeMeasurementIndex.CrownRatioLast)
-            .Item(periodYear).Item("DM_U_M_L") = measurementdata(TreeMeasurementIndex.DMUMLLast)
+            .Item(periodYear).Item("BDFTDefect") = measurementdata(TreeMeasurementIndex.BDFTDefectLast)
+            .Item(periodYear).Item("CrownRatio") = measurementdata(TreeMeasurementIndex.CrownRatioLast)
+            .Item(periodYear).Item("DMUML") = measurementdata(TreeMeasurementIndex.DMUMLLast)
             .Item(periodYear).Item("IDBH") = measurementdata(TreeMeasurementIndex.IDBHLast)
-            .Item(periodYear).Item("Total_Height") = measurementdata(TreeMeasurementIndex.TotalHeightLast)
-            .Item(periodYear).Item("Tree_Age") = measurementdata(TreeMeasurementIndex.TreeAgeLast)
-            .Item(periodYear).Item("Tree_History") = measurementdata(TreeMeasurementIndex.TreeHistoryLast)
+            .Item(periodYear).Item("TotalHeight") = measurementdata(TreeMeasurementIndex.TotalHeightLast)
+            .Item(periodYear).Item("TreeAge") = measurementdata(TreeMeasurementIndex.TreeAgeLast)
+            .Item(periodYear).Item("TreeHistory") = measurementdata(TreeMeasurementIndex.TreeHistoryLast)
             .Item(periodYear).Item("Tree_Taper_Height") = measurementdata(TreeMeasurementIndex.TreeTaperHeightLast)
 
             periodYear = CFIDBF.CurrentMeasurementPeriod.PeriodYear
 
-            .Item(periodYear).Item("BDFT_Defect") = measurementdata(TreeMeasurementIndex.BDFTDefectCurrent)
-            .Item(periodYear).Item("Crown_Ratio") = measurementdata(TreeMeasurementIndex.CrownRatioCurrent)
-            .Item(periodYear).Item("DM_U_M_L") = measurementdata(TreeMeasurementIndex.DMUMLCurrent)
+            .Item(periodYear).Item("BDFTDefect") = measurementdata(TreeMeasurementIndex.BDFTDefectCurrent)
+            .Item(periodYear).Item("CrownRatio") = measurementdata(TreeMeasurementIndex.CrownRatioCurrent)
+            .Item(periodYear).Item("DMUML") = measurementdata(TreeMeasurementIndex.DMUMLCurrent)
             .Item(periodYear).Item("IDBH") = measurementdata(TreeMeasurementIndex.IDBHCurrent)
-            .Item(periodYear).Item("Minor_Plot") = measurementdata(TreeMeasurementIndex.MinorPlotNumber)
-            .Item(periodYear).Item("Problem_1") = measurementdata(TreeMeasurementIndex.Problem1)
-            .Item(periodYear).Item("Problem_2") = measurementdata(TreeMeasurementIndex.Problem2)
-            .Item(periodYear).Item("Problem_3") = measurementdata(TreeMeasurementIndex.Problem3)
-            .Item(periodYear).Item("Severity_1") = measurementdata(TreeMeasurementIndex.Severity1)
-            .Item(periodYear).Item("Severity_2") = measurementdata(TreeMeasurementIndex.Severity2)
-            .Item(periodYear).Item("Severity_3") = measurementdata(TreeMeasurementIndex.Severity3)
-            .Item(periodYear).Item("Total_Height") = measurementdata(TreeMeasurementIndex.TotalHeightCurrent)
-            .Item(periodYear).Item("Tree_Age") = measurementdata(TreeMeasurementIndex.TreeAgeCurrent)
-            .Item(periodYear).Item("Tree_History") = measurementdata(TreeMeasurementIndex.TreeHistoryCurrent)
-            .Item(periodYear).Item("Tree_Remarks") = measurementdata(TreeMeasurementIndex.TreeRemarks)
+            .Item(periodYear).Item("MinorPlot") = measurementdata(TreeMeasurementIndex.MinorPlotNumber)
+            .Item(periodYear).Item("Problem1") = measurementdata(TreeMeasurementIndex.Problem1)
+            .Item(periodYear).Item("Problem2") = measurementdata(TreeMeasurementIndex.Problem2)
+            .Item(periodYear).Item("Problem3") = measurementdata(TreeMeasurementIndex.Problem3)
+            .Item(periodYear).Item("Severity1") = measurementdata(TreeMeasurementIndex.Severity1)
+            .Item(periodYear).Item("Severity2") = measurementdata(TreeMeasurementIndex.Severity2)
+            .Item(periodYear).Item("Severity3") = measurementdata(TreeMeasurementIndex.Severity3)
+            .Item(periodYear).Item("TotalHeight") = measurementdata(TreeMeasurementIndex.TotalHeightCurrent)
+            .Item(periodYear).Item("TreeAge") = measurementdata(TreeMeasurementIndex.TreeAgeCurrent)
+            .Item(periodYear).Item("TreeHistory") = measurementdata(TreeMeasurementIndex.TreeHistoryCurrent)
+            .Item(periodYear).Item("TreeRemarks") = measurementdata(TreeMeasurementIndex.TreeRemarks)
             .Item(periodYear).Item("Snag_DBH") = measurementdata(TreeMeasurementIndex.SnagDBH)
             .Item(periodYear).Item("Snag_Height") = measurementdata(TreeMeasurementIndex.SnagHeight)
             .Item(periodYear).Item("Snag_Indicator") = measurementdata(TreeMeasurementIndex.SnagIndicator)
-            .Item(periodYear).Item("Snag_Structure_Class") = measurementdata(TreeMeasurementIndex.SnagStructureClass)
+            .Item(periodYear).Item("SnagStructureClass") = measurementdata(TreeMeasurementIndex.SnagStructureClass)
             .Item(periodYear).Item("Snag_Wildlife") = measurementdata(TreeMeasurementIndex.SnagWildlife)
             .Item(periodYear).Item("Tree_Taper_Height") = measurementdata(TreeMeasurementIndex.TreeTaperHeightCurrent)
         End With
@@ -374,12 +377,12 @@ Module ASCII_Importer
     Private Sub SetRegenData(aregenitem As IRegen, measurementdata As String())
 
         With aregenitem.LogElements
-            .Item("Species_Code") = measurementdata(RegenMeasurementIndex.SpeciesCode)
+            .Item("SpeciesCode") = measurementdata(RegenMeasurementIndex.SpeciesCode)
             .Item("IDBH") = measurementdata(RegenMeasurementIndex.IDBH)
-            .Item("Minor_Plot") = measurementdata(RegenMeasurementIndex.MinorPlotNumber)
+            .Item("MinorPlot") = measurementdata(RegenMeasurementIndex.MinorPlotNumber)
             .Item("Remarks") = measurementdata(RegenMeasurementIndex.Remarks)
-            .Item("Stem_Count") = measurementdata(RegenMeasurementIndex.StemCount)
-            .Item("Crop_Count") = measurementdata(RegenMeasurementIndex.CropCount)
+            .Item("StemCount") = measurementdata(RegenMeasurementIndex.StemCount)
+            .Item("CropCount") = measurementdata(RegenMeasurementIndex.CropCount)
         End With
     End Sub
 
@@ -473,6 +476,8 @@ Module ASCII_Importer
                             ' Only this exact file name goes through the fixed-width splitter.
                             If fileName = "CF010F92.PLT" Then
                                 SplitFixed_ECherokee92PLT(strLine, ofd.FileName)
+                            Else
+                                recordValues = strLine.Split(recordSeparator)
                             End If
 
                             ' A blank type field stops the whole import with an exception, and

@@ -286,6 +286,13 @@ Public Class CFIProcessor
 
                 ProcessorPlotList.Add(plot)
 
+                ' Antecedents run once for each plot.
+                For Each processStep In selectedProcessesList
+                    For Each antecedent In processStep.Antecedents
+                        ProcessesCompleted.Remove(antecedent)
+                    Next
+                Next
+
                 OnProcessing($"Plot {plot.PlotNumber}: ")
                 For Each processStep In selectedProcessesList
                     If ProcessingCanceled Then

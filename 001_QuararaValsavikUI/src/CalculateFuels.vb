@@ -1,7 +1,8 @@
 Imports Quarara.Business.Valsavik.Inventory
 Imports Quarara.Core.UI
 ''' <summary>
-''' Processing step 17. It only logs start and end times around the base processing call.
+''' Processing step 17. It computes the fuel loads of the plot's transects (mod14_CalcFuels) between
+''' its start and end times.
 ''' </summary>
 Public Class CalculateFuels
     Inherits ProcessingStepBase
@@ -35,7 +36,7 @@ Public Class CalculateFuels
         OnStepProcessing(String.Format("{0} start time: {1}", Name, Now.ToLongTimeString))
 
         MyBase.Process()
-        OnStepProcessing("WORK IN PROGRESS - Step incomplete.")
+        Fuels_Calc_Transects(Controller, CurrentPlot, Processor.GetCurrentMeasurementPeriod.Number, Nothing)
 
         OnStepProcessing(String.Format("{0} end time: {1}", Name, Now.ToLongTimeString))
 

@@ -817,3 +817,294 @@ INSERT INTO SavedQueries (Name, SQL) VALUES ('PRESUP_DeleteAnalysisProjectGenera
 DELETE AnalysisProjectGenerators.ID
 FROM AnalysisProjectGenerators
 WHERE (((AnalysisProjectGenerators.ID)=[ID]));');
+
+-- Processing: reference tables the processing steps read (per-acre expansions, species regressions
+-- and their selection criteria, site index tables, volume coefficients and national volume library
+-- parameters), the plot summaries they update, fuels transects, and the FVS initialization data,
+-- crosswalk, damage codes and tree table of the FVS export.
+CREATE TABLE PerAcreExpansions (
+    MinorPlot SHORT PRIMARY KEY,
+    PerAcreExpansion SINGLE,
+    Description TEXT(255) COLLATE NOCASE);
+
+-- DataItem: TotalHeight, FormClass or HarvDiaGrowth; EqnDescription names the equation.
+CREATE TABLE SpeciesRegressions (
+    RegressionID GUID PRIMARY KEY,
+    ProjectID GUID,
+    SpeciesCode SHORT,
+    DataItem TEXT(255) COLLATE NOCASE,
+    EqnDescription TEXT(255) COLLATE NOCASE,
+    CoefficientA DOUBLE,
+    CoefficientB DOUBLE,
+    CoefficientC DOUBLE,
+    CoefficientD DOUBLE,
+    DefaultValue SINGLE);
+
+-- Criteria a tree must meet for a regression to apply, ANDed in RecordNumber order; ColumnID names
+-- the application column compared (EQ, NE, GT, LT, GE, LE, InList, NotInList).
+CREATE TABLE SpeciesRegressionCriteria (
+    RegressionID GUID,
+    SpeciesCode SHORT,
+    DataItem TEXT(255) COLLATE NOCASE,
+    RecordNumber SHORT,
+    ColumnID GUID,
+    CheckPeriodNumber SHORT,
+    CheckComparator TEXT(255) COLLATE NOCASE,
+    CheckValueList TEXT(255) COLLATE NOCASE);
+
+CREATE TABLE SiteIndexAlexander (
+    AgeClass SHORT,
+    HeightRow SHORT,
+    Height SINGLE,
+    SiteIndex SHORT);
+
+CREATE TABLE SiteIndexMeyer (
+    AgeClass SHORT PRIMARY KEY,
+    AACoef DOUBLE,
+    BBCoef DOUBLE,
+    CCCoef DOUBLE,
+    DDCoef DOUBLE);
+
+CREATE TABLE SiteIndexNC128 (
+    SpeciesCode SHORT PRIMARY KEY,
+    RegressionCoeffA DOUBLE,
+    RegressionCoeffB DOUBLE,
+    RegressionCoeffC DOUBLE,
+    RegressionCoeffD DOUBLE,
+    RegressionCoeffE DOUBLE);
+
+-- Volume coefficients of the NC250 and CompVol equations.
+CREATE TABLE VolumeNC250 (
+    SpeciesCode SHORT PRIMARY KEY,
+    Stone1 DOUBLE,
+    Stone2 DOUBLE,
+    Int2Scrib1 DOUBLE,
+    Int2Scrib2 DOUBLE,
+    Int2Scrib3 DOUBLE,
+    Int2Scrib4 DOUBLE);
+
+CREATE TABLE VolumeHannBareCoefficients (
+    Species_Code SHORT,
+    Forest TEXT(255) COLLATE NOCASE,
+    dVTCoef1 DOUBLE,
+    dVTCoef2 DOUBLE,
+    dVUCoef1 DOUBLE,
+    dVUCoef2 DOUBLE,
+    dVUCoef3 DOUBLE,
+    dVUDBHn DOUBLE,
+    dRIC01 DOUBLE,
+    dRIC02 DOUBLE,
+    dRIC03 DOUBLE,
+    dRIC04 DOUBLE,
+    dRSI01 DOUBLE,
+    dRSI02 DOUBLE,
+    dRSI03 DOUBLE,
+    dRSI04 DOUBLE);
+
+-- Inputs of the national volume library per species (the NatVolEq volume equation).
+CREATE TABLE SpeciesNationalVolumeParms (
+    SpeciesCode SHORT PRIMARY KEY,
+    ParmDescription TEXT(255) COLLATE NOCASE,
+    Region SHORT,
+    Forest TEXT(2) COLLATE NOCASE,
+    VolumeEquation TEXT(10) COLLATE NOCASE,
+    MerchDBHPrimary SINGLE,
+    MerchDBHSecondary SINGLE,
+    HeightMinTopDOBPrimary SINGLE,
+    HeightMinTopDOBSecondary SINGLE,
+    HeightType TEXT(1) COLLATE NOCASE,
+    UpperStemHeight1 SINGLE,
+    UpperStemHeight2 SINGLE,
+    UpperStemDiameter1 SINGLE,
+    UpperStemDiameter2 SINGLE,
+    ReferenceHeight SHORT,
+    FlewellingAVGZ1 SINGLE,
+    FlewellingAVGZ2 SINGLE,
+    GirardFormClass SHORT,
+    DBTDBH SINGLE,
+    DBTRatio SINGLE,
+    ContractSpecies TEXT(4) COLLATE NOCASE,
+    HeightFirstLiveLimb SHORT,
+    MerchTopPrimary SINGLE,
+    MerchTopSecondary SINGLE,
+    StumpHeight SINGLE,
+    TotalCUFTVolumeFlag SHORT,
+    BoardFootVolumeFlag SHORT,
+    MerchCUFTVolumeFlag SHORT,
+    CordwoodVolumeFlag SHORT,
+    MerchCUFTSecondaryFlag SHORT,
+    CordwoodSecondaryFlag SHORT,
+    SecondaryProductFlag SHORT,
+    PROD TEXT(2) COLLATE NOCASE,
+    LiveFlag TEXT(1) COLLATE NOCASE,
+    BasalAreaAcre SHORT,
+    SiteIndex SHORT,
+    CruiseType TEXT(1) COLLATE NOCASE,
+    MerchantabilityRulesCorrectionFactor TEXT(1) COLLATE NOCASE,
+    MerchantabilityRulesEvenOdd SHORT,
+    MerchantabilityRulesOptionalVariable SHORT,
+    MerchantabilityRulesMaximumLength SINGLE,
+    MerchantabilityRulesMinimumLengthCuFt SINGLE,
+    MerchantabilityRulesMerchantableLengthCuFt SINGLE,
+    MerchantabilityRulesMinimumLengthBdFt SINGLE,
+    MerchantabilityRulesMerchantableLengthBdFt SINGLE,
+    MerchantabilityRulesMinimumTopDiaInsideBarkPrimary SINGLE,
+    MerchantabilityRulesMinimumTopDiaInsideBarkSecondary SINGLE,
+    MerchantabilityRulesStumpHeight SINGLE,
+    MerchantabilityRulesTrimAllowance SINGLE,
+    MerchantabilityRulesBarkThicknessRatio SINGLE,
+    MerchantabilityRulesMinimumLengthReqForTopwood SINGLE,
+    MerchantabilityRulesDoubleBarkThicknessBreastHeight SINGLE,
+    MerchantabilityRulesMinimumDBHtoCalcBoardFoot SINGLE);
+
+-- One row per plot measurement and volume key (0 all live, 1 timber, 2 woodland, 3 harvest,
+-- 4 mortality); the plot summary step updates them.
+CREATE TABLE PlotSummaries (
+    PlotMeasKey TEXT(255) COLLATE NOCASE,
+    VolumeKey SHORT,
+    TreesPerAcre SINGLE,
+    QMD SINGLE,
+    BasalAreaAcre SINGLE,
+    ReinekeSDI SINGLE,
+    SummationSDI SINGLE,
+    CUFTVolume SINGLE,
+    CUFTSawtimber SINGLE,
+    BDFTVolume SINGLE,
+    CUFTGrowth SINGLE,
+    BDFTGrowth SINGLE,
+    TimbSeedAcre SHORT,
+    TimbSap2Acre SHORT,
+    TimbSap4Acre SHORT,
+    WoodSeedAcre SHORT,
+    WoodSap2Acre SHORT,
+    WoodSap4Acre SHORT,
+    Updated DATETIME,
+    UpdUser TEXT(255) COLLATE NOCASE,
+    RetrievalID LONG,
+    PRIMARY KEY (PlotMeasKey, VolumeKey));
+
+CREATE TABLE FuelsTransects (
+    FuelTransectID GUID PRIMARY KEY,
+    PlotID GUID,
+    PlotNumber LONG,
+    TransectNumber SHORT,
+    DirectionToTransect SHORT,
+    DistanceToTransect SINGLE,
+    DirectionOfTransect SHORT,
+    TransectSlope SHORT,
+    [1HRTranLen] SINGLE,
+    [10HRTranLen] SINGLE,
+    [100HRTranLen] SINGLE,
+    [1000HRTranLen] SINGLE,
+    DuffDepth1 SINGLE,
+    DuffDepth2 SINGLE,
+    LitterHeight1 SINGLE,
+    LitterHeight2 SINGLE,
+    LitterHeight3 SINGLE,
+    FuelDepth1 SINGLE,
+    FuelDepth2 SINGLE,
+    FuelDepth3 SINGLE,
+    BrushPctCover SINGLE,
+    BrushSpecies1 TEXT(255) COLLATE NOCASE,
+    BrushHeight1 SINGLE,
+    BrushSpecies2 TEXT(255) COLLATE NOCASE,
+    BrushHeight2 SINGLE,
+    BrushSpecies3 TEXT(255) COLLATE NOCASE,
+    BrushHeight3 SINGLE,
+    BrushSpecies4 TEXT(255) COLLATE NOCASE,
+    BrushHeight4 SINGLE,
+    BrushSpecies5 TEXT(255) COLLATE NOCASE,
+    BrushHeight5 SINGLE,
+    GrassPctCover SINGLE,
+    GrassSpecies1 TEXT(255) COLLATE NOCASE,
+    GrassHeight1 SINGLE,
+    GrassSpecies2 TEXT(255) COLLATE NOCASE,
+    GrassHeight2 SINGLE,
+    GrassSpecies3 TEXT(255) COLLATE NOCASE,
+    GrassHeight3 SINGLE,
+    GrassSpecies4 TEXT(255) COLLATE NOCASE,
+    GrassHeight4 SINGLE,
+    GrassSpecies5 TEXT(255) COLLATE NOCASE,
+    GrassHeight5 SINGLE,
+    Fuels1HourTally SHORT,
+    Fuels10HourTally SHORT,
+    Fuels100HourTally SHORT,
+    TransectTotalTonsAcre SINGLE,
+    TransectTons1Hour SINGLE,
+    TransectTons10Hour SINGLE,
+    TransectTons100Hour SINGLE,
+    TransectTons1000SHour SINGLE,
+    TransectTons1000RHour SINGLE,
+    TransectAverageLitterDepth SINGLE,
+    TransectAverageDuffDepth SINGLE);
+
+CREATE TABLE FuelsTransect1000HrPieces (
+    FuelPieceID GUID PRIMARY KEY,
+    FuelTransectID GUID,
+    TallyNumber SHORT,
+    SpeciesCode SHORT,
+    FuelsSoundness TEXT(1) COLLATE NOCASE,
+    Diameter SINGLE,
+    Tons SINGLE);
+
+-- FVS export: FVSTableName FVS_StandInit, FVS_TreeInit or Groups; FieldNumber orders the FVS
+-- columns; a row takes its value from the application column ColumnID, else FVSValue.
+CREATE TABLE FVSInitializationData (
+    FieldNumber SHORT,
+    FVSTableName TEXT(255) COLLATE NOCASE,
+    FVSFieldName TEXT(255) COLLATE NOCASE,
+    FVSFieldDataType TEXT(255) COLLATE NOCASE,
+    FVSValue TEXT(255) COLLATE NOCASE,
+    ColumnID GUID,
+    MeasurementNumber SHORT,
+    FVSLookupTable TEXT(255) COLLATE NOCASE);
+
+CREATE TABLE FVSCrossWalk (
+    FVSVariable TEXT(255) COLLATE NOCASE,
+    FVSCode TEXT(255) COLLATE NOCASE,
+    FVSLabel TEXT(255) COLLATE NOCASE,
+    CFIVariable TEXT(255) COLLATE NOCASE,
+    CFICode TEXT(255) COLLATE NOCASE);
+
+CREATE TABLE FVSDamageCodes (
+    FVSDamageLabel TEXT(255) COLLATE NOCASE,
+    FVSDamageCode TEXT(255) COLLATE NOCASE,
+    CFICode TEXT(255) COLLATE NOCASE);
+
+CREATE TABLE FVS_TreeInit (
+    Stand_ID TEXT(255) COLLATE NOCASE,
+    StandPlot_ID TEXT(255) COLLATE NOCASE,
+    Plot_ID LONG,
+    Tree_ID LONG,
+    Tree_Count DOUBLE,
+    History LONG,
+    Species TEXT(255) COLLATE NOCASE,
+    DBH DOUBLE,
+    DG DOUBLE,
+    Ht DOUBLE,
+    HTG DOUBLE,
+    HtTopK DOUBLE,
+    CrRatio LONG,
+    Damage1 LONG,
+    Severity1 LONG,
+    Damage2 LONG,
+    Severity2 LONG,
+    Damage3 LONG,
+    Severity3 LONG,
+    TreeValue LONG,
+    Prescription LONG,
+    Age LONG,
+    Slope LONG,
+    Aspect LONG,
+    PV_Code TEXT(255) COLLATE NOCASE,
+    TopoCode LONG,
+    SitePrep LONG);
+
+-- The site index step reads the plot's site tree (species, age, total height) from the plot
+-- measurements: three columns after the others, and the plot measurement queries with them.
+ALTER TABLE PlotMeasurements ADD COLUMN SISpecies SHORT;
+ALTER TABLE PlotMeasurements ADD COLUMN SIAge SHORT;
+ALTER TABLE PlotMeasurements ADD COLUMN SITotalHeight SHORT;
+UPDATE SavedQueries SET SQL = REPLACE(SQL, 'PlotMeasurements.PlotRemarks, PlotCustomMeasurements.CanopyClosure', 'PlotMeasurements.PlotRemarks, PlotMeasurements.SISpecies, PlotMeasurements.SIAge, PlotMeasurements.SITotalHeight, PlotCustomMeasurements.CanopyClosure');
+UPDATE SavedQueries SET SQL = REPLACE(REPLACE(SQL, 'PlotRemarks Text ( 255 ), CanopyClosure Short', 'PlotRemarks Text ( 255 ), SISpecies Short, SIAge Short, SITotalHeight Short, CanopyClosure Short'), 'PlotMeasurements.PlotRemarks = [PlotRemarks], ', 'PlotMeasurements.PlotRemarks = [PlotRemarks], PlotMeasurements.SISpecies = [SISpecies], PlotMeasurements.SIAge = [SIAge], PlotMeasurements.SITotalHeight = [SITotalHeight], ')
+WHERE Name = '_prjVALSAVIK_UpdatePlotMeasurement';

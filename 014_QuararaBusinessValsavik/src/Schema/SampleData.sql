@@ -257,3 +257,194 @@ INSERT INTO AnalysisRuns (RunID, ProjectID, Title, Description, SelectedMeasurem
 
 INSERT INTO AnalysisRunSpecifications (SpecificationID, RunID, ProjectPeriodID, ColumnID, ComparisonTypeID, SpecificationNumber, ValueSet, Created, Updated, UpdUser, RetrievalID) VALUES
 ('A288DDF2-56B6-5B0E-8CA5-0E29A6416FAD', '99F6AB7A-0D48-533C-865E-D4DA4D6D106F', '2E4A6C8B-0D1F-4E3A-9B5C-7D9E1F3A5B7C', 'DAD5B38C-01CA-51F2-9B35-9E013F7BEB1A', 1, 0, '1', '2015-02-02 00:00:00', '2015-02-02 00:00:00', 'AppUser', 0);
+
+-- Processing: what the processing steps need of the sample. The project's reservation code starts
+-- with the processing zone (0P, Northwestern); live trees have history 0 and the history codes are
+-- those the processing reads (0 live, 1 harvest, 2-4 mortality, 5 missed); the species name their
+-- equations; every plot measurement has its site tree, its plot summary rows and each regeneration
+-- record its calculation row; reference tables for the steps; two fuels transects on plot 1; the
+-- FVS stand and tree columns.
+UPDATE Reservations SET ReservationCode = '0PCR' WHERE ReservationCode = 'CR';
+UPDATE Projects SET ReservationCode = '0PCR' WHERE ReservationCode = 'CR';
+UPDATE TreeMeasurements SET TreeHistory = 0 WHERE TreeHistory IN (1, 2);
+UPDATE AppColumnCodes SET CodeLabel = CASE Code WHEN '1' THEN 'Harvest' WHEN '2' THEN 'Mortality, salvable' WHEN '3' THEN 'Mortality, not salvable' WHEN '4' THEN 'Thinned' ELSE CodeLabel END
+WHERE ColumnID = 'F20BC9F8-9AED-5C59-B5F7-60506263C877';
+UPDATE VALSAVIK_FieldCodes SET CodeLabel = CASE Code WHEN '1' THEN 'Harvest' WHEN '2' THEN 'Mortality, salvable' WHEN '3' THEN 'Mortality, not salvable' WHEN '4' THEN 'Thinned' ELSE CodeLabel END
+WHERE ColumnName = 'TreeHistory';
+INSERT INTO AppColumnCodes (ColumnID, Code, CodeLabel) VALUES ('F20BC9F8-9AED-5C59-B5F7-60506263C877', '0', 'Live');
+INSERT INTO VALSAVIK_FieldCodes (TableName, ColumnName, Code, CodeLabel) VALUES ('TreeMeasurements', 'TreeHistory', '0', 'Live');
+
+UPDATE SpeciesMerchantabilityStandards SET VolumeEquation = 'NatVolEq',
+    SiteIndexEquation = CASE SpeciesCode WHEN 202 THEN 'SI_NC128' WHEN 122 THEN 'SI_MEYER' WHEN 263 THEN 'SI_WH1' WHEN 242 THEN 'SI_ALEX' ELSE 'SI_RA1' END,
+    FormClassEquation = CASE SpeciesCode WHEN 122 THEN 'BOFRPWEST' WHEN 263 THEN 'FLATHEAD1' WHEN 242 THEN 'FLATHEAD2' ELSE 'NWRO_EQUATION' END,
+    TotalHeightEquation = CASE SpeciesCode WHEN 202 THEN 'WYKOFF' WHEN 122 THEN 'HGT_LNDBH' WHEN 263 THEN 'NWRO' WHEN 242 THEN 'HGT_MESC92' ELSE 'SPOKANE' END;
+UPDATE SpeciesMerchantabilityStandards SET CUFTHeightEquation = TotalHeightEquation, BDFTHeightEquation = TotalHeightEquation;
+
+UPDATE PlotMeasurements SET SISpecies = CASE PlotKey WHEN 'P000001' THEN 202 WHEN 'P000002' THEN 122 ELSE 351 END,
+    SIAge = CASE PlotMeasKey WHEN 'P000001-01' THEN 55 WHEN 'P000001-02' THEN 65 WHEN 'P000002-01' THEN 90 WHEN 'P000002-02' THEN 100 WHEN 'P000003-01' THEN 30 ELSE 40 END,
+    SITotalHeight = CASE PlotMeasKey WHEN 'P000001-01' THEN 98 WHEN 'P000001-02' THEN 112 WHEN 'P000002-01' THEN 105 WHEN 'P000002-02' THEN 110 WHEN 'P000003-01' THEN 62 ELSE 70 END;
+
+INSERT INTO PlotSummaries (PlotMeasKey, VolumeKey)
+SELECT PlotMeasurements.PlotMeasKey, VolumeKeys.VolumeKey
+FROM PlotMeasurements, (SELECT 0 AS VolumeKey UNION ALL SELECT 1 UNION ALL SELECT 2 UNION ALL SELECT 3 UNION ALL SELECT 4) AS VolumeKeys;
+
+INSERT INTO RegenCalculations (CalculationID, RegenMeasKey, PerAcreExpansion, CalcDBH, CalcBA, CalcRegenSDI, Created, Updated, UpdUser, RetrievalID) VALUES
+('80ED2572-B06F-5CB8-8E55-539DAAD71EB5', 'P000001-02-1-263-15', 50.0, NULL, NULL, NULL, '2014-07-22 00:00:00', '2014-07-22 00:00:00', 'AppUser', 0),
+('7F352099-02EF-55BF-A95D-3E7B31E75EAA', 'P000002-02-1-202-8', 50.0, NULL, NULL, NULL, '2014-07-22 00:00:00', '2014-07-22 00:00:00', 'AppUser', 0);
+
+INSERT INTO PerAcreExpansions (MinorPlot, PerAcreExpansion, Description) VALUES
+(0, 0.0, 'Not on a minor plot'),
+(1, 5.0, '1/5 acre'),
+(2, 20.0, '1/20 acre'),
+(3, 100.0, '1/100 acre');
+
+-- Douglas-fir has two total height regressions: the first for plots of under 10 percent slope.
+INSERT INTO SpeciesRegressions (RegressionID, ProjectID, SpeciesCode, DataItem, EqnDescription, CoefficientA, CoefficientB, CoefficientC, CoefficientD, DefaultValue) VALUES
+('463D1CC0-212D-5533-A6D1-90AA4DAD0990', '0F8FAD5B-D9CB-469F-A165-70867728950E', 202, 'TotalHeight', 'WYKOFF', 5.0, -7.0, NULL, NULL, NULL),
+('453643D5-869E-59DF-B8C2-68FAAB659805', '0F8FAD5B-D9CB-469F-A165-70867728950E', 202, 'TotalHeight', 'WYKOFF', 4.9, -6.5, NULL, NULL, NULL),
+('20097213-CF3E-5FB7-BF09-99D69745F245', '0F8FAD5B-D9CB-469F-A165-70867728950E', 122, 'TotalHeight', 'HGT_LNDBH', -20.0, 44.0, NULL, NULL, NULL),
+('6FF02B58-06F4-5856-8FDE-F95B97117D3C', '0F8FAD5B-D9CB-469F-A165-70867728950E', 263, 'TotalHeight', 'NWRO', 130.0, -6.0, -1.0, NULL, NULL),
+('332AF17D-1921-5D1E-94A4-870DAF756A85', '0F8FAD5B-D9CB-469F-A165-70867728950E', 242, 'TotalHeight', 'HGT_MESC92', 10.0, 7.0, -0.05, NULL, NULL),
+('AB0DFC94-0551-5A79-B1FF-6DEFEBC33223', '0F8FAD5B-D9CB-469F-A165-70867728950E', 351, 'TotalHeight', 'SPOKANE', 4.6, 5.5, NULL, NULL, NULL),
+('603F9D30-E9A4-5045-9B23-0D2349B95EEA', '0F8FAD5B-D9CB-469F-A165-70867728950E', 202, 'FormClass', 'NWRO_EQUATION', 0.6, 0.76, 0.002, NULL, NULL),
+('E75A1045-E505-5123-BDF3-655EC08A8C7B', '0F8FAD5B-D9CB-469F-A165-70867728950E', 122, 'FormClass', 'BOFRPWEST', 0.5, 0.7, 0.02, NULL, NULL),
+('1AE08B86-3EB9-5DDC-9BB0-A81BABB9757B', '0F8FAD5B-D9CB-469F-A165-70867728950E', 263, 'FormClass', 'FLATHEAD1', 0.4, 0.78, NULL, NULL, NULL),
+('F1E7A767-A405-5BBA-B7F1-C74A85428E49', '0F8FAD5B-D9CB-469F-A165-70867728950E', 242, 'FormClass', 'FLATHEAD2', 0.2, 0.7, 0.01, NULL, NULL),
+('6C13B8A5-37C2-5522-B9C1-4419992D90FE', '0F8FAD5B-D9CB-469F-A165-70867728950E', 351, 'FormClass', 'NWRO_EQUATION', 0.3, 0.75, 0.001, NULL, NULL),
+('46504D21-A88A-5CE6-B0B3-1CC70353793F', '0F8FAD5B-D9CB-469F-A165-70867728950E', 202, 'HarvDiaGrowth', NULL, NULL, NULL, NULL, NULL, 0.15),
+('D322BAB7-8084-5D15-90FD-4304A3D8A09D', '0F8FAD5B-D9CB-469F-A165-70867728950E', 122, 'HarvDiaGrowth', NULL, NULL, NULL, NULL, NULL, 0.12),
+('07D397F7-E216-5C13-9D68-77EE45A19AF9', '0F8FAD5B-D9CB-469F-A165-70867728950E', 263, 'HarvDiaGrowth', NULL, NULL, NULL, NULL, NULL, 0.14),
+('A32BA719-824C-5A3D-8977-33A9DCEEDD9F', '0F8FAD5B-D9CB-469F-A165-70867728950E', 242, 'HarvDiaGrowth', NULL, NULL, NULL, NULL, NULL, 0.1),
+('59789C88-2A15-5F1D-B550-EEDE00A6B908', '0F8FAD5B-D9CB-469F-A165-70867728950E', 351, 'HarvDiaGrowth', NULL, NULL, NULL, NULL, NULL, 0.2);
+
+INSERT INTO SpeciesRegressionCriteria (RegressionID, SpeciesCode, DataItem, RecordNumber, ColumnID, CheckPeriodNumber, CheckComparator, CheckValueList) VALUES
+('463D1CC0-212D-5533-A6D1-90AA4DAD0990', 202, 'TotalHeight', 1, '23767B26-39FB-55C1-8B62-DF543A814035', 1, 'LT', '10'),
+('463D1CC0-212D-5533-A6D1-90AA4DAD0990', 202, 'TotalHeight', 2, '23767B26-39FB-55C1-8B62-DF543A814035', 2, 'LT', '10');
+
+INSERT INTO SiteIndexNC128 (SpeciesCode, RegressionCoeffA, RegressionCoeffB, RegressionCoeffC, RegressionCoeffD, RegressionCoeffE) VALUES
+(202, 1.0, 1.0, -0.02, -0.5, 0.0);
+
+INSERT INTO SiteIndexMeyer (AgeClass, AACoef, BBCoef, CCCoef, DDCoef) VALUES
+(9, 0.0, 0.9, 0.0, 0.0),
+(10, 0.0, 0.85, 0.0, 0.0),
+(11, 0.0, 0.8, 0.0, 0.0);
+
+INSERT INTO SpeciesNationalVolumeParms SELECT SpeciesCode, SpeciesName, 6, '01', 'F01FW3W' || SpeciesCode, 9.0, 5.0, 0.0, 0.0, 'F', 0.0, 0.0, 0.0, 0.0, 0, 0.0, 0.0, 80, 0.0, 0.9, '', 0, 6.0, 4.0, 1.0,
+    1, 1, 1, 1, 1, 1, 1, '01', 'L', 0, 0, 'C',
+    'N', 0, 0, 16.0, 8.0, 8.0, 8.0, 16.0, 6.0, 4.0, 1.0, 0.5, 0.9, 2.0, 0.0, 9.0
+FROM Species;
+
+INSERT INTO FuelsTransects (FuelTransectID, PlotID, PlotNumber, TransectNumber, DirectionToTransect, DistanceToTransect, DirectionOfTransect, TransectSlope, [1HRTranLen], [10HRTranLen], [100HRTranLen], [1000HRTranLen], DuffDepth1, DuffDepth2, LitterHeight1, LitterHeight2, Fuels1HourTally, Fuels10HourTally, Fuels100HourTally) VALUES
+('8FACF148-D64D-5899-8ABE-02AC14471324', 'C471D7CF-EF79-582D-AF7C-7906F2034053', 1, 1, 90, 20.0, 90, 30, 6.0, 12.0, 12.0, 50.0, 1.5, 2.5, 0.5, 1.0, 10, 6, 2),
+('BC88EA18-5AD5-5EA6-AD77-E9E739F3C9DF', 'C471D7CF-EF79-582D-AF7C-7906F2034053', 1, 2, 270, 20.0, 270, NULL, NULL, NULL, NULL, NULL, 2.0, NULL, 1.0, 0.5, 4, 2, 0);
+
+INSERT INTO FuelsTransect1000HrPieces (FuelPieceID, FuelTransectID, TallyNumber, SpeciesCode, FuelsSoundness, Diameter, Tons) VALUES
+('B3F7B8D6-F938-500D-83AB-ECC404D6CD85', '8FACF148-D64D-5899-8ABE-02AC14471324', 1, 202, 'S', 5.0, NULL),
+('D8133D04-1F4D-55C5-816F-DF2F489DD686', '8FACF148-D64D-5899-8ABE-02AC14471324', 2, 263, 'R', 4.0, NULL),
+('C8B79388-3B75-57DD-B357-805BE5DAE0B0', 'BC88EA18-5AD5-5EA6-AD77-E9E739F3C9DF', 1, 242, NULL, 3.0, NULL);
+
+-- FVS: the stand columns in FVS_StandInit order (Stand_ID also gives PlotNumber), the tree columns
+-- in FVS_TreeInit order, one grouping column; forest types and damage codes to convert.
+INSERT INTO FVSInitializationData (FieldNumber, FVSTableName, FVSFieldName, FVSFieldDataType, FVSValue, ColumnID, MeasurementNumber, FVSLookupTable) VALUES
+(1, 'FVS_StandInit', 'Stand_ID', 'TEXT', NULL, '5B269386-A94C-554A-A004-B23312C80038', NULL, NULL),
+(2, 'FVS_StandInit', 'Variant', 'TEXT', 'PN', NULL, NULL, NULL),
+(3, 'FVS_StandInit', 'Inv_Year', 'LONG', NULL, '6CB8240E-6A90-5C8E-A1AE-E481388A13A7', NULL, NULL),
+(4, 'FVS_StandInit', 'Groups', 'TEXT', NULL, NULL, NULL, NULL),
+(5, 'FVS_StandInit', 'AddFiles', 'TEXT', NULL, NULL, NULL, NULL),
+(6, 'FVS_StandInit', 'FVSKeywords', 'TEXT', NULL, NULL, NULL, NULL),
+(7, 'FVS_StandInit', 'Latitude', 'DOUBLE', '47.4', NULL, NULL, NULL),
+(8, 'FVS_StandInit', 'Longitude', 'DOUBLE', '121.9', NULL, NULL, NULL),
+(9, 'FVS_StandInit', 'Region', 'LONG', '6', NULL, NULL, NULL),
+(10, 'FVS_StandInit', 'Forest', 'LONG', '1', NULL, NULL, NULL),
+(11, 'FVS_StandInit', 'District', 'LONG', NULL, NULL, NULL, NULL),
+(12, 'FVS_StandInit', 'Compartment', 'LONG', NULL, 'FEC5A2DD-C4BB-5A65-ACF0-4965A7742927', NULL, NULL),
+(13, 'FVS_StandInit', 'Location', 'LONG', NULL, NULL, NULL, NULL),
+(14, 'FVS_StandInit', 'Ecoregion', 'TEXT', NULL, NULL, NULL, NULL),
+(15, 'FVS_StandInit', 'PV_Code', 'TEXT', NULL, NULL, NULL, NULL),
+(16, 'FVS_StandInit', 'PV_Ref_Code', 'LONG', NULL, NULL, NULL, NULL),
+(17, 'FVS_StandInit', 'Age', 'LONG', NULL, 'BFF59DC5-05B9-5D28-AE77-460A23FABB06', NULL, NULL),
+(18, 'FVS_StandInit', 'Aspect', 'DOUBLE', NULL, '0FAC6CA3-BD0C-555F-861D-1C7891C6A4DB', NULL, NULL),
+(19, 'FVS_StandInit', 'Slope', 'DOUBLE', NULL, '23767B26-39FB-55C1-8B62-DF543A814035', NULL, NULL),
+(20, 'FVS_StandInit', 'Elevation', 'DOUBLE', NULL, 'D6A3BCC7-A0A8-5D71-A948-812A55114F09', NULL, NULL),
+(21, 'FVS_StandInit', 'ElevFt', 'DOUBLE', NULL, 'D6A3BCC7-A0A8-5D71-A948-812A55114F09', NULL, NULL),
+(22, 'FVS_StandInit', 'Basal_Area_Factor', 'DOUBLE', '0', NULL, NULL, NULL),
+(23, 'FVS_StandInit', 'Inv_Plot_Size', 'DOUBLE', NULL, '12369E8B-9521-526C-9CE1-ECEEE6CE3FED', NULL, NULL),
+(24, 'FVS_StandInit', 'Brk_DBH', 'DOUBLE', '999', NULL, NULL, NULL),
+(25, 'FVS_StandInit', 'Num_Plots', 'LONG', '1', NULL, NULL, NULL),
+(26, 'FVS_StandInit', 'NonStk_Plots', 'LONG', '0', NULL, NULL, NULL),
+(27, 'FVS_StandInit', 'Sam_Wt', 'DOUBLE', '1', NULL, NULL, NULL),
+(28, 'FVS_StandInit', 'Stk_Pcnt', 'DOUBLE', '100', NULL, NULL, NULL),
+(29, 'FVS_StandInit', 'DG_Trans', 'LONG', '0', NULL, NULL, NULL),
+(30, 'FVS_StandInit', 'DG_Measure', 'LONG', '10', NULL, NULL, NULL),
+(31, 'FVS_StandInit', 'HTG_Trans', 'LONG', '0', NULL, NULL, NULL),
+(32, 'FVS_StandInit', 'HTG_Measure', 'LONG', '10', NULL, NULL, NULL),
+(33, 'FVS_StandInit', 'Mort_Measure', 'LONG', '10', NULL, NULL, NULL),
+(34, 'FVS_StandInit', 'Max_BA', 'DOUBLE', NULL, NULL, NULL, NULL),
+(35, 'FVS_StandInit', 'Max_SDI', 'DOUBLE', NULL, NULL, NULL, NULL),
+(36, 'FVS_StandInit', 'Site_Species', 'TEXT', NULL, NULL, NULL, NULL),
+(37, 'FVS_StandInit', 'Site_Index', 'DOUBLE', NULL, '45531CBE-F148-58AF-BA42-19191E1C9A93', NULL, NULL),
+(38, 'FVS_StandInit', 'Model_Type', 'LONG', NULL, NULL, NULL, NULL),
+(39, 'FVS_StandInit', 'Physio_Region', 'LONG', NULL, NULL, NULL, NULL),
+(40, 'FVS_StandInit', 'Forest_Type', 'LONG', NULL, 'AE9FC71E-C5A4-55A1-951E-FE5427687B24', NULL, 'FVSCrossWalk'),
+(41, 'FVS_StandInit', 'State', 'LONG', NULL, 'B1DE931B-6CF3-5F97-80A5-4CB74D978E15', NULL, NULL),
+(42, 'FVS_StandInit', 'County', 'LONG', NULL, '65BA92B1-4678-5457-A315-E1A5B4914216', NULL, NULL),
+(43, 'FVS_StandInit', 'Fuel_Model', 'LONG', NULL, NULL, NULL, NULL),
+(44, 'FVS_StandInit', 'Fuel_0_25_H', 'DOUBLE', NULL, NULL, NULL, NULL),
+(45, 'FVS_StandInit', 'Fuel_25_1_H', 'DOUBLE', NULL, NULL, NULL, NULL),
+(46, 'FVS_StandInit', 'Fuel_1_3_H', 'DOUBLE', NULL, NULL, NULL, NULL),
+(47, 'FVS_StandInit', 'Fuel_3_6_H', 'DOUBLE', NULL, NULL, NULL, NULL),
+(48, 'FVS_StandInit', 'Fuel_6_12_H', 'DOUBLE', NULL, NULL, NULL, NULL),
+(49, 'FVS_StandInit', 'Fuel_12_20_H', 'DOUBLE', NULL, NULL, NULL, NULL),
+(50, 'FVS_StandInit', 'Fuel_20_35_H', 'DOUBLE', NULL, NULL, NULL, NULL),
+(51, 'FVS_StandInit', 'Fuel_35_50_H', 'DOUBLE', NULL, NULL, NULL, NULL),
+(52, 'FVS_StandInit', 'Fuel_gt_50_H', 'DOUBLE', NULL, NULL, NULL, NULL),
+(53, 'FVS_StandInit', 'Fuel_0_25_S', 'DOUBLE', NULL, NULL, NULL, NULL),
+(54, 'FVS_StandInit', 'Fuel_25_1_S', 'DOUBLE', NULL, NULL, NULL, NULL),
+(55, 'FVS_StandInit', 'Fuel_1_3_S', 'DOUBLE', NULL, NULL, NULL, NULL),
+(56, 'FVS_StandInit', 'Fuel_3_6_S', 'DOUBLE', NULL, NULL, NULL, NULL),
+(57, 'FVS_StandInit', 'Fuel_6_12_S', 'DOUBLE', NULL, NULL, NULL, NULL),
+(58, 'FVS_StandInit', 'Fuel_12_20_S', 'DOUBLE', NULL, NULL, NULL, NULL),
+(59, 'FVS_StandInit', 'Fuel_20_35_S', 'DOUBLE', NULL, NULL, NULL, NULL),
+(60, 'FVS_StandInit', 'Fuel_35_50_S', 'DOUBLE', NULL, NULL, NULL, NULL),
+(61, 'FVS_StandInit', 'Fuel_gt_50_S', 'DOUBLE', NULL, NULL, NULL, NULL),
+(62, 'FVS_StandInit', 'Fuel_Litter', 'DOUBLE', NULL, NULL, NULL, NULL),
+(63, 'FVS_StandInit', 'Fuel_Duff', 'DOUBLE', NULL, NULL, NULL, NULL),
+(64, 'FVS_StandInit', 'Photo_Ref', 'LONG', NULL, NULL, NULL, NULL),
+(65, 'FVS_StandInit', 'Photo_code', 'TEXT', NULL, NULL, NULL, NULL),
+(1, 'FVS_TreeInit', 'Stand_ID', 'TEXT', NULL, NULL, NULL, NULL),
+(2, 'FVS_TreeInit', 'StandPlot_ID', 'TEXT', NULL, NULL, NULL, NULL),
+(3, 'FVS_TreeInit', 'Plot_ID', 'LONG', NULL, NULL, NULL, NULL),
+(4, 'FVS_TreeInit', 'Tree_ID', 'LONG', NULL, NULL, NULL, NULL),
+(5, 'FVS_TreeInit', 'Tree_Count', 'DOUBLE', NULL, NULL, NULL, NULL),
+(6, 'FVS_TreeInit', 'History', 'LONG', NULL, NULL, NULL, NULL),
+(7, 'FVS_TreeInit', 'Species', 'TEXT', NULL, NULL, NULL, NULL),
+(8, 'FVS_TreeInit', 'DBH', 'DOUBLE', NULL, '7442CF6C-5ED6-5B77-A671-246B8CFF8B83', NULL, NULL),
+(9, 'FVS_TreeInit', 'DG', 'DOUBLE', NULL, NULL, NULL, NULL),
+(10, 'FVS_TreeInit', 'Ht', 'DOUBLE', NULL, '6258B8C7-22CA-5EED-BEDF-BFBC5B0E2770', NULL, NULL),
+(11, 'FVS_TreeInit', 'HTG', 'DOUBLE', NULL, NULL, NULL, NULL),
+(12, 'FVS_TreeInit', 'HtTopK', 'DOUBLE', NULL, NULL, NULL, NULL),
+(13, 'FVS_TreeInit', 'CrRatio', 'LONG', NULL, '2E97FA15-B0C0-5E62-9C3E-0EE15A7CAD59', NULL, NULL),
+(14, 'FVS_TreeInit', 'Damage1', 'LONG', NULL, '331E8EE3-D8D7-5D73-947A-40F0AA93C437', NULL, NULL),
+(15, 'FVS_TreeInit', 'Severity1', 'LONG', NULL, NULL, NULL, NULL),
+(16, 'FVS_TreeInit', 'Damage2', 'LONG', NULL, NULL, NULL, NULL),
+(17, 'FVS_TreeInit', 'Severity2', 'LONG', NULL, NULL, NULL, NULL),
+(18, 'FVS_TreeInit', 'Damage3', 'LONG', 'Dwarf Mistletoe', '9209A48A-0761-582B-BFDC-0DEA24BF5C81', NULL, NULL),
+(19, 'FVS_TreeInit', 'Severity3', 'LONG', NULL, NULL, NULL, NULL),
+(20, 'FVS_TreeInit', 'TreeValue', 'LONG', NULL, NULL, NULL, NULL),
+(21, 'FVS_TreeInit', 'Prescription', 'LONG', NULL, NULL, NULL, NULL),
+(22, 'FVS_TreeInit', 'Age', 'LONG', NULL, '8B07222C-189F-5750-983B-770D270550E3', NULL, NULL),
+(23, 'FVS_TreeInit', 'Slope', 'LONG', NULL, NULL, NULL, NULL),
+(24, 'FVS_TreeInit', 'Aspect', 'LONG', NULL, NULL, NULL, NULL),
+(25, 'FVS_TreeInit', 'PV_Code', 'TEXT', NULL, NULL, NULL, NULL),
+(26, 'FVS_TreeInit', 'TopoCode', 'LONG', NULL, NULL, NULL, NULL),
+(27, 'FVS_TreeInit', 'SitePrep', 'LONG', NULL, NULL, NULL, NULL),
+(1, 'Groups', 'Compartment', 'TEXT', NULL, 'FEC5A2DD-C4BB-5A65-ACF0-4965A7742927', NULL, NULL);
+
+INSERT INTO FVSCrossWalk (FVSVariable, FVSCode, FVSLabel, CFIVariable, CFICode) VALUES
+('Forest_Type', '201', 'Douglas-fir', 'ForestClassification', '1'),
+('Forest_Type', '301', 'Western hemlock', 'ForestClassification', '2');
+
+INSERT INTO FVSDamageCodes (FVSDamageLabel, FVSDamageCode, CFICode) VALUES
+('Broken top', '96', '25'),
+('Dwarf mistletoe', '30', '41'),
+('Root disease', '60', '11');

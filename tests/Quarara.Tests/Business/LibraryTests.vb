@@ -16,7 +16,7 @@ Public Class LibraryTests
     <Test>
     Public Sub InitializerLoadsTheProjectAndPreloadsTheRules()
         Assert.That(Facade.ProjectID, [Is].EqualTo(SampleDatabase.SampleProjectID))
-        Assert.That(Facade.ProjectReservationCode, [Is].EqualTo("CR"))
+        Assert.That(Facade.ProjectReservationCode, [Is].EqualTo("0PCR"))
         Assert.That(Facade.ProjectReservationName, [Is].EqualTo("Cedar River Reservation"))
         Assert.That(Facade.CurrentMeasurementPeriod.PeriodYear, [Is].EqualTo(Year2))
         Assert.That(Facade.LastMeasurementPeriod.PeriodYear, [Is].EqualTo(Year1))

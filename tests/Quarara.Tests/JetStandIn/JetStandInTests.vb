@@ -91,7 +91,7 @@ Public Class JetStandInTests
 
     <Test>
     Public Sub YesNoColumnsReadAsBooleanAndMatchNo()
-        Assert.That(Command("UPDATE Reservations SET Reservations.TrustReservation = ? WHERE Reservations.ReservationCode = 'cr'", False).ExecuteNonQuery(), [Is].EqualTo(1))
+        Assert.That(Command("UPDATE Reservations SET Reservations.TrustReservation = ? WHERE Reservations.ReservationCode = '0pcr'", False).ExecuteNonQuery(), [Is].EqualTo(1))
         Using dr = Command("SELECT TrustReservation FROM Reservations WHERE TrustReservation = No").ExecuteReader()
             Assert.That(dr.Read(), [Is].True)
             Assert.That(dr.GetValue(0), [Is].TypeOf(Of Boolean))
