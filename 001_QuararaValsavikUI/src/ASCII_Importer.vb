@@ -393,8 +393,9 @@ Module ASCII_Importer
 #Region "Python Methods"
 
     ''' <summary>
-    ''' One shared, module-level buffer with slots 0 to 100. Values persist from line to line and
-    ''' across imports, so a slot that a line does not write still holds the previous value.
+    ''' The fields of the current line: a comma-separated line gives a new array of its fields; the
+    ''' fixed-width reader writes slots of this module-level buffer (0 to 100), where a slot it does
+    ''' not write still holds the previous value.
     ''' </summary>
     Private recordValues(100) As String 'This array will hold all of the parsed field values for checking after control is returned to the ASCIIUpload method.
     ''' <summary>
@@ -492,7 +493,8 @@ Module ASCII_Importer
                             Select Case recordTypeValue
                                 ' Arrays are reference types, so plotdata becomes the same array
                                 ' as recordValues, not a copy. SetPlotData later reads the header
-                                ' fields from whatever that array holds at that time.
+                                ' fields from whatever that array holds at that time (the header's
+                                ' own fields when each line is split into a new array).
                                 Case RecordType.PlotHeader 'plot header
                                     'get the plot data for saving used for measurement data
                                     plotdata = recordValues

@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Calculates a tree's form class for one period from the species' form class regression:
 ''' the diameter inside bark at the top of the first log as a percentage of DBH. Trees below the
-''' minimum DBH, and trees with no fitting regression, get 0.
+''' minimum DBH, and trees with no fitting regression, get 0. A coefficient A of -999 stands for
+''' the regression's default value (the form class, or for FLATHEAD1/2 the top diameter).
 ''' </summary>
 Public Class QuararaFormClassCalculator
 
@@ -81,7 +82,11 @@ Public Class QuararaFormClassCalculator
             Case "NWRO_EQUATION"
                 CalculatorEquation = "Round((A + B * DBH + C * DBH^2) / DBH, 3) * 100"
                 CalculatorEquationWithValues = String.Format("Round(({0} + {1} * {3} + {2} * {3}^2) / {3}, 3) * 100", a, b, c, dbh)
-                CalculatorFormClass = CInt(CSng(Math.Round((a + (b * dbh) + (c * dbh ^ 2)) / dbh, 3)) * 100)
+                If a <> -999 Then
+                    CalculatorFormClass = CInt(CSng(Math.Round((a + (b * dbh) + (c * dbh ^ 2)) / dbh, 3)) * 100)
+                Else
+                    CalculatorFormClass = RegressionCoefficients.DefaultValue
+                End If
             Case "BOFRPWEST"
                 CalculatorEquation = "Round((A + B * DBH + C * HT) / DBH, 3) * 100"
                 CalculatorEquationWithValues = String.Format("Round(({0} + {1} * {3} + {2} * {4}) / {3}, 3) * 100", a, b, c, dbh, ht)
@@ -90,12 +95,12 @@ Public Class QuararaFormClassCalculator
                 ' The top diameter is taken to whole inches before dividing.
                 CalculatorEquation = "Round(CInt(A + B * DBH) / DBH, 2) * 100"
                 CalculatorEquationWithValues = String.Format("Round(CInt({0} + {1} * {2}) / {2}, 2) * 100", a, b, dbh)
-                Dim topDiameter As Single = CSng(CInt(CSng(Math.Round(a + (b * dbh), 3))))
+                Dim topDiameter As Single = If(a <> -999, CSng(CInt(CSng(Math.Round(a + (b * dbh), 3)))), RegressionCoefficients.DefaultValue)
                 CalculatorFormClass = CSng(Math.Round(topDiameter / dbh, 2)) * 100
             Case "FLATHEAD2"
                 CalculatorEquation = "Round(CInt(A + B * DBH + C * HT) / DBH, 2) * 100"
                 CalculatorEquationWithValues = String.Format("Round(CInt({0} + {1} * {3} + {2} * {4}) / {3}, 2) * 100", a, b, c, dbh, ht)
-                Dim topDiameter As Single = CSng(CInt(CSng(Math.Round(a + (b * dbh) + (c * ht), 3))))
+                Dim topDiameter As Single = If(a <> -999, CSng(CInt(CSng(Math.Round(a + (b * dbh) + (c * ht), 3)))), RegressionCoefficients.DefaultValue)
                 CalculatorFormClass = CSng(Math.Round(topDiameter / dbh, 2)) * 100
         End Select
     End Sub

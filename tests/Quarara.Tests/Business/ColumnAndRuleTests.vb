@@ -18,7 +18,7 @@ Public Class ColumnAndRuleTests
         Dim columns = Facade.NewAppColumns()
         Dim history = Column(columns, "TreeMeasurements", "TreeHistory")
         Assert.That(history.TableID, [Is].EqualTo(10))
-        Assert.That(history.CodeList("4"), [Is].EqualTo("Dead"))
+        Assert.That(history.CodeList("4"), [Is].EqualTo("Thinned"))
         Assert.That(Column(columns, "TreeMeasurements", "DMUML").Active, [Is].False)
         history.Active = False
         Column(columns, "TreeMeasurements", "DMUML").Active = True

@@ -1,20 +1,27 @@
+Imports Mono.Data.Sqlite
 Imports Quarara.BradeLio
 Imports Quarara.Core.UI
 Imports Quarara.ProjectNavigator.UI.WinForms
 Imports Quarara.Valsavik.UI
 
 ''' <summary>
-''' The Processing tab of the CFI module as the program opens it over a copy of the sample project.
+''' The Processing tab of the CFI module as the program opens it over a copy of the sample project
+''' (in a folder of its own, where the exports go), and the processing steps run by the module's
+''' processor over the sample's plots. Expected values are worked out by hand from the formulas.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class ProcessingTests
 
     Private Context As QuararaApplicationContext
+    Private Folder As String
     Private DatabaseFile As String
 
     <SetUp>
     Public Sub OpenTheSampleProject()
-        DatabaseFile = SampleDatabase.Create()
+        Folder = Path.Combine(Path.GetTempPath(), "Processing-" & Guid.NewGuid().ToString())
+        Directory.CreateDirectory(Folder)
+        DatabaseFile = Path.Combine(Folder, "sample.mdb")
+        File.Move(SampleDatabase.Create(), DatabaseFile)
         NewCatalogue({SampleProjectID.ToString.ToUpper, JetConnectionString(DatabaseFile)})
         Context = StartProgram(0)
         Dim navigator = DirectCast(Context.ApplicationController.GetAppModuleByName("D8FD373C-CA52-4CD9-ACDE-B991429542E5"), ProjectNavigatorController)
@@ -26,12 +33,15 @@ Public Class ProcessingTests
     <TearDown>
     Public Sub CloseTheProgram()
         CloseProgram(Context)
-        Mono.Data.Sqlite.SqliteConnection.ClearAllPools()
-        For Each name In {DatabaseFile, DatabaseFile & "-wal", DatabaseFile & "-shm"}
-            File.Delete(name)
-        Next
+        SqliteConnection.ClearAllPools()
+        If Not File.Exists("/tmp/i8-keep") Then Directory.Delete(Folder, True)
     End Sub
 
+#Region "Helpers"
+
+    ''' <summary>
+    ''' The Processing tab, shown.
+    ''' </summary>
     Private Function ProcessingView() As CFIProcessingView
         Dim main = DirectCast(Context.MainForm, IMainForm)
         DirectCast(main, Form).Show()
@@ -41,22 +51,221 @@ Public Class ProcessingTests
         Return DirectCast(tabs.SelectedTab.Tag, CFIProcessingView)
     End Function
 
-    <Test>
-    Public Sub Scratch()
-        Dim view = ProcessingView()
-        FindControl(Of Button)(view, "MoveAllRightButton").PerformClick()
-        Dim steps = FindControl(Of TreeView)(view, "ProcessStepTreeView")
-        For Each n As TreeNode In steps.Nodes(0).Nodes
-            n.Checked = True
+    ''' <summary>
+    ''' Moves all plots to the selected list (unless none) and checks the named steps (all when none
+    ''' is named), then clicks Process; returns the log.
+    ''' </summary>
+    Private Function Process(view As CFIProcessingView, allPlots As Boolean, ParamArray steps As String()) As String
+        If allPlots Then FindControl(Of Button)(view, "MoveAllRightButton").PerformClick()
+        For Each node As TreeNode In FindControl(Of TreeView)(view, "ProcessStepTreeView").Nodes(0).Nodes
+            node.Checked = steps.Length = 0 OrElse steps.Contains(node.Text)
         Next
-        Dim pres = view.GetType().GetField("_Presenter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(view)
-        Dim proc = CType(pres.GetType().GetField("_PlotProcessor", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(pres), IProcessor)
-        Dim all As New System.Text.StringBuilder
-        AddHandler proc.Processing, Sub(s, e) all.AppendLine(s.GetType().Name & ": " & e.Message)
         FindControl(Of Button)(view, "ProcessButton").PerformClick()
-        File.WriteAllText("/tmp/i8-all.txt", all.ToString())
-        File.WriteAllText("/tmp/i8-log.txt", FindControl(Of TextBox)(view, "LogInfoTextBox").Text)
-        File.Copy("Logs/QuararaBradeLio.log", "/tmp/i8-applog.txt", True) : Mono.Data.Sqlite.SqliteConnection.ClearAllPools() : File.Copy(DatabaseFile, "/tmp/i8-after.mdb", True) : If File.Exists(DatabaseFile & "-wal") Then File.Copy(DatabaseFile & "-wal", "/tmp/i8-after.mdb-wal", True)
+        Return FindControl(Of TextBox)(view, "LogInfoTextBox").Text
+    End Function
+
+    ''' <summary>
+    ''' Runs the named steps over every plot of the current period with the module's processor, as the
+    ''' Process button does.
+    ''' </summary>
+    Private Sub RunSteps(ParamArray steps As String())
+        Dim controller = DirectCast(Context.ApplicationController.GetAppModuleByName(SampleProjectID.ToString.ToUpper), IVALSAVIKController)
+        Dim processor As New CFIProcessor(controller)
+        processor.SetCalculationType(CalculationMethodType.Calculation)
+        processor.SetTreeTrackingType(controller.ProjectTreeTracking)
+        Dim plots = controller.BusinessFacade.GetPlotNumberListForPeriod(controller.BusinessFacade.CurrentMeasurementPeriod.PeriodID)
+        processor.Process(plots, processor.GetProcessingStepList.Where(Function(s) steps.Contains(s.Name)).ToList)
     End Sub
+
+    Private Function Value(sql As String) As Object
+        Using cn As New SqliteConnection("Data Source=" & DatabaseFile)
+            cn.Open()
+            Using cm = cn.CreateCommand()
+                cm.CommandText = sql
+                Return cm.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+
+    Private Function Calculation(treeMeasKey As String, column As String) As Double
+        Return CDbl(Value($"SELECT {column} FROM TreeCalculations WHERE TreeMeasKey = '{treeMeasKey}'"))
+    End Function
+
+#End Region
+
+#Region "Jobs"
+
+    <Test>
+    Public Sub ProcessingAllPlotsAndStepsFillsTheTreeCalculationsAndPlotSummaries()
+        Dim log = Process(ProcessingView(), True)
+
+        Assert.That(log, Does.Contain("Loading Plots").And.Contain("Saving plot(s)").And.EndsWith("FINISHED PLOT PROCESSING"))
+        Assert.That(log, Does.Not.Contain("error"))
+        ' Douglas-fir, plot 1, 2014: measured height 112; form class (0.6 + 0.76 * 17.1 + 0.002 *
+        ' 17.1^2) / 17.1 = 0.829; SDI (17.1 / 10)^1.605 = 2.37.
+        Dim fir = "P000001-0001-02"
+        Assert.That(Calculation(fir, "CalcTotalHeight"), [Is].EqualTo(112))
+        Assert.That(Calculation(fir, "CalcFormClass"), [Is].EqualTo(83))
+        Assert.That(Calculation(fir, "CalcTreeSDI"), [Is].EqualTo(2.4).Within(0.0001))
+        Assert.That(Calculation(fir, "CalcCUFTGrossVol"), [Is].GreaterThan(0))
+        Assert.That(Calculation(fir, "CalcBDFTGrossVol"), [Is].GreaterThan(0))
+        Assert.That(Calculation(fir, "CalcGrnBioAboveGroundTotLB"), [Is].GreaterThan(0))
+        ' The 5.2-inch cedar is under the 9-inch board foot minimum.
+        Assert.That(Calculation("P000001-0003-02", "CalcCUFTGrossSecondMerchVol"), [Is].GreaterThan(0))
+        Assert.That(Calculation("P000001-0003-02", "CalcBDFTGrossVol"), [Is].EqualTo(0))
+        ' Live trees of plot 1 in 2014: 5 per acre at 1.595 sq ft and 20 per acre at 0.147 sq ft.
+        Assert.That(Value("SELECT TreesPerAcre FROM PlotSummaries WHERE PlotMeasKey = 'P000001-02' AND VolumeKey = 0"), [Is].EqualTo(25))
+        Assert.That(CDbl(Value("SELECT BasalAreaAcre FROM PlotSummaries WHERE PlotMeasKey = 'P000001-02' AND VolumeKey = 0")), [Is].EqualTo(10.915).Within(0.001))
+    End Sub
+
+    <Test>
+    Public Sub ProcessingWithNoPlotSelectedOnlySaysSo()
+        Dim log = Process(ProcessingView(), False)
+
+        Assert.That(log, Does.Contain("No plots selected").And.EndsWith("FINISHED PLOT PROCESSING"))
+        Assert.That(Value("SELECT COUNT(*) FROM TreeCalculations"), [Is].EqualTo(5))
+    End Sub
+
+    <Test>
+    Public Sub CancelInTheProgressDialogStopsTheRunBeforeTheNextPlot()
+        ' The user clicks Cancel while plot 1 is processed.
+        Dim watch As New Timer With {.Interval = 1}
+        AddHandler watch.Tick, Sub(sender, e)
+                                   Dim meter = Application.OpenForms.OfType(Of Quarara.Core.UI.WinForms.ProgressDialogForm).FirstOrDefault()
+                                   If meter IsNot Nothing AndAlso meter.PrimaryLabel.Text.StartsWith("Plot 1") Then
+                                       watch.Stop()
+                                       ClickButton(meter, "Cancel")
+                                   End If
+                               End Sub
+        watch.Start()
+        Dim log = Process(ProcessingView(), True)
+
+        Assert.That(log, Does.Contain("PROCESSING CANCELED.").And.EndsWith("FINISHED PLOT PROCESSING"))
+        Assert.That(Value("SELECT TreesPerAcre FROM PlotSummaries WHERE PlotMeasKey = 'P000003-01' AND VolumeKey = 0"), [Is].InstanceOf(Of DBNull))
+    End Sub
+
+    <Test>
+    Public Sub TheTunStepWritesTheReferenceTextTunAndBlockFilesBesideTheDatabase()
+        Process(ProcessingView(), True, "Generate CFI TUN")
+
+        ' One reference line per plot: plot, first record, last growing seasons (none for plot 3,
+        ' unmeasured in 2014), plot statuses and the growth period of the second measurement.
+        Dim reference = File.ReadAllLines(Path.Combine(Folder, "0PCR_CFI.REF"))
+        Assert.That(reference, [Is].EqualTo({"0000000001 00001 2003 2013 0001 0001 0010",
+                                              "0000000002 00007 2003 2013 0001 0001 0010",
+                                              "0000000003 00010 2003 0000 0001 0009 0010"}))
+        ' Ten records (six trees, four regeneration) of the Northwestern layout: the plot, 2 + 11 * 2
+        ' shorts and 13 * 2 singles.
+        Assert.That(File.ReadAllLines(Path.Combine(Folder, "0PCR_CFI.TXT")).Length, [Is].EqualTo(10))
+        Assert.That(New FileInfo(Path.Combine(Folder, "0PCR_CFI.NTU")).Length, [Is].EqualTo(10 * (4 + 24 * 2 + 26 * 4)))
+        Dim block = File.ReadAllLines(Path.Combine(Folder, "0PCR_CFI.BLK"))
+        Assert.That(block(0), Does.StartWith("202 (202) Douglas-fir"))
+        Assert.That(block(5), [Is].EqualTo("000       ALL SOFTWOOD SPECIES"))
+    End Sub
+
+    <Test>
+    Public Sub TheFvsStepFillsTheStandAndTreeTablesOfTheProjectDatabase()
+        Process(ProcessingView(), True, "Generate FVSDb")
+
+        Assert.That(Value("SELECT COUNT(*) FROM FVS_StandInit"), [Is].EqualTo(3))
+        Assert.That(Value("SELECT Groups FROM FVS_StandInit WHERE Stand_ID = 'PLT000001'"), [Is].EqualTo("Compartment_11  All_Plots"))
+        ' Forest classification 1 crosses to forest type 201; the 2014 site index of plot 1 is 120.
+        Assert.That(Value("SELECT Forest_Type FROM FVS_StandInit WHERE Stand_ID = 'PLT000001'"), [Is].EqualTo(201))
+        Assert.That(Value("SELECT Site_Index FROM FVS_StandInit WHERE Stand_ID = 'PLT000001'"), [Is].EqualTo(120))
+        ' Six trees, and the 2014 regeneration of plots 1 and 2: stems times 50 per acre.
+        Assert.That(Value("SELECT COUNT(*) FROM FVS_TreeInit WHERE Tree_ID > 0"), [Is].EqualTo(6))
+        Assert.That(Value("SELECT Tree_Count FROM FVS_TreeInit WHERE Stand_ID = 'PLT000001' AND Tree_ID = 0"), [Is].EqualTo(450))
+    End Sub
+
+    <Test>
+    Public Sub ImportAsciiAddsAndUpdatesPlotsTreesAndRegeneration()
+        Dim view = ProcessingView()
+        Dim data = Path.Combine(Folder, "plots.csv")
+        File.WriteAllLines(data, {
+            "0,C471D7CF-EF79-582D-AF7C-7906F2034053,2,1,7,23,2014,1,GH",
+            "1,A0C47DD7-799D-57B1-A008-02EAA8B09BD1,11,2,1,15,180,2,1240,TSHE/GASH,80,,,,,,,,,1,100,,75,,12,,Remeasured",
+            "2,7DB4B29F-76CB-5656-B5F9-7D68A39D3210,1,1,202,-1,0,0,-1,142,173,-1,0,0,-1,55,65,-1,98,114,-1,-1,0,0,0,0,0,0,-1,-1,40,45,-1,-1,-1,-1,-1,Top checked",
+            "3,539B8D05-3B60-57A0-BDF5-BA9C56796491,1,202,10,7,2,New regen",
+            "0,A0A10334-74C1-56C8-A8CA-927D0F332FF6,2,4,7,24,2014,1,GH",
+            "1,EB39E5DE-3A4A-59AF-AE44-554F6B472F33,14,2,1,20,90,2,1100,TSHE/GASH,60,,,,,,,,,1,100,,40,,12,,New plot",
+            "2,83033CD9-ACC2-5325-BE06-6E3021ACC1D3,1,1,351,-1,-1,0,-1,-1,112,-1,-1,0,-1,-1,35,-1,-1,68,-1,-1,0,0,0,0,0,0,-1,-1,-1,40,-1,-1,-1,-1,-1,"})
+        WhenShown("Open", Sub(dialog)
+                              AllControls(dialog).OfType(Of ComboBox).Where(Function(c) c.GetType() Is GetType(ComboBox)).OrderBy(Function(c) c.Top).First().Text = "plots.csv"
+                              ClickButton(dialog, "Open")
+                          End Sub)
+        FindControl(Of ToolStrip)(view, "ToolStrip1").Items("ImportASCIIToolStripButton").PerformClick()
+
+        Assert.That(Value("SELECT StandAge || ' ' || PlotRemarks FROM PlotMeasurements WHERE PlotMeasKey = 'P000001-02'"), [Is].EqualTo("75 Remeasured"))
+        Assert.That(Value("SELECT IDBH || ' ' || TotalHeight FROM TreeMeasurements WHERE TreeMeasKey = 'P000001-0001-02'"), [Is].EqualTo("173 114"))
+        Assert.That(Value("SELECT StemCount FROM RegenMeasurements WHERE RegenMeasKey = 'P000001-02-1-202-10'"), [Is].EqualTo(7))
+        Assert.That(Value("SELECT IDBH FROM TreeMeasurements WHERE TreeMeasKey = 'P000004-0001-02'"), [Is].EqualTo(112))
+    End Sub
+
+#End Region
+
+#Region "Rules the steps rest on"
+
+    <Test>
+    Public Sub DiameterIsTheMeasuredTenthsOfLiveTreesOnMeasuredPlots()
+        RunSteps("Populate DBH")
+
+        ' IDBH 171: 17.1 inches, basal area 0.00545415 * 17.1^2 = 1.595 sq ft.
+        Assert.That(Calculation("P000001-0001-02", "CalcDBH"), [Is].EqualTo(17.1).Within(0.0001))
+        Assert.That(Calculation("P000001-0001-02", "CalcBA"), [Is].EqualTo(1.595).Within(0.0001))
+        ' History 4 (thinned) is not live; plot 3 has status 9 in 2014, so it was not measured.
+        Assert.That(Calculation("P000001-0002-02", "CalcDBH"), [Is].EqualTo(0))
+        Assert.That(Calculation("P000003-0001-02", "CalcDBH"), [Is].EqualTo(0))
+    End Sub
+
+    <Test>
+    Public Sub PerAcreExpansionFollowsEachTreesMinorPlotOnEveryPlot()
+        RunSteps("Set Per Acre Expansion")
+
+        Assert.That(Calculation("P000001-0003-02", "PerAcreExpansion"), [Is].EqualTo(20))
+        Assert.That(Calculation("P000003-0001-02", "PerAcreExpansion"), [Is].EqualTo(5))
+        ' No minor plot recorded.
+        Assert.That(Calculation("P000001-0003-01", "PerAcreExpansion"), [Is].EqualTo(0))
+    End Sub
+
+    <Test>
+    Public Sub SiteIndexComesFromThePlotsSiteTreeByTheSpeciesEquation()
+        RunSteps("Calculate Site Index")
+
+        ' NC128, Douglas-fir: (4.5 + 98) (1 - e^(-0.02 * 55))^-0.5 = 125.5 and for 112 ft at 65 years
+        ' 136.6; Meyer, ponderosa pine: 0.9 * 105 = 94.5 at 90 years (class 9, half to even) and
+        ' 0.85 * 110 = 93.5 at 100; RA1, red alder: 49.07 and 49.97.
+        Dim siteIndex = Function(key As String) Value($"SELECT CalcSiteIndex FROM PlotMeasurements WHERE PlotMeasKey = '{key}'")
+        Assert.That({siteIndex("P000001-01"), siteIndex("P000001-02"), siteIndex("P000002-01"), siteIndex("P000002-02"), siteIndex("P000003-01"), siteIndex("P000003-02")},
+                    [Is].EqualTo({125, 137, 94, 94, 49, 50}))
+    End Sub
+
+    <Test>
+    Public Sub StandDensityIndexFollowsThePlotType()
+        RunSteps("Populate DBH", "Set Per Acre Expansion", "Calculate SDI")
+
+        ' Fixed radius plot 1: (17.1 / 10)^1.605 = 2.37. Variable radius plot 3, 2004: 5 per acre /
+        ' 0.422 sq ft * 8.8 in / 40.2717 = 2.59.
+        Assert.That(Calculation("P000001-0001-02", "CalcTreeSDI"), [Is].EqualTo(2.4).Within(0.0001))
+        Assert.That(Calculation("P000003-0001-01", "CalcTreeSDI"), [Is].EqualTo(2.6).Within(0.0001))
+    End Sub
+
+    <Test>
+    Public Sub FuelLoadsOfEachTransectComeFromItsTalliesAndPieces()
+        RunSteps("Calculate Fuels")
+
+        ' Transect 1, 30 percent slope (factor 1.044): 1-hour 11.64 * 10 * 0.0151 * 0.48 * 1.13 *
+        ' 1.044 / 6 = 0.166; sound piece 11.64 * 5^2 * 0.4 * 1.044 / 50 = 2.431, rotten 11.64 * 4^2 * 0.3
+        ' * 1.044 / 50 = 1.167; total with 10-hour 0.952 and 100-hour 2.527: 7.242.
+        Dim load = Function(column As String, transect As Integer) CDbl(Value($"SELECT {column} FROM FuelsTransects WHERE TransectNumber = {transect}"))
+        Assert.That(load("TransectTons1Hour", 1), [Is].EqualTo(0.1659).Within(0.0001))
+        Assert.That(load("TransectTons1000SHour", 1), [Is].EqualTo(2.4305).Within(0.0001))
+        Assert.That(load("TransectTons1000RHour", 1), [Is].EqualTo(1.1666).Within(0.0001))
+        Assert.That(load("TransectTotalTonsAcre", 1), [Is].EqualTo(7.2423).Within(0.0001))
+        ' Transect 2 has no lengths or slope: 6 ft for 1-hour fuels, 11.64 * 4 * 0.0151 * 0.48 * 1.13 / 6.
+        Assert.That(load("TransectTons1Hour", 2), [Is].EqualTo(0.0636).Within(0.0001))
+        Assert.That(load("TransectAverageDuffDepth", 2), [Is].EqualTo(1))
+    End Sub
+
+#End Region
 
 End Class
