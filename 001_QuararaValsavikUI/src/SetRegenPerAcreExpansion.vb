@@ -81,9 +81,9 @@ Public Class SetRegenPerAcreExpansion : Inherits ProcessingStepBase
 
                 End If
 
-                If CurrentRegen.LogElements.ContainsKey("PerAcreExpansion") Then
+                If CurrentRegen.CalcElements.ContainsKey("PerAcreExpansion") Then
 
-                    CurrentRegen.ChangeElement("PerAcreExpansion", Processor.PerAcreExpansionList(slopeCode).ToString())
+                    CurrentRegen.ChangeCalcElement("PerAcreExpansion", Processor.PerAcreExpansionList(slopeCode).ToString())
 
                 End If
 

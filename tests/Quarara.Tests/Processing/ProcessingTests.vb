@@ -218,13 +218,15 @@ Public Class ProcessingTests
     End Sub
 
     <Test>
-    Public Sub PerAcreExpansionFollowsEachTreesMinorPlotOnEveryPlot()
+    Public Sub PerAcreExpansionFollowsTheMinorPlotOnEveryPlot()
         RunSteps("Set Per Acre Expansion")
 
         Assert.That(Calculation("P000001-0003-02", "PerAcreExpansion"), [Is].EqualTo(20))
         Assert.That(Calculation("P000003-0001-02", "PerAcreExpansion"), [Is].EqualTo(5))
         ' No minor plot recorded.
         Assert.That(Calculation("P000001-0003-01", "PerAcreExpansion"), [Is].EqualTo(0))
+        ' Regeneration on minor plot 2 (the sample holds 50).
+        Assert.That(Value("SELECT PerAcreExpansion FROM RegenCalculations WHERE RegenMeasKey = 'P000001-01-2-242-3'"), [Is].EqualTo(20))
     End Sub
 
     <Test>
