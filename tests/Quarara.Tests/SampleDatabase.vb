@@ -33,6 +33,20 @@ Public Module SampleDatabase
         Return file
     End Function
 
+    ''' <summary>
+    ''' The first value a query gives on a project database the program may have open: in WAL mode, as
+    ''' the program's connections keep it (another mode would wait for them).
+    ''' </summary>
+    Public Function Scalar(file As String, sql As String) As Object
+        Using cn As New SqliteConnection("Data Source=" & file & ";Journal Mode=WAL")
+            cn.Open()
+            Using cm = cn.CreateCommand()
+                cm.CommandText = sql
+                Return cm.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+
     Public Function JetConnectionString(file As String) As String
         Return "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & file
     End Function

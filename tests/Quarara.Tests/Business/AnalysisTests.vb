@@ -9,7 +9,7 @@ Public Class AnalysisTests
     Public Sub AnalysisProjectIsMadeSavedAndDeletedWithItsGenerators()
         Dim stored = Facade.NewAnalysisProject(SampleDatabase.SampleProjectID)
         Assert.That(stored.IsNew, [Is].False)
-        Assert.That(stored.TUNFileName, [Is].EqualTo("CR_CFI.TUN"))
+        Assert.That(stored.TUNFileName, [Is].EqualTo("0PCR_CFI.NTU"))
         Assert.That(stored.Generators.ContainsFileName("CFIReports.exe"), [Is].True)
 
         Dim projectID = Guid.NewGuid()

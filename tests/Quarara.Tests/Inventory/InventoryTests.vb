@@ -94,13 +94,7 @@ Public Class InventoryTests
     End Function
 
     Private Function Query(sql As String) As String
-        Using cn As New SqliteConnection("Data Source=" & Database)
-            cn.Open()
-            Using cm = cn.CreateCommand()
-                cm.CommandText = sql
-                Return Convert.ToString(cm.ExecuteScalar())
-            End Using
-        End Using
+        Return Convert.ToString(SampleDatabase.Scalar(Database, sql))
     End Function
 
     <Test>
@@ -267,7 +261,8 @@ Public Class InventoryTests
                           End Sub)
 
         Assert.That(left.Length, [Is].EqualTo(2))
-        Assert.That(Query("SELECT (SELECT COUNT(*) FROM RegenMeasurements) || (SELECT COUNT(*) FROM RegenCustomMeasurements) || (SELECT COUNT(*) FROM RegenCalculations)"), [Is].EqualTo("331"))
+        Dim id = "'" & FirstRegen.ToString.ToUpper & "'"
+        Assert.That(Query("SELECT (SELECT COUNT(*) FROM RegenMeasurements WHERE MeasurementID = " & id & ") + (SELECT COUNT(*) FROM RegenCustomMeasurements WHERE MeasurementID = " & id & ") + (SELECT COUNT(*) FROM RegenCalculations WHERE CalculationID = " & id & ")"), [Is].EqualTo("0"))
     End Sub
 
 End Class

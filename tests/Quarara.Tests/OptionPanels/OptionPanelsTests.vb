@@ -29,13 +29,7 @@ Public Class OptionPanelsTests
     End Sub
 
     Private Function Scalar(sql As String) As Object
-        Using cn As New SqliteConnection("Data Source=" & Database)
-            cn.Open()
-            Using cm = cn.CreateCommand()
-                cm.CommandText = sql
-                Return cm.ExecuteScalar()
-            End Using
-        End Using
+        Return SampleDatabase.Scalar(Database, sql)
     End Function
 
     ''' <summary>

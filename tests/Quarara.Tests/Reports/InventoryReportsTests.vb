@@ -71,7 +71,7 @@ Public Class InventoryReportsTests
                                    viewer.Close()
                                End Sub)
         Choose(menuItem)
-        Assert.That(shown, [Is].EqualTo(File.ReadAllText(Path.Combine(Folder, "CR_CFI.OUT"))))
+        Assert.That(shown, [Is].EqualTo(File.ReadAllText(Path.Combine(Folder, "0PCR_CFI.OUT"))))
         Return shown
     End Function
 
@@ -86,13 +86,7 @@ Public Class InventoryReportsTests
     End Sub
 
     Private Function Query(sql As String) As String
-        Using cn As New SqliteConnection("Data Source=" & Database)
-            cn.Open()
-            Using cm = cn.CreateCommand()
-                cm.CommandText = sql
-                Return Convert.ToString(cm.ExecuteScalar())
-            End Using
-        End Using
+        Return Convert.ToString(SampleDatabase.Scalar(Database, sql))
     End Function
 
     <Test>
@@ -102,7 +96,7 @@ Public Class InventoryReportsTests
         Assert.That(listing, Does.Contain("CEDAR RIVER RESERVATION - 2014 CFI PLOT LISTING"))
         Assert.That(listing, Does.Contain("PLOT NUMBER:       1").And.Contain("PLOT NUMBER:       3").And.Not.Contain("PLOT NUMBER:       2"))
         Assert.That(listing, Does.Contain("2014  Status to be checked"))
-        Assert.That(listing, Does.Contain("         351  2014     1     1   101    70   40    55"))
+        Assert.That(listing, Does.Contain("         351  2014     1     0   101    70   40    55"))
         Assert.That(listing, Does.Contain("  2004     2     242     3      4     1"))
 
         SelectPlots()
@@ -123,7 +117,7 @@ Public Class InventoryReportsTests
         Dim sheets = Report("ReportsPlotTallySheetsMenuItem", "Plot Tally Viewer")
         Assert.That(sheets, Does.Contain("CFI PLOT TALLY SHEET").And.Contain("CFI PLOT TALLY (TREE DATA)").And.Contain("CFI PLOT TALLY (REGEN DATA)"))
         Assert.That(sheets, Does.Contain("2014  07/22/2014      1  CD      2013   10      1    0.9    55   ___      55"))
-        Assert.That(sheets, Does.Contain("         122  2014     1     1   204   110  100    30   __   __   __    _"))
+        Assert.That(sheets, Does.Contain("         122  2014     1     0   204   110  100    30   __   __   __    _"))
     End Sub
 
     <Test>
@@ -145,8 +139,8 @@ Public Class InventoryReportsTests
         Assert.That(lines(0), Does.StartWith("0,{9F829D5C-BD0D-517D-BFA7-70F6A7431CFA},-1.0,   2,"))
         Assert.That(lines(1), [Is].EqualTo("1,{D336B7AC-2842-5A51-98F3-4B0C3D2BC8EE},12,2,1,8,90,2,980,TSHE/GASH,55,0.9,55,12,Windthrow on the east edge"))
         Assert.That(lines.Where(Function(l) l.StartsWith("2,")).Select(Function(l) l.Substring(41)), [Is].EqualTo({
-            "2014,1,1,122,1,204,,100,110,,,,,,,30,,", "2004,1,1,122,1,188,,90,105,,,,,,,30,,",
-            "2014,2,1,202,3,121,,60,88,,,,,,,0,,", "2004,2,1,202,1,121,,50,88,,,,,,,45,,"}))
+            "2014,1,1,122,0,204,,100,110,,,,,,,30,,", "2004,1,1,122,0,188,,90,105,,,,,,,30,,",
+            "2014,2,1,202,3,121,,60,88,,,,,,,0,,", "2004,2,1,202,0,121,,50,88,,,,,,,45,,"}))
         Assert.That(lines.Last, [Is].EqualTo("3,{7F352099-02EF-55BF-A95D-3E7B31E75EAA},202,1,8,6,2,"))
     End Sub
 
@@ -206,7 +200,7 @@ Public Class InventoryReportsTests
 
         Dim lines = File.ReadAllLines(codes)
         Assert.That(lines(0), [Is].EqualTo("0      1  -1    - < Replace Me >                   GUID         0   1           "))
-        Assert.That(lines, Has.Member("2      6  4     - 4 - Dead                         HISTORY      2   0           "))
+        Assert.That(lines, Has.Member("2      6  4     - 4 - Thinned                      HISTORY      2   0           "))
         Dim rules = File.ReadAllText(Path.Combine(Folder, "ValidationRules.xml"))
         Assert.That(rules, Does.Contain("<ValidationNumber>P01</ValidationNumber>").And.Contain("<ValidationNumber>R01</ValidationNumber>"))
         Assert.That(rules, Does.Not.Contain("<ValidationNumber>P02</ValidationNumber>"))

@@ -48,26 +48,18 @@ Public Class ValsavikModuleTests
     ''' project ID), and adds its link to the catalogue.
     ''' </summary>
     Private Sub LinkProject(catalog As SqliteConnection, projectID As Guid, change As String)
-        Dim root = New DirectoryInfo(TestContext.CurrentContext.TestDirectory)
-        While Not Directory.Exists(Path.Combine(root.FullName, "014_QuararaBusinessValsavik"))
-            root = root.Parent
-        End While
-        Dim db = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".mdb")
+        Dim db = SampleDatabase.Create()
         Databases.Add(db)
-        Using cn As New SqliteConnection("Data Source=" & db)
-            cn.Open()
-            Using cm = cn.CreateCommand()
-                For Each script In {"ProjectDatabase.sql", "SampleData.sql"}
-                    cm.CommandText = File.ReadAllText(Path.Combine(root.FullName, "014_QuararaBusinessValsavik", "src", "Schema", script))
-                    cm.ExecuteNonQuery()
-                Next
-                If change <> String.Empty Then
+        If change <> String.Empty Then
+            Using cn As New SqliteConnection("Data Source=" & db)
+                cn.Open()
+                Using cm = cn.CreateCommand()
                     cm.CommandText = change
                     cm.Parameters.AddWithValue("@id", projectID.ToString.ToUpper)
                     cm.ExecuteNonQuery()
-                End If
+                End Using
             End Using
-        End Using
+        End If
         Using cm = catalog.CreateCommand()
             cm.CommandText = "INSERT INTO Projects VALUES (@id, 'Quarara.Valsavik.UI', 'System.Data.OleDb', @cs, '')"
             cm.Parameters.AddWithValue("@id", projectID.ToString.ToUpper)
