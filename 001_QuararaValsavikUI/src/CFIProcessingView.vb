@@ -199,8 +199,8 @@ Public Class CFIProcessingView
 
         Select Case _Presenter.ProcessMethod
             Case ProcessMethodEnum.NewMethod
-                ' The root node has no Tag, so checking it passes Nothing.
-                _Presenter.OnProcessStepCheckChanged(CType(e.Node.Tag, IProcessStep))
+                ' The root node carries no step, so checking it selects none.
+                If e.Node.Tag IsNot Nothing Then _Presenter.OnProcessStepCheckChanged(CType(e.Node.Tag, IProcessStep))
             Case ProcessMethodEnum.OldMethod
                 ' Index is the node's position among its siblings, not its position in the whole
                 ' tree.

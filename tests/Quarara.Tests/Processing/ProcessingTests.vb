@@ -121,6 +121,19 @@ Public Class ProcessingTests
     End Sub
 
     <Test>
+    Public Sub CheckingTheStepTreesRootSelectsNoStep()
+        Dim view = ProcessingView()
+        Dim volumes = "SELECT COUNT(*) FROM TreeCalculations WHERE CalcCuFtTotalVol > 0"
+        Dim before = Value(volumes)
+        FindControl(Of TreeView)(view, "ProcessStepTreeView").Nodes(0).Checked = True
+        FindControl(Of Button)(view, "MoveAllRightButton").PerformClick()
+        FindControl(Of Button)(view, "ProcessButton").PerformClick()
+
+        Assert.That(FindControl(Of TextBox)(view, "LogInfoTextBox").Text, Does.EndWith("FINISHED PLOT PROCESSING"))
+        Assert.That(Value(volumes), [Is].EqualTo(before))
+    End Sub
+
+    <Test>
     Public Sub CancelInTheProgressDialogStopsTheRunBeforeTheNextPlot()
         ' The user clicks Cancel while plot 1 is processed.
         Dim watch As New Timer With {.Interval = 1}
