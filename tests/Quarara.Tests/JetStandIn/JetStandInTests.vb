@@ -1,6 +1,5 @@
 Imports System.Data
 Imports System.Data.OleDb
-Imports Mono.Data.Sqlite
 
 ''' <summary>
 ''' Jet rules kept by the OleDb stand-in (stubs/OleDb), run on a fresh copy of the sample project
@@ -9,27 +8,13 @@ Imports Mono.Data.Sqlite
 <TestFixture>
 Public Class JetStandInTests
 
-    Private Shared ReadOnly SampleProjectID As New Guid("0F8FAD5B-D9CB-469F-A165-70867728950E")
     Private _File As String
     Private _Connection As OleDbConnection
 
     <SetUp>
     Public Sub CreateSampleDatabase()
-        Dim root = New DirectoryInfo(TestContext.CurrentContext.TestDirectory)
-        While Not Directory.Exists(Path.Combine(root.FullName, "014_QuararaBusinessValsavik"))
-            root = root.Parent
-        End While
-        _File = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".mdb")
-        Using cn As New SqliteConnection("Data Source=" & _File)
-            cn.Open()
-            For Each script In {"ProjectDatabase.sql", "SampleData.sql"}
-                Using cm = cn.CreateCommand()
-                    cm.CommandText = File.ReadAllText(Path.Combine(root.FullName, "014_QuararaBusinessValsavik", "src", "Schema", script))
-                    cm.ExecuteNonQuery()
-                End Using
-            Next
-        End Using
-        _Connection = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _File)
+        _File = SampleDatabase.Create()
+        _Connection = New OleDbConnection(SampleDatabase.JetConnectionString(_File))
         _Connection.Open()
     End Sub
 
