@@ -12,7 +12,6 @@ Imports Quarara.Valsavik.UI
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class ValsavikModuleTests
 
-    Private Shared ReadOnly SampleProjectID As New Guid("0F8FAD5B-D9CB-469F-A165-70867728950E")
     Private Shared ReadOnly SecondProjectID As New Guid("6B8D0F2A-4C6E-4A8B-9D1F-3A5C7E9B1D3F")
 
     Private WithEvents DialogTimer As New Timer With {.Interval = 100}
@@ -22,16 +21,8 @@ Public Class ValsavikModuleTests
     <SetUp>
     Public Sub LinkSampleProjects()
         Messages.Clear()
-        File.Delete("AppCatalog.db")
-        Using cn As New SqliteConnection("Data Source=AppCatalog.db")
-            cn.Open()
-            Using cm = cn.CreateCommand()
-                cm.CommandText = File.ReadAllText("AppCatalog.sql")
-                cm.ExecuteNonQuery()
-            End Using
-            LinkProject(cn, SampleProjectID, String.Empty)
-            LinkProject(cn, SecondProjectID, "UPDATE Projects SET ProjectID = @id, Description = 'Birch Creek CFI'; UPDATE ProjectMeasurementPeriods SET ProjectID = @id; UPDATE Plots SET ProjectID = @id;")
-        End Using
+        NewCatalogue({SampleProjectID.ToString.ToUpper, JetConnectionString(NewProject(SampleProjectID, String.Empty))},
+                     {SecondProjectID.ToString.ToUpper, JetConnectionString(NewProject(SecondProjectID, "UPDATE Projects SET ProjectID = @id, Description = 'Birch Creek CFI'; UPDATE ProjectMeasurementPeriods SET ProjectID = @id; UPDATE Plots SET ProjectID = @id;"))})
     End Sub
 
     <TearDown>
@@ -45,9 +36,9 @@ Public Class ValsavikModuleTests
 
     ''' <summary>
     ''' Makes a project database from the sample scripts, changed by the given SQL (@id is the
-    ''' project ID), and adds its link to the catalogue.
+    ''' project ID).
     ''' </summary>
-    Private Sub LinkProject(catalog As SqliteConnection, projectID As Guid, change As String)
+    Private Function NewProject(projectID As Guid, change As String) As String
         Dim db = SampleDatabase.Create()
         Databases.Add(db)
         If change <> String.Empty Then
@@ -60,13 +51,8 @@ Public Class ValsavikModuleTests
                 End Using
             End Using
         End If
-        Using cm = catalog.CreateCommand()
-            cm.CommandText = "INSERT INTO Projects VALUES (@id, 'Quarara.Valsavik.UI', 'System.Data.OleDb', @cs, '')"
-            cm.Parameters.AddWithValue("@id", projectID.ToString.ToUpper)
-            cm.Parameters.AddWithValue("@cs", "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db)
-            cm.ExecuteNonQuery()
-        End Using
-    End Sub
+        Return db
+    End Function
 
     ''' <summary>
     ''' Runs the program (ProgramStart.RunProgram), answering its message boxes meanwhile.
