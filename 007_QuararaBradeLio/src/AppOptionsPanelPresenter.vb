@@ -1,4 +1,3 @@
-Imports System.Configuration
 Imports System.Data.Common
 Imports System.Windows.Forms
 Imports Quarara.Core.UI.WinForms
@@ -118,7 +117,7 @@ Public Class AppOptionsPanelPresenter
     End Sub
 
     Public Sub Save()
-        Using cn As DbConnection = OpenModuleCatalog()
+        Using cn As DbConnection = QuararaApplicationContext.OpenApplicationCatalog()
             For Each appModule As Core.UI.ModuleCatalogItem In PresenterModuleCatalog
                 appModule.Save(cn)
             Next
@@ -135,7 +134,7 @@ Public Class AppOptionsPanelPresenter
 
     Private Sub LoadModuleCatalog()
         PresenterModuleCatalog.Clear()
-        Using cn As DbConnection = OpenModuleCatalog()
+        Using cn As DbConnection = QuararaApplicationContext.OpenApplicationCatalog()
             Using cm As DbCommand = cn.CreateCommand
                 cm.CommandText = "SELECT ID, Name, Description, EntryPoint FROM Modules"
                 Using dr As DbDataReader = cm.ExecuteReader
@@ -146,15 +145,4 @@ Public Class AppOptionsPanelPresenter
             End Using
         End Using
     End Sub
-
-    ''' <summary>
-    ''' The application catalogue, as the program's configuration names it.
-    ''' </summary>
-    Private Function OpenModuleCatalog() As DbConnection
-        Dim catalog As ConnectionStringSettings = ConfigurationManager.ConnectionStrings("Quarara.BradeLio.My.MySettings.AppCatalogConnectionString")
-        Dim cn As DbConnection = DbProviderFactories.GetFactory(catalog.ProviderName).CreateConnection()
-        cn.ConnectionString = catalog.ConnectionString
-        cn.Open()
-        Return cn
-    End Function
 End Class

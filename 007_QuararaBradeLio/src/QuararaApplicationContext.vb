@@ -60,9 +60,7 @@ Public Class QuararaApplicationContext
         Dim catalog As ConnectionStringSettings = ConfigurationManager.ConnectionStrings("Quarara.BradeLio.My.MySettings.AppCatalogConnectionString")
         Dim catalogBuilder As New Data.Common.DbConnectionStringBuilder With {.ConnectionString = catalog.ConnectionString}
         If IO.File.Exists(CStr(catalogBuilder("Data Source"))) Then Return
-        Using cn As Data.Common.DbConnection = Data.Common.DbProviderFactories.GetFactory(catalog.ProviderName).CreateConnection()
-            cn.ConnectionString = catalog.ConnectionString
-            cn.Open()
+        Using cn As Data.Common.DbConnection = OpenApplicationCatalog()
             Using cm As Data.Common.DbCommand = cn.CreateCommand()
                 cm.CommandText = IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AppCatalog.sql"))
                 cm.ExecuteNonQuery()
@@ -70,6 +68,17 @@ Public Class QuararaApplicationContext
         End Using
         Logger.Info($"Application catalogue {catalogBuilder("Data Source")} created.")
     End Sub
+
+    ''' <summary>
+    ''' An open connection to the application catalogue, as the program's configuration names it.
+    ''' </summary>
+    Friend Shared Function OpenApplicationCatalog() As Data.Common.DbConnection
+        Dim catalog As ConnectionStringSettings = ConfigurationManager.ConnectionStrings("Quarara.BradeLio.My.MySettings.AppCatalogConnectionString")
+        Dim cn As Data.Common.DbConnection = Data.Common.DbProviderFactories.GetFactory(catalog.ProviderName).CreateConnection()
+        cn.ConnectionString = catalog.ConnectionString
+        cn.Open()
+        Return cn
+    End Function
 
     Public Overrides Sub SetUpMainForm()
         MyBase.SetUpMainForm()
