@@ -12,6 +12,7 @@ Namespace Global.System.Data.OleDb
 
         Private Const GuidPattern As String = "[0-9A-Fa-f]{8}-[0-9A-Fa-f]{4}-[0-9A-Fa-f]{4}-[0-9A-Fa-f]{4}-[0-9A-Fa-f]{12}"
         Private Const Name As String = "(?:\[[^\]]+\]|\w+)"
+        Private Const WholeNumberTypes As String = "Byte|TinyInt|Integer1|Short|SmallInt|Integer2|Integer|Int|Long|Integer4|Counter|AutoIncrement"
         Private Const Options As RegexOptions = RegexOptions.IgnoreCase Or RegexOptions.Singleline
 
         ''' <summary>
@@ -174,8 +175,9 @@ Namespace Global.System.Data.OleDb
         ''' <summary>
         ''' A value as the project database stores it. Text that is a GUID (with or without braces)
         ''' is kept as the GUID, so it matches the stored GUIDs as Jet's GUID comparison does; text
-        ''' given for a parameter declared DateTime, and any value for one declared Bit, is converted to
-        ''' that type first, as Jet does (text that is a number is a date serial: -1 is 1899-12-29).
+        ''' given for a parameter declared DateTime or a number type, and any value for one declared Bit,
+        ''' is converted to that type first, as Jet does (text that is a number is a date serial: -1 is
+        ''' 1899-12-29); text that is no number, '' included, is refused for a number type, as Jet refuses it.
         ''' </summary>
         Friend Shared Function Stored(value As Object, Optional declaredType As String = "") As Object
             Dim parsed As Date
@@ -186,6 +188,10 @@ Namespace Global.System.Data.OleDb
                 ElseIf Date.TryParse(CStr(value), parsed) Then
                     value = parsed
                 End If
+            End If
+            If TypeOf value Is String AndAlso Regex.IsMatch(declaredType, "^(" & WholeNumberTypes & "|Single|Real|Float4|IEEESingle|Double|Float|Float8|IEEEDouble|Number|Currency|Money|Decimal|Numeric|Dec)$", Options) Then
+                If Not Double.TryParse(CStr(value), NumberStyles.Float, CultureInfo.InvariantCulture, serial) Then Throw New OleDbException("Data type mismatch in criteria expression.")
+                value = If(Regex.IsMatch(declaredType, "^(" & WholeNumberTypes & ")$", Options), CObj(CLng(serial)), serial)
             End If
             If value IsNot Nothing AndAlso Not TypeOf value Is DBNull AndAlso Regex.IsMatch(declaredType, "^(Bit|YesNo)$", Options) Then value = CBool(value)
             If value Is Nothing Then Return DBNull.Value

@@ -211,6 +211,29 @@ Public Class InventoryTests
     End Sub
 
     <Test>
+    Public Sub TheRegenerationEditorShowsTheSaveErrorForASpeciesCodeThatIsNoNumberAndStoresNothing()
+        Dim view = OpenInventory()
+        Dim shown As New List(Of String)
+        EditPlot(view, 1, Sub(form)
+                              ShowTab(form, "PlotRegenTabPage")
+                              Click(form, "RegenAddButton")
+                              Dim regen = Editor(Of RegenItemEditView)(form)
+                              Enter(regen, "SpeciesCodeMaskedTextBox", "DF")
+                              Enter(regen, "IDBHMaskedTextBox", "7")
+                              Enter(regen, "StemCountMaskedTextBox", "5")
+                              WhenShown("Regen Record Save Error", Sub(box)
+                                                                       shown.Add(box.Text)
+                                                                       ClickButton(box, "OK")
+                                                                   End Sub)
+                              WhenShown("Save Regen Item Changes", Sub(box) ClickButton(box, "No"))
+                              Click(regen, "OKButton")
+                          End Sub)
+
+        Assert.That(shown, [Is].EqualTo({"Regen Record Save Error"}))
+        Assert.That(Query("SELECT COUNT(*) FROM RegenMeasurements WHERE SpeciesCode = 'DF'"), [Is].EqualTo("0"))
+    End Sub
+
+    <Test>
     Public Sub ClosingAChangedPlotAsksToSaveAndYesSavesIt()
         Dim view = OpenInventory()
         Dim asked As New List(Of String)
