@@ -146,6 +146,21 @@ Public Class InventoryTests
     End Sub
 
     <Test>
+    Public Sub APlotSaveKeepsTheColumnsThatHeldNoValueNull()
+        Dim view = OpenInventory()
+        EditPlot(view, 2, Sub(form)
+                              Enter(form, "ElevationTextBox", "990")
+                              ShowTab(form, "PlotMeasurementsTabPage")
+                              Enter(form, "2014CrewMaskedTextBox", "EF")
+                              Click(form, "ApplyButton")
+                          End Sub)
+
+        Assert.That(Query("SELECT Elevation FROM Plots WHERE PlotNumber = 2"), [Is].EqualTo("990"))
+        Assert.That(Query("SELECT quote(PlotRemarks) || ' ' || quote(CalcSiteIndex) FROM PlotMeasurements WHERE PlotMeasKey = 'P000002-01'"), [Is].EqualTo("NULL 105"))
+        Assert.That(Query("SELECT Crew || ' ' || quote(CalcSiteIndex) FROM PlotMeasurements WHERE PlotMeasKey = 'P000002-02'"), [Is].EqualTo("EF NULL"))
+    End Sub
+
+    <Test>
     Public Sub TheTreeEditorAddsATreeRefusingATakenNumberAndSavesAnEditedMeasurement()
         Dim view = OpenInventory()
         Dim refusal As String = Nothing
