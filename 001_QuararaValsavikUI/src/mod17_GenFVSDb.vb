@@ -1276,7 +1276,7 @@ Public Module mod17_GenFVSDb
                 Dim aReader As OleDb.OleDbDataReader = .ExecuteReader
                 Try
 
-                    Dim ipos As Integer = -1
+                    Dim ipos As Integer = 0
                     If aReader.HasRows Then
                         Do While aReader.Read()
                             ipos = ipos + 1

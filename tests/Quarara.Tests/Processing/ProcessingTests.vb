@@ -34,7 +34,7 @@ Public Class ProcessingTests
     Public Sub CloseTheProgram()
         CloseProgram(Context)
         SqliteConnection.ClearAllPools()
-        If Not File.Exists("/tmp/i8-keep") Then Directory.Delete(Folder, True)
+        Directory.Delete(Folder, True)
     End Sub
 
 #Region "Helpers"
@@ -172,6 +172,9 @@ Public Class ProcessingTests
 
     <Test>
     Public Sub TheFvsStepFillsTheStandAndTreeTablesOfTheProjectDatabase()
+        ' Problem code 25 is the first FVSDamageCodes label in label order (Broken top: 96); a
+        ' severity above 0 is severity 3.
+        Value("UPDATE TreeMeasurements SET Problem1 = 25, Severity1 = 2 WHERE TreeMeasKey = 'P000001-0001-02'")
         Process(ProcessingView(), True, "Generate FVSDb")
 
         Assert.That(Value("SELECT COUNT(*) FROM FVS_StandInit"), [Is].EqualTo(3))
@@ -182,6 +185,7 @@ Public Class ProcessingTests
         ' Six trees, and the 2014 regeneration of plots 1 and 2: stems times 50 per acre.
         Assert.That(Value("SELECT COUNT(*) FROM FVS_TreeInit WHERE Tree_ID > 0"), [Is].EqualTo(6))
         Assert.That(Value("SELECT Tree_Count FROM FVS_TreeInit WHERE Stand_ID = 'PLT000001' AND Tree_ID = 0"), [Is].EqualTo(450))
+        Assert.That(Value("SELECT Damage1 || '/' || Severity1 FROM FVS_TreeInit WHERE Stand_ID = 'PLT000001' AND Tree_ID = 1"), [Is].EqualTo("96/3"))
     End Sub
 
     <Test>
