@@ -172,7 +172,9 @@ Public Class ListSelectorPanel
         SourceListListBox.BeginUpdate()
         If _SourceList.Count > 0 Then
             ' Clearing first forces a rebind; assigning the same list again would not show items
-            ' added or removed since the last binding.
+            ' added or removed since the last binding. Refreshing the list's binding first clears
+            ' the selected position Mono would otherwise select again, which may be past the end.
+            CType(SourceListListBox.BindingContext(SourceList), CurrencyManager).Refresh()
             SourceListListBox.DataSource = Nothing
             SourceListListBox.DataSource = SourceList
             SourceListListBox.DisplayMember = DisplayMember
@@ -194,6 +196,7 @@ Public Class ListSelectorPanel
     Private Sub UpdateSelectedListListBox()
         SelectedListListBox.BeginUpdate()
         If _SelectedList.Count > 0 Then
+            CType(SelectedListListBox.BindingContext(_SelectedList), CurrencyManager).Refresh()
             SelectedListListBox.DataSource = Nothing
             SelectedListListBox.DataSource = _SelectedList
             SelectedListListBox.DisplayMember = _DisplayMember

@@ -189,6 +189,23 @@ Public Class ProcessingTests
     End Sub
 
     <Test>
+    Public Sub TheLastPlotOfEitherListMovesToTheOther()
+        Dim view = ProcessingView()
+        Dim available = FindControl(Of ListBox)(view, "SourceListListBox")
+        Dim selected = FindControl(Of ListBox)(view, "SelectedListListBox")
+        available.SelectedIndex = available.Items.Count - 1
+        Dim plot = available.SelectedItem
+        FindControl(Of Button)(view, "MoveSelectedRightButton").PerformClick()
+        Assert.That(selected.Items, Has.Member(plot))
+
+        FindControl(Of Button)(view, "MoveAllRightButton").PerformClick()
+        selected.SelectedIndex = selected.Items.Count - 1
+        plot = selected.SelectedItem
+        FindControl(Of Button)(view, "MoveSelectedLeftButton").PerformClick()
+        Assert.That(available.Items, Has.Member(plot))
+    End Sub
+
+    <Test>
     Public Sub ImportAsciiAddsAndUpdatesPlotsTreesAndRegeneration()
         Dim view = ProcessingView()
         Dim data = Path.Combine(Folder, "plots.csv")
