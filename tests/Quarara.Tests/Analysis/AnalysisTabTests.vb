@@ -2,7 +2,6 @@ Imports Mono.Data.Sqlite
 Imports Quarara.BradeLio
 Imports Quarara.Business.Valsavik
 Imports Quarara.Business.Valsavik.Analysis
-Imports Quarara.ProjectNavigator.UI.WinForms
 Imports Quarara.Valsavik.UI
 
 ''' <summary>
@@ -42,10 +41,7 @@ Public Class AnalysisTabTests
         ' Mono's list views select items only once their windows exist.
         DirectCast(Context.MainForm, Form).Show()
 
-        Dim navigator = DirectCast(Context.MainForm.MainNavigationWorkspace, Control).Controls.OfType(Of ProjectNavigatorView).Single
-        Dim tree = FindControl(Of TreeView)(navigator, "ProjectNavigatorTreeView")
-        Dim project = tree.Nodes("QUARARA").Nodes("Northwest Region").Nodes("Cedar River Agency").Nodes("Cedar River Reservation").Nodes(0)
-        DirectCast(navigator.Presenter, ProjectNavigatorPresenter).OnProjectNavigatorTreeViewNodeLeftClicked(CType(project.Tag, ProjectNavigatorItem))
+        OpenProject(Context.MainForm, SampleProjectID)
         Dim main = DirectCast(Context.MainForm.MainAppWorkspace.CurrentView, CFIMainView)
         main.CFIProjectTabSpace.SelectedIndex = 2
         Analysis = AllControls(main).OfType(Of CFIAnalysisView).Single

@@ -2,7 +2,6 @@ Imports System.Reflection
 Imports Mono.Data.Sqlite
 Imports Quarara.BradeLio
 Imports Quarara.Business.Valsavik.Inventory
-Imports Quarara.ProjectNavigator.UI.WinForms
 Imports Quarara.Valsavik.UI
 
 ''' <summary>
@@ -39,10 +38,7 @@ Public Class InventoryTests
         Context = StartProgram(0)
         ' As Run does; the plot list's selection exists only once the list is shown.
         DirectCast(Context.MainForm, Form).Show()
-        Dim navigator = DirectCast(Context.ApplicationController.GetAppModuleByName("D8FD373C-CA52-4CD9-ACDE-B991429542E5"), ProjectNavigatorController)
-        Dim tree = FindControl(Of TreeView)(navigator.ProjectNavigator, "ProjectNavigatorTreeView")
-        Dim node = tree.Nodes("QUARARA").Nodes("Northwest Region").Nodes("Cedar River Agency").Nodes("Cedar River Reservation").Nodes(0)
-        DirectCast(navigator.ProjectNavigator.Presenter, ProjectNavigatorPresenter).OnProjectNavigatorTreeViewNodeLeftClicked(CType(node.Tag, ProjectNavigatorItem))
+        OpenProject(Context.MainForm, SampleProjectID)
         Return AllControls(DirectCast(Context.MainForm, Form)).OfType(Of CFIInventoryView).Single()
     End Function
 

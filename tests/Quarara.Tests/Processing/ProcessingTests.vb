@@ -1,7 +1,6 @@
 Imports Mono.Data.Sqlite
 Imports Quarara.BradeLio
 Imports Quarara.Core.UI
-Imports Quarara.ProjectNavigator.UI.WinForms
 Imports Quarara.Valsavik.UI
 
 ''' <summary>
@@ -24,10 +23,7 @@ Public Class ProcessingTests
         File.Move(SampleDatabase.Create(), DatabaseFile)
         NewCatalogue({SampleProjectID.ToString.ToUpper, JetConnectionString(DatabaseFile)})
         Context = StartProgram(0)
-        Dim navigator = DirectCast(Context.ApplicationController.GetAppModuleByName("D8FD373C-CA52-4CD9-ACDE-B991429542E5"), ProjectNavigatorController)
-        Dim tree = FindControl(Of TreeView)(navigator.ProjectNavigator, "ProjectNavigatorTreeView")
-        Dim node = tree.Nodes("QUARARA").Nodes("Northwest Region").Nodes("Cedar River Agency").Nodes("Cedar River Reservation").Nodes(0)
-        DirectCast(navigator.ProjectNavigator.Presenter, ProjectNavigatorPresenter).OnProjectNavigatorTreeViewNodeLeftClicked(CType(node.Tag, ProjectNavigatorItem))
+        OpenProject(Context.MainForm, SampleProjectID)
     End Sub
 
     <TearDown>
