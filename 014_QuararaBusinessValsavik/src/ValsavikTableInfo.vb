@@ -100,12 +100,12 @@ Public Class ValsavikTableInfo
 
     ''' <summary>
     ''' Adds one parameter per data column of the table, named after the column, with the text
-    ''' value the record holds for it; a column the record does not hold, or holds as NO_VALUE, is
-    ''' passed as null.
+    ''' value the record holds for it; a column the record does not hold, or holds empty or as
+    ''' NO_VALUE, is passed as null.
     ''' </summary>
     Friend Sub AddParameters(ByVal elements As Dictionary(Of String, String), ByVal cm As OleDbCommand, ByVal tableName As String)
         For Each columnName As String In GetDataColumns(cm.Connection, tableName)
-            If elements.ContainsKey(columnName) AndAlso elements(columnName) <> Inventory.NO_VALUE Then
+            If elements.ContainsKey(columnName) AndAlso elements(columnName) <> String.Empty AndAlso elements(columnName) <> Inventory.NO_VALUE Then
                 cm.Parameters.AddWithValue(columnName, elements(columnName))
             Else
                 cm.Parameters.AddWithValue(columnName, DBNull.Value)

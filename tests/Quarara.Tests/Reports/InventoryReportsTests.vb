@@ -149,15 +149,15 @@ Public Class InventoryReportsTests
         File.WriteAllLines(Path.Combine(Picked, "PLT0001.csv"), {
             "0,{C471D7CF-EF79-582D-AF7C-7906F2034053},2.0,   1,2014-07-22,1,XY",
             "1,{A0C47DD7-799D-57B1-A008-02EAA8B09BD1},11,2,1,15,180,2,1240,TSHE/GASH,75,1,70,12,",
-            "2,{5796B97B-BEA8-49E0-B1DD-8F0BD7FD79BF},2014,1,1,202,1,175,0,65,112,0,0,0,0,0,0,45,0,",
-            "2,{11111111-2222-3333-4444-555555555555},2014,4,1,351,2,25,0,5,20,0,0,0,0,0,0,70,0,New tree",
+            "2,{5796B97B-BEA8-49E0-B1DD-8F0BD7FD79BF},2014,1,1,202,1,175,,65,112,,,,,,,45,,",
+            "2,{11111111-2222-3333-4444-555555555555},2014,4,1,351,2,25,,5,20,,,,,,,70,,New tree",
             "2,{22222222-2222-3333-4444-555555555555},2014,,1,351,2,25,,5,20,,,,,,,70,,",
             "3,{80ED2572-B06F-5CB8-8E55-539DAAD71EB5},263,1,15,11,3,",
             "3,{AAAAAAAA-BBBB-CCCC-DDDD-EEEEEEEEEEEE},351,2,4,3,1,By the creek"})
         File.WriteAllLines(Path.Combine(Picked, "PLT0004.csv"), {
             "0,{12345678-90AB-CDEF-1234-567890ABCDEF},2.0,   4,2014-07-25,1,GH",
             "1,{87654321-90AB-CDEF-1234-567890ABCDEF},14,2,1,10,45,1,1100,TSHE/GASH,50,0.8,35,12,New plot",
-            "2,{33333333-2222-3333-4444-555555555555},2014,1,1,202,2,60,0,20,45,0,0,0,0,0,0,50,0,"})
+            "2,{33333333-2222-3333-4444-555555555555},2014,1,1,202,2,60,,20,45,,,,,,,50,,"})
         File.WriteAllLines(Path.Combine(Picked, "PLT0002.out"), {
             "0,{9F829D5C-BD0D-517D-BFA7-70F6A7431CFA},-1.0,   2,2014-07-22,1,ZZ"})
         WhenShown("Open", Sub(dialog)
@@ -170,6 +170,7 @@ Public Class InventoryReportsTests
         Assert.That(Query("SELECT Crew FROM PlotMeasurements WHERE PlotMeasKey = 'P000001-02'"), [Is].EqualTo("XY"))
         Assert.That(Query("SELECT IDBH FROM TreeMeasurements WHERE TreeMeasKey = 'P000001-0001-02'"), [Is].EqualTo("175"))
         Assert.That(Query("SELECT TreeRemarks FROM TreeMeasurements WHERE TreeMeasKey = 'P000001-0004-02'"), [Is].EqualTo("New tree"))
+        Assert.That(Query("SELECT quote(BDFTDefect) FROM TreeMeasurements WHERE TreeMeasKey = 'P000001-0004-02'"), [Is].EqualTo("NULL"))
         Assert.That(Query("SELECT StemCount FROM RegenMeasurements WHERE MeasurementID = '80ED2572-B06F-5CB8-8E55-539DAAD71EB5'"), [Is].EqualTo("11"))
         Assert.That(Query("SELECT Remarks FROM RegenMeasurements WHERE MeasurementID = 'AAAAAAAA-BBBB-CCCC-DDDD-EEEEEEEEEEEE'"), [Is].EqualTo("By the creek"))
         Assert.That(Query("SELECT Crew FROM PlotMeasurements WHERE PlotMeasKey = 'P000002-02'"), [Is].EqualTo("CD"))
