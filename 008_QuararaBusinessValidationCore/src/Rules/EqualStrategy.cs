@@ -37,12 +37,12 @@ namespace Quarara.Business.Validation.Core.Rules
             // result description.
             if (rule.Checkable(value))
             {
-                // Numeric input is compared as integers so that "9" ranks below "10"; other input
+                // Numeric input is compared as numbers so that "9" ranks below "10"; other input
                 // falls back to ordinal string comparison.
-                if (Information.IsNumeric(value))
+                if (Information.IsNumeric(value) && Information.IsNumeric(rule.CheckValue))
                     compareResult =
-                        Conversions.ToInteger(value).CompareTo(
-                            Conversions.ToInteger(rule.CheckValue));
+                        Conversions.ToDouble(value).CompareTo(
+                            Conversions.ToDouble(rule.CheckValue));
                 else
                     compareResult = value.CompareTo(rule.CheckValue);
             }
