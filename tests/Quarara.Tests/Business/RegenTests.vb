@@ -8,6 +8,8 @@ Public Class RegenTests
     Public Sub NewRegenIsSavedInTheCurrentPeriod()
         Dim regen = Facade.NewRegen(PlotID(3))
         Assert.That(regen.BrokenErrorChecks.GetFirstBrokenCheck("StemCount"), [Is].Not.Null)
+        regen.ChangeElement("StemCount", "0.6")
+        Assert.That(regen.BrokenErrorChecks.GetFirstBrokenCheck("StemCount"), [Is].Not.Null)
         regen.ChangeElement("MinorPlot", "2")
         regen.ChangeElement("SpeciesCode", "351")
         regen.ChangeElement("IDBH", "7")
