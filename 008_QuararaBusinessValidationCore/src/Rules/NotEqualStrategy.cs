@@ -35,12 +35,12 @@ namespace Quarara.Business.Validation.Core.Rules
             // An empty or null value passes without a comparison or a result description.
             if (rule.Checkable(value))
             {
-                // Numeric values compare as integers, so "05" and "5" count as equal and fail this
+                // Numeric values compare as numbers, so "05" and "5" count as equal and fail this
                 // rule.
                 if (Information.IsNumeric(value))
                     compareResult =
-                        Conversions.ToInteger(value).CompareTo(
-                            Conversions.ToInteger(rule.CheckValue));
+                        Conversions.ToDouble(value).CompareTo(
+                            Conversions.ToDouble(rule.CheckValue));
                 else
                     compareResult = value.CompareTo(rule.CheckValue);
             }
