@@ -38,12 +38,12 @@ namespace Quarara.Business.Validation.Core.Rules
             // description in place.
             if (rule.Checkable(value))
             {
-                // Integer comparison applies only when the value itself is numeric; CheckValue
-                // must then convert to an integer as well.
+                // Numeric comparison applies only when the value itself is numeric; CheckValue
+                // must then convert to a number as well.
                 if (Information.IsNumeric(value))
                     compareResult =
-                        Conversions.ToInteger(value).CompareTo(
-                            Conversions.ToInteger(rule.CheckValue));
+                        Conversions.ToDouble(value).CompareTo(
+                            Conversions.ToDouble(rule.CheckValue));
                 else
                     compareResult = value.CompareTo(rule.CheckValue);
             }

@@ -39,12 +39,12 @@ namespace Quarara.Business.Validation.Core.Rules
             IValidationRule rule = Context;
             if (rule.Checkable(value))
             {
-                // Each bound is compared as an integer, then as a date, then as a string, chosen
+                // Each bound is compared as a number, then as a date, then as a string, chosen
                 // by the type of the value rather than the bound.
                 if (Information.IsNumeric(value))
                     compareResult1 =
-                        Conversions.ToInteger(value).CompareTo(
-                            Conversions.ToInteger(minimumValue));
+                        Conversions.ToDouble(value).CompareTo(
+                            Conversions.ToDouble(minimumValue));
                 else if (Information.IsDate(value))
                     compareResult1 =
                         Conversions.ToDate(value).CompareTo(
@@ -54,8 +54,8 @@ namespace Quarara.Business.Validation.Core.Rules
 
                 if (Information.IsNumeric(value))
                     compareResult2 =
-                        Conversions.ToInteger(value).CompareTo(
-                            Conversions.ToInteger(maximumValue));
+                        Conversions.ToDouble(value).CompareTo(
+                            Conversions.ToDouble(maximumValue));
                 else if (Information.IsDate(value))
                     compareResult2 =
                         Conversions.ToDate(value).CompareTo(

@@ -40,8 +40,8 @@ namespace Quarara.Business.Validation.Core.Rules
             {
                 if (Information.IsNumeric(value))
                     compareResult =
-                        Conversions.ToInteger(value).CompareTo(
-                            Conversions.ToInteger(rule.CheckValue));
+                        Conversions.ToDouble(value).CompareTo(
+                            Conversions.ToDouble(rule.CheckValue));
                 else
                     compareResult = value.CompareTo(rule.CheckValue);
             }

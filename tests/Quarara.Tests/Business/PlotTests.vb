@@ -48,6 +48,8 @@ Public Class PlotTests
         Dim check = plot.BrokenErrorChecks.GetFirstBrokenCheck("PlotStatus")
         Assert.That(check.Description, Does.StartWith("2014 <P01>PlotStatus value 9 outside range 1 to 4."))
 
+        plot.ChangeMeasurement(Year2, "PlotStatus", "4.4")
+        Assert.That(plot.BrokenErrorChecks.Count, [Is].EqualTo(1))
         plot.ChangeMeasurement(Year2, "PlotStatus", "4")
         Assert.That(plot.BrokenErrorChecks.Count, [Is].EqualTo(0))
     End Sub
