@@ -38,9 +38,8 @@ namespace Quarara.Business.Validation.Core.Rules
             // description in place.
             if (rule.Checkable(value))
             {
-                // Numeric comparison applies only when the value itself is numeric; CheckValue
-                // must then convert to a number as well.
-                if (Information.IsNumeric(value))
+                // Numeric comparison applies only when both the value and CheckValue are numeric.
+                if (Information.IsNumeric(value) && Information.IsNumeric(rule.CheckValue))
                     compareResult =
                         Conversions.ToDouble(value).CompareTo(
                             Conversions.ToDouble(rule.CheckValue));

@@ -39,9 +39,9 @@ namespace Quarara.Business.Validation.Core.Rules
             IValidationRule rule = Context;
             if (rule.Checkable(value))
             {
-                // Each bound is compared as a number, then as a date, then as a string, chosen
-                // by the type of the value rather than the bound.
-                if (Information.IsNumeric(value))
+                // A bound is compared as a number when it and the value are both numeric, else as a
+                // date or a string, chosen by the type of the value.
+                if (Information.IsNumeric(value) && Information.IsNumeric(minimumValue))
                     compareResult1 =
                         Conversions.ToDouble(value).CompareTo(
                             Conversions.ToDouble(minimumValue));
@@ -52,7 +52,7 @@ namespace Quarara.Business.Validation.Core.Rules
                 else
                     compareResult1 = value.CompareTo(minimumValue);
 
-                if (Information.IsNumeric(value))
+                if (Information.IsNumeric(value) && Information.IsNumeric(maximumValue))
                     compareResult2 =
                         Conversions.ToDouble(value).CompareTo(
                             Conversions.ToDouble(maximumValue));

@@ -38,7 +38,7 @@ namespace Quarara.Business.Validation.Core.Rules
             // description.
             if (rule.Checkable(value))
             {
-                if (Information.IsNumeric(value))
+                if (Information.IsNumeric(value) && Information.IsNumeric(rule.CheckValue))
                     compareResult =
                         Conversions.ToDouble(value).CompareTo(
                             Conversions.ToDouble(rule.CheckValue));

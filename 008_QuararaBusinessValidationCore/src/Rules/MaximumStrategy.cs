@@ -36,7 +36,7 @@ namespace Quarara.Business.Validation.Core.Rules
 
             if (rule.Checkable(value))
             {
-                if (Information.IsNumeric(value))
+                if (Information.IsNumeric(value) && Information.IsNumeric(rule.CheckValue))
                     compareResult =
                         Conversions.ToDouble(value).CompareTo(
                             Conversions.ToDouble(rule.CheckValue));

@@ -37,7 +37,7 @@ namespace Quarara.Business.Validation.Core.Rules
             {
                 // Numeric values compare as numbers, so "05" and "5" count as equal and fail this
                 // rule.
-                if (Information.IsNumeric(value))
+                if (Information.IsNumeric(value) && Information.IsNumeric(rule.CheckValue))
                     compareResult =
                         Conversions.ToDouble(value).CompareTo(
                             Conversions.ToDouble(rule.CheckValue));
