@@ -44,7 +44,7 @@ namespace Quarara.Business.Validation.Core
 
         IValidation ItemByKey(Guid validationID);
 
-        IValidation Add(Guid projectID, Guid validationID);
+        IValidation Add(Guid projectID, Guid parentRuleID);
 
         void Remove(Guid validationID);
 

@@ -227,11 +227,11 @@ Public Class LibraryController
                     ' ExecuteScalar returns Nothing when the procedure yields no row. In that
                     ' case theProjectID keeps its default value and loading still proceeds
                     ' with it.
-                    Dim reservationID = theCmd.ExecuteScalar
+                    Dim result = theCmd.ExecuteScalar
 
                     ' A DBNull result fails the Guid cast here, and the catch block below
                     ' wraps it.
-                    theProjectID = If(reservationID Is Nothing, Nothing, CType(reservationID, Guid))
+                    theProjectID = If(result Is Nothing, Nothing, CType(result, Guid))
                 End Using
             End Using
         Catch ex As Exception

@@ -381,9 +381,9 @@ Public Class ValsavikBusinessFacade
     ''' This is the only member here that uses a controller passed by the caller rather than the
     ''' facade's own Controller.
     ''' </summary>
-    Function DefineSpecies(contoller As ILibraryController, speciesCode As Short) As ISpecies _
+    Function DefineSpecies(controller As ILibraryController, speciesCode As Short) As ISpecies _
         Implements IValsavikBusinessFacade.DefineSpecies
-        Return Species.DefineSpecies(contoller, speciesCode)
+        Return Species.DefineSpecies(controller, speciesCode)
     End Function
 
 #End Region

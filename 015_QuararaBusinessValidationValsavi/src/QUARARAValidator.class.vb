@@ -17,13 +17,13 @@ Public Module QUARARAValidator
         Dim FirstError As Boolean = True
         Dim Description As StringBuilder = New StringBuilder()
         Dim Rule As CFIValidationRule = CType(e, ValidationRuleArgs).Rule
-        Dim ErrorValue As String
+        Dim fieldValue As String
 
         ' A direct property named by the rule wins. Only when it is absent are Measurements
         ' and then LogElements tried, in that order. A target with none of them passes.
         If target.GetType().GetProperty(Rule.FieldName) IsNot Nothing Then
-            ErrorValue = CType(CallByName(target, Rule.FieldName, CallType.Get), String)
-            If Not Rule.Validate(target, ErrorValue) Then
+            fieldValue = CType(CallByName(target, Rule.FieldName, CallType.Get), String)
+            If Not Rule.Validate(target, fieldValue) Then
                 Description.Append(Rule.ResultDescription)
                 Failed = True
             End If
@@ -33,8 +33,8 @@ Public Module QUARARAValidator
                 ' Periods that lack the field are skipped rather than failed.
                 If TestMeasurements(Period).ContainsKey(e.FieldName) Then
                     'Do Validation
-                    ErrorValue = TestMeasurements(Period).Item(e.FieldName)
-                    If Not Rule.Validate(target, Period, ErrorValue) Then
+                    fieldValue = TestMeasurements(Period).Item(e.FieldName)
+                    If Not Rule.Validate(target, Period, fieldValue) Then
                         ' Failed periods are joined by newlines, one line each, prefixed with
                         ' the period year. They come in ascending order because the dictionary
                         ' is sorted.
@@ -53,8 +53,8 @@ Public Module QUARARAValidator
             Dim Period As Integer = CInt(CallByName(target, "PeriodYear", CallType.Get))
             ' Unlike the Measurements branch, the field must be present here; indexing a
             ' missing key throws.
-            ErrorValue = LogElements(e.FieldName)
-            If Not Rule.Validate(target, Period, ErrorValue) Then
+            fieldValue = LogElements(e.FieldName)
+            If Not Rule.Validate(target, Period, fieldValue) Then
                 If FirstError Then
                     FirstError = False
                 Else

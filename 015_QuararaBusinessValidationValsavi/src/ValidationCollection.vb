@@ -84,8 +84,8 @@ Public Class ValidationCollection
     ''' <summary>
     ''' The second argument is passed on as the parent rule ID.
     ''' </summary>
-    Private Function IValidationCollection_Add(projectID As Guid, validationID As Guid) As IValidation Implements IValidationCollection.Add
-        Return Add(projectID, validationID)
+    Private Function IValidationCollection_Add(projectID As Guid, parentRuleID As Guid) As IValidation Implements IValidationCollection.Add
+        Return Add(projectID, parentRuleID)
     End Function
     ''' <summary>
     ''' Looks the rule up by ID, then removes it through the Friend overload so the removal is
@@ -258,7 +258,7 @@ Public Class ValidationCollection
         End Using
     End Sub
 
-    Private Sub ICFIValidationCollection_Save() Implements IValidationCollection.Save
+    Private Sub IValidationCollection_Save() Implements IValidationCollection.Save
         Me.Update()
     End Sub
 

@@ -19,7 +19,7 @@ End Interface
 Public Interface ICFIValidationCollection
     Inherits IValidationCollection
     Shadows Function ItemByKey(ByVal validationID As Guid) As ICFIValidation
-    Shadows Function Add(ByVal projectID As Guid, ByVal validationID As Guid) As ICFIValidation
+    Shadows Function Add(ByVal projectID As Guid, ByVal parentRuleID As Guid) As ICFIValidation
 
 End Interface
 

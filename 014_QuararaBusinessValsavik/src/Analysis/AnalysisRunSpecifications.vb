@@ -20,8 +20,8 @@ Namespace Analysis
 				' Pending deletions count as changes even when every remaining item is clean.
 				If DeletedList.Count > 0 Then Return True
 
-				For Each arun As IAnalysisRunSpecification In Me
-					If arun.IsDirty Then Return True
+				For Each spec As IAnalysisRunSpecification In Me
+					If spec.IsDirty Then Return True
 				Next
 				Return False
 
@@ -32,8 +32,8 @@ Namespace Analysis
 			Dim Found As Boolean = False
 			' Each item is cast to AnalysisRunSpecification; an item of another
 			' IAnalysisRunSpecification type throws InvalidCastException.
-			For Each arun As AnalysisRunSpecification In Me
-				If arun.ID = specificationID Then
+			For Each spec As AnalysisRunSpecification In Me
+				If spec.ID = specificationID Then
 					Found = True
 					Exit For
 				End If
@@ -43,9 +43,9 @@ Namespace Analysis
 		End Function
 		Public Function ItemByKey(ByVal specificationID As Guid) As IAnalysisRunSpecification Implements IAnalysisRunSpecifications.ItemByKey
 			Dim Found As AnalysisRunSpecification = Nothing
-			For Each arun As AnalysisRunSpecification In Me
-				If arun.ID = specificationID Then
-					Found = arun
+			For Each spec As AnalysisRunSpecification In Me
+				If spec.ID = specificationID Then
+					Found = spec
 					Exit For
 				End If
 			Next
@@ -54,17 +54,17 @@ Namespace Analysis
 
 		End Function
 		Public Function Add(ByVal runID As Guid) As IAnalysisRunSpecification Implements IAnalysisRunSpecifications.Add
-			Dim arun As New AnalysisRunSpecification(SpecificationsController, runID)
-			MyBase.Add(arun)
-			Return arun
+			Dim spec As New AnalysisRunSpecification(SpecificationsController, runID)
+			MyBase.Add(spec)
+			Return spec
 
 		End Function
 
 		Public Shadows Sub Remove(ByVal specificationID As Guid) Implements IAnalysisRunSpecifications.Remove
 			Dim Found As IAnalysisRunSpecification = Nothing
-			For Each arun As IAnalysisRunSpecification In Me
-				If arun.ID = specificationID Then
-					Found = arun
+			For Each spec As IAnalysisRunSpecification In Me
+				If spec.ID = specificationID Then
+					Found = spec
 					Exit For
 				End If
 			Next
@@ -122,20 +122,20 @@ Namespace Analysis
 			Next
 			DeletedList.Clear()
 
-			For Each arun As AnalysisRunSpecification In Me
+			For Each spec As AnalysisRunSpecification In Me
 				' IsNew chooses insert or update; both skip items that are not dirty.
-				If arun.IsNew Then
-					arun.Insert()
+				If spec.IsNew Then
+					spec.Insert()
 				Else
-					arun.Update()
+					spec.Update()
 				End If
 			Next
 
 		End Sub
 		Friend Sub Delete()
 			' Only items still in the list are deleted; anything held in DeletedList is untouched.
-			For Each arun As AnalysisRunSpecification In Me
-				arun.DeleteSelf()
+			For Each spec As AnalysisRunSpecification In Me
+				spec.DeleteSelf()
 			Next
 		End Sub
 

@@ -33,12 +33,12 @@ Namespace Analysis
 		End Function
 
 		Public Overrides Function Equals(ByVal obj As Object) As Boolean
-			Dim otherValue As Object = GetIdValue()
+			Dim ownValue As Object = GetIdValue()
 			' Rules are equal only when they have the same runtime type and their identity values
 			' are equal.
-			If Me.GetType().Equals(obj.GetType()) AndAlso Not otherValue Is Nothing Then
+			If Me.GetType().Equals(obj.GetType()) AndAlso Not ownValue Is Nothing Then
 				Dim other As ComparatorRulesBase = DirectCast(obj, ComparatorRulesBase)
-				Return other.GetIdValue().Equals(otherValue)
+				Return other.GetIdValue().Equals(ownValue)
 			End If
 			Return False
 		End Function

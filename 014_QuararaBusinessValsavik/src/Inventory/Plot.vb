@@ -827,17 +827,17 @@ Namespace Inventory
 
         Private Sub InsertPeriod(cn As OleDbConnection, aperiod As IProjectPeriod)
 
-            Dim msmniD As Guid = Guid.NewGuid
+            Dim measurementID As Guid = Guid.NewGuid
             ' Plot key plus a two-digit period number. For example, key P000042 and period 3 give
             ' "P000042-03".
-            Dim pldmsmntkey As String = String.Format("{0}-{1:00}", _PlotKey, aperiod.Number)
+            Dim plotMeasKey As String = String.Format("{0}-{1:00}", _PlotKey, aperiod.Number)
 
             ' ChangeMeasurement throws on a missing field, hence the guard. The new ID is written
             ' into memory so later updates carry it. The change sets _isDirty, and Save clears it.
             If Measurements(aperiod.PeriodYear).ContainsKey("MeasurementID") Then
                 ChangeMeasurement(aperiod.PeriodYear, _
                                                 "MeasurementID", _
-                                                msmniD.ToString)
+                                                measurementID.ToString)
             End If
 
             ' Checks the field in the latest period only and assumes every period has the same
@@ -845,7 +845,7 @@ Namespace Inventory
             If HasMeasurementField("PlotMeasKey") Then
                 ChangeMeasurement(aperiod.PeriodYear, _
                                                 "PlotMeasKey", _
-                                                pldmsmntkey)
+                                                plotMeasKey)
             End If
 
             Using cm As OleDbCommand = cn.CreateCommand
@@ -854,8 +854,8 @@ Namespace Inventory
                     .CommandText = CType(_Controller.QueryDefinitionFactory(Me), PlotQueryDefinition).CreatePlotMeasurementText()
                     ' Parameter order must match CreatePlotMeasurementText, because OLE DB binds
                     ' by position.
-                    .Parameters.AddWithValue("MeasurementID", msmniD)
-                    .Parameters.AddWithValue("PlotMeasKey", pldmsmntkey)
+                    .Parameters.AddWithValue("MeasurementID", measurementID)
+                    .Parameters.AddWithValue("PlotMeasKey", plotMeasKey)
                     .Parameters.AddWithValue("PlotID", _PlotID)
                     .Parameters.AddWithValue("PlotKey", _PlotKey)
                     .Parameters.AddWithValue("PeriodID", aperiod.PeriodID)
@@ -871,8 +871,8 @@ Namespace Inventory
 
                     .CommandText = CType(_Controller.QueryDefinitionFactory(Me), PlotQueryDefinition).CreatePlotCustomMeasurementText()
                     ' The custom row shares the MeasurementID and key of the row just inserted.
-                    .Parameters.AddWithValue("MeasurementID", msmniD)
-                    .Parameters.AddWithValue("PlotMeasKey", pldmsmntkey)
+                    .Parameters.AddWithValue("MeasurementID", measurementID)
+                    .Parameters.AddWithValue("PlotMeasKey", plotMeasKey)
                     .ExecuteNonQuery()
 
                 End With
@@ -898,8 +898,8 @@ Namespace Inventory
 
         Private Sub UpdatePeriod(cn As OleDbConnection, aperiod As IProjectPeriod)
 
-            Dim pmnpfx As String = String.Empty
-            Dim msmntvrsn As Integer = 0
+            Dim tableName As String = String.Empty
+            Dim retrievalID As Integer = 0
 
             Using cm As OleDbCommand = cn.CreateCommand
                 With cm
@@ -914,20 +914,20 @@ Namespace Inventory
                     .Parameters.AddWithValue("PlotKey", _PlotKey)
                     .Parameters.AddWithValue("PeriodNumber", aperiod.Number)
 
-                    pmnpfx = _Controller.TableInfo.PlotMeasurements
+                    tableName = _Controller.TableInfo.PlotMeasurements
                     ' TableInfo adds one parameter per measurement column after the fixed ones.
                     ' This is done for the standard table first and then the custom one, and the
                     ' stored procedure expects that positional order.
-                    _Controller.TableInfo.AddParameters(_PlotMeasurements, cm, pmnpfx, aperiod.PeriodYear)
+                    _Controller.TableInfo.AddParameters(_PlotMeasurements, cm, tableName, aperiod.PeriodYear)
 
-                    pmnpfx = _Controller.TableInfo.PlotCustomMeasurements
-                    _Controller.TableInfo.AddParameters(_PlotMeasurements, cm, pmnpfx, aperiod.PeriodYear)
+                    tableName = _Controller.TableInfo.PlotCustomMeasurements
+                    _Controller.TableInfo.AddParameters(_PlotMeasurements, cm, tableName, aperiod.PeriodYear)
 
                     .Parameters.AddWithValue("Created", CreatedDate)
                     .Parameters.AddWithValue("Updated", UpdatedDate)
                     .Parameters.AddWithValue("UpdUser", LastUpdateUser)
                     ' Always sent as 0.
-                    .Parameters.AddWithValue("RetrievalID", msmntvrsn)
+                    .Parameters.AddWithValue("RetrievalID", retrievalID)
 
                     .ExecuteNonQuery()
 
@@ -1024,13 +1024,13 @@ Namespace Inventory
         ''' </summary>
         Private Sub MakePeriodsSnapshot()
             _PlotMeasurementsCopy.Clear()
-            Dim pmsmntsbyfld As Dictionary(Of String, String)
+            Dim periodCopy As Dictionary(Of String, String)
             For Each yr As Integer In _PlotMeasurements.Keys
-                pmsmntsbyfld = New Dictionary(Of String, String)
-                _PlotMeasurementsCopy.Add(yr, pmsmntsbyfld)
+                periodCopy = New Dictionary(Of String, String)
+                _PlotMeasurementsCopy.Add(yr, periodCopy)
                 For Each fld As String In _PlotMeasurements(yr).Keys
-                    Dim pvlu As String = _PlotMeasurements(yr)(fld)
-                    pmsmntsbyfld.Add(fld, pvlu)
+                    Dim value As String = _PlotMeasurements(yr)(fld)
+                    periodCopy.Add(fld, value)
                 Next
             Next
         End Sub
@@ -1041,16 +1041,16 @@ Namespace Inventory
         ''' to the live data are ignored.
         ''' </summary>
         Private Function MeasurementPeriodsAreDirty() As Boolean
-            Dim rtrn As Boolean = False
+            Dim changed As Boolean = False
             For Each yr As Integer In _PlotMeasurementsCopy.Keys
                 For Each fld As String In _PlotMeasurementsCopy(yr).Keys
-                    Dim mvlu As String = _PlotMeasurements(yr)(fld)
-                    Dim pmvlu As String = _PlotMeasurementsCopy(yr)(fld)
-                    rtrn = Not pmvlu.Equals(mvlu)
-                    If rtrn Then Return rtrn
+                    Dim currentValue As String = _PlotMeasurements(yr)(fld)
+                    Dim snapshotValue As String = _PlotMeasurementsCopy(yr)(fld)
+                    changed = Not snapshotValue.Equals(currentValue)
+                    If changed Then Return changed
                 Next
             Next
-            Return rtrn
+            Return changed
         End Function
 
 #End Region
@@ -1064,7 +1064,7 @@ Namespace Inventory
         Public Shared Function MeasurementExistsInPeriod(controller As LibraryController, _
                                                          aplot As Plot, _
                                                          aperiod As IProjectPeriod) As Boolean
-            Dim rtrn As Boolean = False
+            Dim found As Boolean = False
 
             Using cn As New OleDbConnection(controller.DatabaseConnectionString)
 
@@ -1077,7 +1077,7 @@ Namespace Inventory
                         .Parameters.AddWithValue("PeriodID", aperiod.PeriodID)
 
                         Using dr As OleDbDataReader = .ExecuteReader
-                            rtrn = dr.HasRows
+                            found = dr.HasRows
                         End Using
 
                     End With
@@ -1085,7 +1085,7 @@ Namespace Inventory
 
             End Using
 
-            Return rtrn
+            Return found
 
         End Function
 
@@ -1094,8 +1094,8 @@ Namespace Inventory
         End Function
 
         Public Shared Function Exists(controller As LibraryController, aplotid As Guid) As Boolean
-            Dim rtrn As Boolean = False
-            Dim pltsTble As String = controller.TableInfo.Plots
+            Dim found As Boolean = False
+            Dim plotsTable As String = controller.TableInfo.Plots
 
             Using cn As New OleDbConnection(controller.DatabaseConnectionString)
 
@@ -1105,10 +1105,10 @@ Namespace Inventory
                         .CommandType = CommandType.Text
                         ' The GUID is written inline in braces in its hyphenated 36-character
                         ' form. The table name comes from TableInfo.Plots.
-                        .CommandText = "SELECT PlotID FROM " & pltsTble & " WHERE PlotID={" & aplotid.ToString & "}"
+                        .CommandText = "SELECT PlotID FROM " & plotsTable & " WHERE PlotID={" & aplotid.ToString & "}"
 
                         Using dr As OleDbDataReader = .ExecuteReader
-                            rtrn = dr.HasRows
+                            found = dr.HasRows
                         End Using
 
                     End With
@@ -1116,7 +1116,7 @@ Namespace Inventory
 
             End Using
 
-            Return rtrn
+            Return found
 
         End Function
 

@@ -146,7 +146,7 @@ Namespace Inventory
         Public Overridable Function NextItem() As Core.IProcessListItem Implements Core.IProcessList.NextItem
             ' Nothing is returned once no rows remain, and also when no remaining row passes the
             ' filter.
-            Dim state As PlotProcessListItem = Nothing
+            Dim item As PlotProcessListItem = Nothing
             If Me.ProcessList.HasRows AndAlso Me.MoreRecords Then
                 ' With a filter set, rows whose PlotID is not in the list are skipped by advancing
                 ' the reader, and the first matching row becomes the item.
@@ -156,20 +156,20 @@ Namespace Inventory
                         ' scanned. For example, 500 IDs against 2,000 rows is up to 1,000,000
                         ' comparisons.
                         If ProcessIDFilterList.Contains(Me.ProcessList.GetGuid(Me.ProcessList.GetOrdinal("PlotID"))) = True Then
-                            state = New PlotProcessListItem(Me.Controller, Me.UseErrorChecking)
+                            item = New PlotProcessListItem(Me.Controller, Me.UseErrorChecking)
                             ' Load gets the shared connection and the reader on the current row.
                             ' Its result decides whether later calls can return items.
-                            Me.MoreRecords = state.Load(Me.ProcessConnection, Me.ProcessList)
+                            Me.MoreRecords = item.Load(Me.ProcessConnection, Me.ProcessList)
                             Exit Do
                         End If
                     Loop While Me.ProcessList.Read
 
                 Else
-                    state = New PlotProcessListItem(Me.Controller, Me.UseErrorChecking)
-                    Me.MoreRecords = state.Load(Me.ProcessConnection, Me.ProcessList)
+                    item = New PlotProcessListItem(Me.Controller, Me.UseErrorChecking)
+                    Me.MoreRecords = item.Load(Me.ProcessConnection, Me.ProcessList)
                 End If
             End If
-            Return state
+            Return item
         End Function
 
 #Region " IDisposable Support "

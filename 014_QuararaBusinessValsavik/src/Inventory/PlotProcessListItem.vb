@@ -531,12 +531,11 @@ Namespace Inventory
                     ' The value is passed as a string. The database converts it to the declared
                     ' Short type, so a non-numeric value fails the update.
                     .Parameters.AddWithValue("CalcSiteIndex", GetMeasurementForPeriod(aperiod.PeriodYear, "CalcSiteIndex"))
-                    ' Updated and UpdUser are the values read from the plot row, not the locals
-                    ' declared above.
+                    ' Updated and UpdUser are the values read from the plot row.
                     .Parameters.AddWithValue("Updated", UpdatedDate)
                     .Parameters.AddWithValue("UpdUser", LastUpdateUser)
                     ' RetrievalID is written as 0 on every update.
-                    .Parameters.AddWithValue("RetrievalID", _count)
+                    .Parameters.AddWithValue("RetrievalID", retrievalID)
                     .ExecuteNonQuery()
                 End With
             End Using

@@ -28,7 +28,7 @@ Namespace Inventory
         ''' <summary>
         ''' This field backs the VolumeEquation property and holds the Volume_Equation column.
         ''' </summary>
-        Private _VolumneEquation As String
+        Private _VolumeEquation As String
         Private _ScaleRule As Integer
         Private _TaperCoop As String
         Private _TaperCoopSubregion As Integer
@@ -114,7 +114,7 @@ Namespace Inventory
 
         Public ReadOnly Property VolumeEquation As String Implements ISpeciesMerchStandards.VolumeEquation
             Get
-                Return _VolumneEquation
+                Return _VolumeEquation
             End Get
         End Property
 
@@ -226,7 +226,7 @@ Namespace Inventory
             _CUFTMinDBH = 0
             _BDFTMinDBH = 0
             _LogLength = 0
-            _VolumneEquation = String.Empty
+            _VolumeEquation = String.Empty
             _ScaleRule = 0
             _TaperCoop = String.Empty
             _TaperCoopSubregion = 0
@@ -263,7 +263,7 @@ Namespace Inventory
             _CUFTMinDBH = 0
             _BDFTMinDBH = 0
             _LogLength = 0
-            _VolumneEquation = String.Empty
+            _VolumeEquation = String.Empty
             _ScaleRule = 0
             _TaperCoop = String.Empty
             _TaperCoopSubregion = 0
@@ -327,7 +327,7 @@ Namespace Inventory
                         If Not dbReader.IsDBNull(dbReader.GetOrdinal("Log_Length")) Then _LogLength = dbReader.GetInt32(dbReader.GetOrdinal("Log_Length"))
                         ' Equation columns are read as strings. A null column leaves String.Empty,
                         ' never Nothing.
-                        If Not dbReader.IsDBNull(dbReader.GetOrdinal("Volume_Equation")) Then _VolumneEquation = dbReader.GetString(dbReader.GetOrdinal("Volume_Equation"))
+                        If Not dbReader.IsDBNull(dbReader.GetOrdinal("Volume_Equation")) Then _VolumeEquation = dbReader.GetString(dbReader.GetOrdinal("Volume_Equation"))
                         ' Scale_Rule and Taper_Coop_Subregion follow the same 32-bit integer rule
                         ' as the other GetInt32 reads.
                         If Not dbReader.IsDBNull(dbReader.GetOrdinal("Scale_Rule")) Then _ScaleRule = dbReader.GetInt32(dbReader.GetOrdinal("Scale_Rule"))

@@ -182,7 +182,7 @@ Public Class Tree
     ''' Private implementation of IErrorCheckedObject.RecordType, which uses a different enum from
     ''' the public RecordType.
     ''' </summary>
-    Private ReadOnly Property IMeasurementRecord_RecordType As ErrorCheckedRecordType Implements IErrorCheckedObject.RecordType
+    Private ReadOnly Property IErrorCheckedObject_RecordType As ErrorCheckedRecordType Implements IErrorCheckedObject.RecordType
         Get
             Return _errorCheckedRecordType
         End Get
@@ -255,7 +255,7 @@ Public Class Tree
     ''' Passes when no other tree with the same plot key uses this tree number.
     ''' </summary>
     Private Function UniqueTreeNumberRule(ByVal target As Object, ByVal errorCheckArgs As IErrorCheckArgs) As Boolean
-        Return TreeExistsInPlot(_Controller, _TreeNumber, _TreePlotKey, _TreeID, errorCheckArgs)
+        Return IsTreeNumberFreeInPlot(_Controller, _TreeNumber, _TreePlotKey, _TreeID, errorCheckArgs)
     End Function
 #End Region
 
@@ -1078,7 +1078,7 @@ Public Class Tree
     ''' has the number, and then fills in the error description, for example "TreeNumber 7 already
     ''' exists in plot A12".
     ''' </summary>
-    Public Shared Function TreeExistsInPlot(controller As LibraryController, treeNumber As Short, plotKey As String, treeId As Guid, e As IErrorCheckArgs) As Boolean
+    Public Shared Function IsTreeNumberFreeInPlot(controller As LibraryController, treeNumber As Short, plotKey As String, treeId As Guid, e As IErrorCheckArgs) As Boolean
         Dim result As Boolean = False
         Dim _tablename As String = controller.TableInfo.Trees
         Using cn As New OleDb.OleDbConnection(controller.DatabaseConnectionString)

@@ -731,7 +731,7 @@ Partial Public Class TreeCalculationListItem
                 .Parameters.AddWithValue("UpdUser", updUser)
 
                 ' WHERE clause
-                .Parameters.AddWithValue("RetrievalID", cntr)
+                .Parameters.AddWithValue("RetrievalID", retrievalID)
                 .ExecuteNonQuery()
 
             End With

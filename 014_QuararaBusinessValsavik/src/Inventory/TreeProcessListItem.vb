@@ -573,11 +573,11 @@ Public Class TreeProcessListItem
     Friend Function Load(dr As OleDbDataReader) As Boolean
         ' Rules are checked only after Fetch, so they see the loaded values. A True result means
         ' the reader already sits on the next tree's first row.
-        Dim isUnloadedPeriodFound As Boolean = Fetch(dr)
+        Dim onNextTree As Boolean = Fetch(dr)
 
         If UseErrorChecking Then ErrorCheckRules.CheckRules()
 
-        Return isUnloadedPeriodFound
+        Return onNextTree
     End Function
 
     ''' <summary>
@@ -628,7 +628,7 @@ Public Class TreeProcessListItem
     End Sub
 
     Private Function Fetch(dr As OleDbDataReader) As Boolean
-        Dim isUnloadedperiodfound As Boolean = False
+        Dim onNextTree As Boolean = False
 
         ' Reads the row the reader is already positioned on, so the caller must have called Read.
         ' NULL columns keep the field defaults.
@@ -644,13 +644,13 @@ Public Class TreeProcessListItem
         If Not dr.IsDBNull(dr.GetOrdinal("UpdUser")) Then _UpdUser = dr.GetString(dr.GetOrdinal("UpdUser"))
 
         ' LoadPeriods advances the reader past this tree's rows.
-        isUnloadedperiodfound = LoadPeriods(dr)
+        onNextTree = LoadPeriods(dr)
 
         ' A record just loaded counts as clean and stored, whatever state it had before.
         _isDirty = False
         _isNew = False
 
-        Return isUnloadedperiodfound
+        Return onNextTree
     End Function
 
     ''' <summary>
@@ -662,7 +662,7 @@ Public Class TreeProcessListItem
     Private Function LoadPeriods(dr As OleDbDataReader) As Boolean
         ' True means the reader stopped on another tree's row, which the caller must load next
         ' without calling Read again. False means the reader is exhausted.
-        Dim incomplete As Boolean = False
+        Dim onNextTree As Boolean = False
         Dim year As Integer
 
         ' Each row holds one period of one tree. A tree's rows must be consecutive, because
@@ -682,7 +682,7 @@ Public Class TreeProcessListItem
                 _TreeMeasurements.Add(year, Measurements)
             Else
                 'The datareader no longer contains records for this Tree. Abandon the population attempt.
-                incomplete = True
+                onNextTree = True
                 Exit Do
             End If
         Loop While dr.Read()
@@ -850,18 +850,18 @@ Public Class TreeProcessListItem
     End Sub
 
     Private Sub UpdateCalculation(cn As OleDbConnection, aperiod As IProjectPeriod)
-        Dim optable As String = String.Empty
+        Dim calculationsTable As String = String.Empty
         Dim retrievalid As Integer = 0
 
         Using cm = cn.CreateCommand
             With cm
                 .CommandType = CommandType.StoredProcedure
-                optable = _Controller.TableInfo.TreeCalculations
+                calculationsTable = _Controller.TableInfo.TreeCalculations
                 .CommandText = "VALSAVIK_UpdateTreeCalculation"
                 .Parameters.AddWithValue("TreeMeasKey", GetMeasurementForPeriod(aperiod.PeriodYear, "TreeMeasKey"))
                 ' The calculated fields go between TreeMeasKey and the audit values. With
                 ' positional binding, their order must match the procedure's parameters.
-                _Controller.TableInfo.AddParameters(_TreeCalculatedPeriods, cm, optable, aperiod.PeriodYear)
+                _Controller.TableInfo.AddParameters(_TreeCalculatedPeriods, cm, calculationsTable, aperiod.PeriodYear)
 
                 .Parameters.AddWithValue("UpdatedDate", UpdatedDate)
                 .Parameters.AddWithValue("UpdUser", LastUpdateUser)

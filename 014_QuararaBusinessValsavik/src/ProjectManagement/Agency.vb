@@ -399,7 +399,7 @@ Namespace ProjectManagement
         ''' query.
         ''' </summary>
         Private Function AgencyExists(AgenID As Guid) As Boolean
-            Dim agen As Boolean = False
+            Dim found As Boolean = False
 
             Using cn As New Data.OleDb.OleDbConnection(AgencyController.DatabaseConnectionString)
 
@@ -414,13 +414,13 @@ Namespace ProjectManagement
 
                     Dim res As Integer = CInt(cm.ExecuteScalar)
 
-                    agen = res > 0
+                    found = res > 0
 
                 End Using
 
             End Using
 
-            Return agen
+            Return found
 
         End Function
 

@@ -400,7 +400,7 @@ Namespace ProjectManagement
         ''' reads as not existing.
         ''' </summary>
         Public Shared Function ProjectExists(controller As LibraryController, projectID As Guid) As Boolean
-            Dim ctr As Boolean = False
+            Dim found As Boolean = False
             Using DbConn As New OleDbConnection(controller.DatabaseConnectionString)
                 DbConn.Open()
                 Using cm = DbConn.CreateCommand
@@ -408,10 +408,10 @@ Namespace ProjectManagement
                     cm.CommandType = CommandType.StoredProcedure
                     cm.CommandText = "PRESUP_AnalysisProjectExists"
                     cm.Parameters.AddWithValue("ProjectID", projectID)
-                    ctr = CInt(cm.ExecuteScalar) > 0
+                    found = CInt(cm.ExecuteScalar) > 0
                 End Using
             End Using
-            Return ctr
+            Return found
         End Function
 
 #End Region

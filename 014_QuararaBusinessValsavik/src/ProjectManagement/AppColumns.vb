@@ -63,8 +63,8 @@ Public Class AppColumns
     End Function
 
     Dim _Controller As LibraryController = Nothing
-    Public Sub SetController(conroller As ILibraryController) Implements IAppColumns.SetController
-        _Controller = conroller
+    Public Sub SetController(controller As ILibraryController) Implements IAppColumns.SetController
+        _Controller = controller
     End Sub
 
     ''' <summary>

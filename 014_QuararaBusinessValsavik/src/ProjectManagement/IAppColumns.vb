@@ -12,7 +12,7 @@ Namespace ProjectManagement
 
         Function ContainsKey(ByVal key As Guid) As Boolean
         Function ItemByKey(ByVal key As Guid) As IAppColumn
-        Sub SetController(ByVal conroller As ILibraryController)
+        Sub SetController(ByVal controller As ILibraryController)
         Sub AddAppColumn(ByVal appID As Guid)
         Sub save()
     End Interface

@@ -27,11 +27,11 @@ Public Class InCodeListStrategy
     ''' Codes accumulate across calls, because this class never clears CodeList.
     ''' </summary>
     Public Sub LoadCodes(cn As DbConnection, dataTable As String)
-        Dim col As IValidationRule = Me.Context
+        Dim rule As IValidationRule = Me.Context
         Using cmd As DbCommand = cn.CreateCommand
             cmd.CommandType = CommandType.Text
             ' Codes are scoped to both the table name and this rule's field name.
-            cmd.CommandText = "SELECT ColumnName, Code, CodeLabel FROM VALSAVIK_FieldCodes WHERE TableName = '" & QuoteSql(dataTable) & "' AND ColumnName = '" & QuoteSql(col.FieldName) & "'"
+            cmd.CommandText = "SELECT ColumnName, Code, CodeLabel FROM VALSAVIK_FieldCodes WHERE TableName = '" & QuoteSql(dataTable) & "' AND ColumnName = '" & QuoteSql(rule.FieldName) & "'"
             Using rdr As DbDataReader = cmd.ExecuteReader()
                 While rdr.Read()
                     ' Rows with a null Code are skipped. For duplicate codes, the first label read
@@ -44,24 +44,24 @@ Public Class InCodeListStrategy
                 End While
             End Using
         End Using
-        col = Nothing
+        rule = Nothing
     End Sub
 
     Public Overrides Function Validate(target As Object, ByVal value As String) As Boolean
-        Dim col As IValidationRule = Me.Context
+        Dim rule As IValidationRule = Me.Context
 
         ' A value that fails Checkable always fails the rule, and NullMessage is shown in place of
         ' the value.
-        If col.Checkable(value) Then
+        If rule.Checkable(value) Then
             If CodeList.ContainsKey(value) Then
-                col.SetResultDescription(String.Format("{0} code {1}-{2} in code list. {3}", col.FieldName, CodeList(value), value, col.CustomValidationMessage))
+                rule.SetResultDescription(String.Format("{0} code {1}-{2} in code list. {3}", rule.FieldName, CodeList(value), value, rule.CustomValidationMessage))
                 Return True
             Else
-                col.SetResultDescription(String.Format("{0} code {1} not in code list. {2}", col.FieldName, value, col.CustomValidationMessage))
+                rule.SetResultDescription(String.Format("{0} code {1} not in code list. {2}", rule.FieldName, value, rule.CustomValidationMessage))
                 Return False
             End If
         Else
-            col.SetResultDescription(String.Format("{0} code {1} not in code list. {2}", col.FieldName, Me.NullMessage, col.CustomValidationMessage))
+            rule.SetResultDescription(String.Format("{0} code {1} not in code list. {2}", rule.FieldName, Me.NullMessage, rule.CustomValidationMessage))
             Return False
         End If
 
