@@ -662,7 +662,7 @@ Public Class AnalysisRun
         Get
             If _ErrorChecks Is Nothing Then
                 ' The rule set is made on first use and then reused.
-                _ErrorChecks = DirectCast(_Controller.ValidationService, IValidationService).NewErrorCheckRules(Me)
+                _ErrorChecks = _Controller.ValidationService.NewErrorCheckRules(Me)
             End If
             Return _ErrorChecks
         End Get

@@ -397,7 +397,7 @@ Namespace Inventory
                 ' Built on first use from _Controller, so the controller must be set before any
                 ' property setter or rule check runs.
                 If _ErrorChecks Is Nothing Then
-                    _ErrorChecks = CType(_Controller.ValidationService, IValidationService).NewErrorCheckRules(Me)
+                    _ErrorChecks = _Controller.ValidationService.NewErrorCheckRules(Me)
                 End If
 
                 Return _ErrorChecks
@@ -417,7 +417,7 @@ Namespace Inventory
         End Property
 
         Private Sub AddErrorChecks()
-            CType(_Controller.ValidationService, IValidationService).AddErrorChecks(ErrorCheckRules)
+            _Controller.ValidationService.AddErrorChecks(ErrorCheckRules)
         End Sub
 
 #End Region

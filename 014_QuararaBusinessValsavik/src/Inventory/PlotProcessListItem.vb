@@ -335,7 +335,7 @@ Namespace Inventory
             End Get
         End Property
         Private Sub AddErrorChecks()
-            CType(_Controller.ValidationService, IValidationService).AddErrorChecks(ErrorCheckRules)
+            _Controller.ValidationService.AddErrorChecks(ErrorCheckRules)
         End Sub
         Private UseErrorChecking As Boolean
         Private _ErrorChecks As IErrorCheckRules
@@ -343,7 +343,7 @@ Namespace Inventory
             Get
                 ' Rules are created on first use. This needs a controller, so it throws if neither
                 ' the constructor nor SetController supplied one.
-                If _ErrorChecks Is Nothing Then _ErrorChecks = CType(_Controller.ValidationService, IValidationService).NewErrorCheckRules(Me)
+                If _ErrorChecks Is Nothing Then _ErrorChecks = _Controller.ValidationService.NewErrorCheckRules(Me)
                 Return _ErrorChecks
             End Get
         End Property

@@ -35,14 +35,14 @@ Namespace Inventory
         Private _Controller As LibraryController = Nothing
         Private _ErrorChecks As IErrorCheckRules
         Private Sub AddErrorChecks()
-            DirectCast(_Controller.ValidationService, IValidationService).AddErrorChecks(ErrorCheckRules)
+            _Controller.ValidationService.AddErrorChecks(ErrorCheckRules)
         End Sub
         Private ReadOnly Property ErrorCheckRules As IErrorCheckRules
             Get
                 ' Rules are created on first use and then reused, so AddErrorChecks and CheckRules
                 ' work on the same rule set.
                 If _ErrorChecks Is Nothing Then
-                    _ErrorChecks = DirectCast(_Controller.ValidationService, IValidationService).NewErrorCheckRules(Me)
+                    _ErrorChecks = _Controller.ValidationService.NewErrorCheckRules(Me)
                 End If
                 Return _ErrorChecks
             End Get

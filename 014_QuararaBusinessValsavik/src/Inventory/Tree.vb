@@ -431,8 +431,8 @@ Public Class Tree
                 Using dr As OleDb.OleDbDataReader = cmdGetTree.ExecuteReader
                     ' Only the first row is read.
                     dr.Read()
-                    If Not dr.IsDBNull(dr.GetOrdinal("TreeID")) Then _TreeID = CType(dr.GetGuid(dr.GetOrdinal("TreeID")), Guid)
-                    If Not dr.IsDBNull(dr.GetOrdinal("PlotID")) Then _TreePlotID = CType(dr.GetGuid(dr.GetOrdinal("PlotID")), Guid)
+                    If Not dr.IsDBNull(dr.GetOrdinal("TreeID")) Then _TreeID = dr.GetGuid(dr.GetOrdinal("TreeID"))
+                    If Not dr.IsDBNull(dr.GetOrdinal("PlotID")) Then _TreePlotID = dr.GetGuid(dr.GetOrdinal("PlotID"))
                     If Not dr.IsDBNull(dr.GetOrdinal("PlotKey")) Then _TreePlotKey = dr.GetString(dr.GetOrdinal("PlotKey"))
                     If Not dr.IsDBNull(dr.GetOrdinal("PlotNumber")) Then _PlotNumber = dr.GetInt32(dr.GetOrdinal("PlotNumber"))
                     If Not dr.IsDBNull(dr.GetOrdinal("TreeNumber")) Then _TreeNumber = dr.GetInt16(dr.GetOrdinal("TreeNumber"))
@@ -476,8 +476,8 @@ Public Class Tree
                 cmdGetTree.Parameters.AddWithValue("TreeKey", treeKey)
                 Using dr As OleDb.OleDbDataReader = cmdGetTree.ExecuteReader
                     dr.Read()
-                    If Not dr.IsDBNull(dr.GetOrdinal("TreeID")) Then _TreeID = CType(dr.GetGuid(dr.GetOrdinal("TreeID")), Guid)
-                    If Not dr.IsDBNull(dr.GetOrdinal("PlotID")) Then _TreePlotID = CType(dr.GetGuid(dr.GetOrdinal("PlotID")), Guid)
+                    If Not dr.IsDBNull(dr.GetOrdinal("TreeID")) Then _TreeID = dr.GetGuid(dr.GetOrdinal("TreeID"))
+                    If Not dr.IsDBNull(dr.GetOrdinal("PlotID")) Then _TreePlotID = dr.GetGuid(dr.GetOrdinal("PlotID"))
                     If Not dr.IsDBNull(dr.GetOrdinal("PlotKey")) Then _TreePlotKey = dr.GetString(dr.GetOrdinal("PlotKey"))
                     If Not dr.IsDBNull(dr.GetOrdinal("PlotNumber")) Then _PlotNumber = dr.GetInt32(dr.GetOrdinal("PlotNumber"))
                     If Not dr.IsDBNull(dr.GetOrdinal("TreeNumber")) Then _TreeNumber = dr.GetInt16(dr.GetOrdinal("TreeNumber"))
@@ -905,7 +905,7 @@ Public Class Tree
         Dim dmr As Integer = CInt(Mid(dmuml, 1, 1)) + CInt(Mid(dmuml, 2, 1)) + CInt(Mid(dmuml, 3, 1))
 
         ' Assign the value to DMR.
-        If CType(_TreeMeasurements(ChangingMeasurementPeriodYear).Keys, IEnumerable(Of String)).Contains("DMR") Then
+        If _TreeMeasurements(ChangingMeasurementPeriodYear).Keys.Contains("DMR") Then
             ' DMR is written only when the period has a DMR column. An empty DMUML clears DMR
             ' rather than writing 0, while a "-1" DMUML writes "0".
             If String.IsNullOrEmpty(GetMeasurementForPeriod(ChangingMeasurementPeriodYear, "DMUML")) Then
@@ -930,21 +930,21 @@ Public Class Tree
     Public Function GetMeasurementForPeriod(period As Integer, fieldName As String) As String Implements IMeasurementRecord.GetMeasurementForPeriod
         ' A missing period or field gives String.Empty, which differs from the "-1" stored for
         ' missing database values.
-        If Not CType(_TreeMeasurements.Keys, IEnumerable(Of Integer)).Contains(period) Then Return String.Empty
-        If Not CType(_TreeMeasurements(period).Keys, IEnumerable(Of String)).Contains(fieldName) Then Return String.Empty
+        If Not _TreeMeasurements.Keys.Contains(period) Then Return String.Empty
+        If Not _TreeMeasurements(period).Keys.Contains(fieldName) Then Return String.Empty
         Return _TreeMeasurements(period)(fieldName)
     End Function
 
     Public Function HasMeasurementPeriod(period As Integer) As Boolean Implements IMeasurementRecord.HasMeasurementPeriod
-        If CType(_TreeMeasurements.Keys, IEnumerable(Of Integer)).Contains(period) Then Return True
+        If _TreeMeasurements.Keys.Contains(period) Then Return True
         Return False
     End Function
 
     Public Function HasMeasurementField(fieldName As String) As Boolean Implements IMeasurementRecord.HasMeasurementField
         ' Looks only at the highest period year, since SortedDictionary keys are ascending. Throws
         ' InvalidOperationException when no periods are loaded.
-        Dim deflatedperiod As Integer = CType(_TreeMeasurements.Keys, IEnumerable(Of Integer)).Last
-        If CType(_TreeMeasurements(deflatedperiod).Keys, IEnumerable(Of String)).Contains(fieldName) Then Return True
+        Dim lastPeriodYear As Integer = _TreeMeasurements.Keys.Last
+        If _TreeMeasurements(lastPeriodYear).Keys.Contains(fieldName) Then Return True
         Return False
     End Function
 
@@ -974,14 +974,14 @@ Public Class Tree
     End Function
 
     Public Function HasCalculatedPeriod(period As Integer) As Boolean Implements ITree.HasCalculatedPeriod
-        If CType(_TreeCalculatedPeriods.Keys, IEnumerable(Of Integer)).Contains(period) Then Return True
+        If _TreeCalculatedPeriods.Keys.Contains(period) Then Return True
         Return False
     End Function
 
     Public Function HasCalculatedField(fieldName As String) As Boolean Implements ITree.HasCalculatedField
         ' Same rule as HasMeasurementField: only the highest calculated period year is inspected.
-        Dim deflatedperiod As Integer = CType(_TreeCalculatedPeriods.Keys, IEnumerable(Of Integer)).Last
-        If CType(_TreeCalculatedPeriods(deflatedperiod).Keys, IEnumerable(Of String)).Contains(fieldName) Then Return True
+        Dim lastPeriodYear As Integer = _TreeCalculatedPeriods.Keys.Last
+        If _TreeCalculatedPeriods(lastPeriodYear).Keys.Contains(fieldName) Then Return True
         Return False
     End Function
 

@@ -428,21 +428,21 @@ Partial Public Class TreeCalculationListItem
     ''' Private, but still reachable through IErrorCheckedObject. It reports TreeCalculation, while
     ''' RecordType reports Tree.
     ''' </summary>
-    Private ReadOnly Property RecordType1 As ErrorCheckedRecordType Implements IErrorCheckedObject.RecordType
+    Private ReadOnly Property IErrorCheckedObject_RecordType As ErrorCheckedRecordType Implements IErrorCheckedObject.RecordType
         Get
             Return _errorCheckedRecordType
         End Get
     End Property
 
     Private Sub AddErrorChecks()
-        DirectCast(_Controller.ValidationService, IValidationService).AddErrorChecks(ErrorCheckRules)
+        _Controller.ValidationService.AddErrorChecks(ErrorCheckRules)
     End Sub
 
     Private ReadOnly Property ErrorCheckRules As IErrorCheckRules
         Get
             If _ErrorChecks Is Nothing Then
                 ' Created lazily on first use; _Controller must be set by then.
-                _ErrorChecks = DirectCast(_Controller.ValidationService, IValidationService).NewErrorCheckRules(Me)
+                _ErrorChecks = _Controller.ValidationService.NewErrorCheckRules(Me)
             End If
             Return _ErrorChecks
         End Get

@@ -144,7 +144,7 @@ Namespace ProjectManagement
         Private ReadOnly Property ErrorCheckRules As IErrorCheckRules
             Get
                 If _ErrorChecks Is Nothing Then
-                    _ErrorChecks = CType(_Controller.ValidationService, IValidationService).NewErrorCheckRules(Me)
+                    _ErrorChecks = _Controller.ValidationService.NewErrorCheckRules(Me)
                 End If
                 Return _ErrorChecks
             End Get

@@ -226,7 +226,7 @@ Namespace ProjectManagement
                 ' Built lazily from the controller's validation service, so _Controller must be
                 ' assigned before any setter, constructor check or BrokenErrorChecks call reaches
                 ' this.
-                If _ErrorChecks Is Nothing Then _ErrorChecks = CType(_Controller.ValidationService, Quarara.Business.Validation.Core.IValidationService).NewErrorCheckRules(Me)
+                If _ErrorChecks Is Nothing Then _ErrorChecks = _Controller.ValidationService.NewErrorCheckRules(Me)
                 Return _ErrorChecks
             End Get
         End Property

@@ -258,15 +258,15 @@ Namespace ProjectManagement
                         sdr.Read()
                         ' populate the Properties with what's returned from the query
                         If Not sdr.IsDBNull(sdr.GetOrdinal("RegionID")) Then _RegionID = sdr.GetGuid(sdr.GetOrdinal("RegionID"))
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("RegionCode")) Then RegionCode = CType(sdr.GetString(sdr.GetOrdinal("RegionCode")), String)
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("RegionName")) Then RegionName = CType(sdr.GetString(sdr.GetOrdinal("RegionName")), String)
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("AreaName")) Then AreaName = CType(sdr.GetString(sdr.GetOrdinal("AreaName")), String)
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("RegionCode")) Then RegionCode = sdr.GetString(sdr.GetOrdinal("RegionCode"))
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("RegionName")) Then RegionName = sdr.GetString(sdr.GetOrdinal("RegionName"))
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("AreaName")) Then AreaName = sdr.GetString(sdr.GetOrdinal("AreaName"))
 
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("RegionIndex")) Then RegionIndex = CType(sdr.GetInt32(sdr.GetOrdinal("RegionIndex")), Integer)
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("Created")) Then _CreatedDate = CType(sdr.GetDateTime(sdr.GetOrdinal("Created")), Date)
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("Updated")) Then _UpdDate = CType(sdr.GetDateTime(sdr.GetOrdinal("Updated")), Date)
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("UpdUser")) Then _UpdUser = CType(sdr.GetString(sdr.GetOrdinal("UpdUser")), String)
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("RetrievalID")) Then _RetrievalID = CType(sdr.GetInt32(sdr.GetOrdinal("RetrievalID")), Integer)
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("RegionIndex")) Then RegionIndex = sdr.GetInt32(sdr.GetOrdinal("RegionIndex"))
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("Created")) Then _CreatedDate = sdr.GetDateTime(sdr.GetOrdinal("Created"))
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("Updated")) Then _UpdDate = sdr.GetDateTime(sdr.GetOrdinal("Updated"))
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("UpdUser")) Then _UpdUser = sdr.GetString(sdr.GetOrdinal("UpdUser"))
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("RetrievalID")) Then _RetrievalID = sdr.GetInt32(sdr.GetOrdinal("RetrievalID"))
                     End Using
                 End Using
             End Using

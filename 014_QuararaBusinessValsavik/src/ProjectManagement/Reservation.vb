@@ -343,21 +343,21 @@ Namespace ProjectManagement
                         ' record dirty, rechecks AgencyID before the other fields are loaded, and
                         ' raises PropertyChanged; the flags are reset at the end of Fetch.
                         If Not sdr.IsDBNull(sdr.GetOrdinal("AgencyID")) Then AgencyID = sdr.GetGuid(sdr.GetOrdinal("AgencyID"))
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("ReservationCode")) Then ReservationCode = CType(sdr.GetString(sdr.GetOrdinal("ReservationCode")), String)
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("ReservationName")) Then ReservationName = CType(sdr.GetString(sdr.GetOrdinal("ReservationName")), String)
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("ForestName")) Then ReservationForestName = CType(sdr.GetString(sdr.GetOrdinal("ForestName")), String)
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("ReservationCode")) Then ReservationCode = sdr.GetString(sdr.GetOrdinal("ReservationCode"))
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("ReservationName")) Then ReservationName = sdr.GetString(sdr.GetOrdinal("ReservationName"))
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("ForestName")) Then ReservationForestName = sdr.GetString(sdr.GetOrdinal("ForestName"))
 
                         ' There is no DBNull check here, so a null TrustReservation makes
                         ' GetBoolean throw.
-                        ReservationTrustResponsibility = CType(sdr.GetBoolean(sdr.GetOrdinal("TrustReservation")), Boolean)
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("ProgramCategory")) Then ReservationProgramCategory = CType(sdr.GetString(sdr.GetOrdinal("ProgramCategory")), String)
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("ProgramType")) Then ReservationProgramType = CType(sdr.GetString(sdr.GetOrdinal("ProgramType")), String)
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("State1")) Then ReservationState1 = CType(sdr.GetString(sdr.GetOrdinal("State1")), String)
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("State2")) Then ReservationState2 = CType(sdr.GetString(sdr.GetOrdinal("State2")), String)
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("State3")) Then ReservationState3 = CType(sdr.GetString(sdr.GetOrdinal("State3")), String)
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("Created")) Then _CreatedDate = CType(sdr.GetDateTime(sdr.GetOrdinal("Created")), Date)
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("Updated")) Then _UpdDate = CType(sdr.GetDateTime(sdr.GetOrdinal("Updated")), Date)
-                        If Not sdr.IsDBNull(sdr.GetOrdinal("UpdUser")) Then _UpdUser = CType(sdr.GetString(sdr.GetOrdinal("UpdUser")), String)
+                        ReservationTrustResponsibility = sdr.GetBoolean(sdr.GetOrdinal("TrustReservation"))
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("ProgramCategory")) Then ReservationProgramCategory = sdr.GetString(sdr.GetOrdinal("ProgramCategory"))
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("ProgramType")) Then ReservationProgramType = sdr.GetString(sdr.GetOrdinal("ProgramType"))
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("State1")) Then ReservationState1 = sdr.GetString(sdr.GetOrdinal("State1"))
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("State2")) Then ReservationState2 = sdr.GetString(sdr.GetOrdinal("State2"))
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("State3")) Then ReservationState3 = sdr.GetString(sdr.GetOrdinal("State3"))
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("Created")) Then _CreatedDate = sdr.GetDateTime(sdr.GetOrdinal("Created"))
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("Updated")) Then _UpdDate = sdr.GetDateTime(sdr.GetOrdinal("Updated"))
+                        If Not sdr.IsDBNull(sdr.GetOrdinal("UpdUser")) Then _UpdUser = sdr.GetString(sdr.GetOrdinal("UpdUser"))
 
                     End Using
                 End Using
