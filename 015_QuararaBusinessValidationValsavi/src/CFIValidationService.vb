@@ -130,8 +130,7 @@ Public Class CFIValidationService
         For Each tableName As String In tableList
             rules = New Valsavik.Rules.CFIValidationRules(Me.ConnectionString, tableName, 0)
             For Each rule As Core.Rules.IValidationRule In rules.RuleList
-                Dim args As Core.Rules.ValidationRuleArgs = Nothing
-                args = New Core.Rules.ValidationRuleArgs(rule.FieldName, rule)
+                Dim args As New Core.Rules.ValidationRuleArgs(rule.FieldName, rule)
                 errorCheckRulesList.AddCheck(AddressOf QUARARAValidator.Validate, args)
             Next
         Next

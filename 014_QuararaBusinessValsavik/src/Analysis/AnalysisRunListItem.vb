@@ -67,11 +67,10 @@ Namespace Analysis
 		End Sub
 
 		Friend Sub New(ByVal arun As IAnalysisRun)
-			Dim temp = arun
-			_RunID = temp.RunID
-			_ProjectID = temp.ProjectID
-			_Title = temp.Title
-			_Description = temp.Description
+			_RunID = arun.RunID
+			_ProjectID = arun.ProjectID
+			_Title = arun.Title
+			_Description = arun.Description
 		End Sub
 
 		Private Sub Fetch(ByVal dr As OleDb.OleDbDataReader)

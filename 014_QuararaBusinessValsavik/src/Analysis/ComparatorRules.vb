@@ -170,8 +170,7 @@ Namespace Analysis
         End Property
 
         Private Function Range(theValues As String) As String()
-            Dim toR() As String = theValues.Split(",")
-            Return toR
+            Return theValues.Split(",")
         End Function
 
         Protected Overrides Function GetIdValue() As Object
@@ -384,8 +383,7 @@ Namespace Analysis
             End Get
         End Property
         Private Function Range(theValues As String) As String()
-            Dim toR() As String = theValues.Split(",")
-            Return toR
+            Return theValues.Split(",")
         End Function
 
         Protected Overrides Function GetIdValue() As Object

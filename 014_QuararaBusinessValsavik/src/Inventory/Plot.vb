@@ -957,8 +957,7 @@ Namespace Inventory
         ''' sets _PlotNumber directly, so a loaded key is kept as stored.
         ''' </summary>
         Private Sub PlotNumberChanged(sender As Object, e As ComponentModel.PropertyChangedEventArgs) Handles Me.PropertyChanged
-            Dim prpty As String = e.PropertyName
-            Select Case prpty
+            Select Case e.PropertyName
                 Case "PlotNumber"
                     _PlotKey = String.Format("P{0:000000}", _PlotNumber)
             End Select

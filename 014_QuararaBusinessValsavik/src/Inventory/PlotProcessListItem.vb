@@ -515,10 +515,7 @@ Namespace Inventory
             Next
         End Sub
         Private Sub UpdateCalculation(ByVal cn As OleDbConnection, ByVal aperiod As IProjectPeriod)
-            Dim _sql As String = String.Empty
-            Dim _count As Integer = 0
-            Dim _Updated As Date = DateAndTime.Today
-            Dim _UpdUser As String = "appuser"
+            Dim retrievalID As Integer = 0
             Using _cmd As OleDbCommand = cn.CreateCommand
                 With _cmd
                     .CommandType = CommandType.Text

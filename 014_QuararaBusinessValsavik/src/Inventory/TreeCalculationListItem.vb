@@ -647,15 +647,13 @@ Partial Public Class TreeCalculationListItem
     End Sub
 
     Private Sub UpdateCalculation(ByVal cn As OleDbConnection, ByVal aperiod As IProjectPeriod)
-        Dim sql As String = String.Empty
-        Dim cntr As Integer = 0
+        Dim retrievalID As Integer = 0
         Dim updTime As Date = Today
         ' The stored user is always this literal, not LastUpdateUser.
         Dim updUser As String = "appuser"
         Using cmd As OleDbCommand = cn.CreateCommand()
             With cmd
                 .CommandType = CommandType.StoredProcedure
-                sql = _Controller.TableInfo.TreeCalculations
                 .CommandText = "VALSAVIK_UpdateTreeCalculation"
 
                 ' OleDb passes stored procedure parameters by position, not by name, so this list

@@ -183,8 +183,7 @@ Namespace ProjectManagement
         ''' <param name="controller"></param>
         ''' <returns></returns>
         Public Shared Function NewAgency(controller As LibraryController) As Agency
-            Dim Agen As New Agency(controller)
-            Return Agen
+            Return New Agency(controller)
         End Function
 
         ''' <summary>
@@ -194,8 +193,7 @@ Namespace ProjectManagement
         ''' <param name="agenID"></param>
         ''' <returns></returns>
         Public Shared Function GetAgency(controller As LibraryController, agenID As Guid) As Agency
-            Dim Agen As New Agency(controller, agenID)
-            Return Agen
+            Return New Agency(controller, agenID)
         End Function
 
 #End Region

@@ -199,9 +199,7 @@ Namespace ProjectManagement
 
 #Region "Factory Methods"
         Public Shared Function NewRegion(controller As LibraryController) As Region
-            Dim ret As New Region(controller)
-
-            Return ret
+            Return New Region(controller)
         End Function
 
         ''' <summary>
