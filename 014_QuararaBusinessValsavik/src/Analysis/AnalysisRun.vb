@@ -380,12 +380,12 @@ Public Class AnalysisRun
         ' 2" does not, because that entry is " 2".
         Dim selected As String() = PlotList.Split(","c)
         Dim plotProcessList As New Inventory.PlotProcessList(_Controller)
-        If Not PlotSelectionBasis.Equals(1S) Then
+        If PlotSelectionBasis <> PlotBasisType.All Then
             For Each pnitem As Inventory.IPlotNumberListItem In plotListForPeriod
                 Select Case PlotSelectionBasis
-                    Case 2
+                    Case PlotBasisType.Inclusive
                         If selected.Contains(pnitem.PlotNumber.ToString) Then returnList.Add(pnitem.PlotID)
-                    Case 3
+                    Case PlotBasisType.Exclusive
                         If Not selected.Contains(pnitem.PlotNumber.ToString) Then returnList.Add(pnitem.PlotID)
                 End Select
             Next

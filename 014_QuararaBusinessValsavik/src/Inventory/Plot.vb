@@ -64,7 +64,7 @@ Namespace Inventory
         Private _PlotRegen As IPlotRegenList = Nothing
 
         Private _recordType As MeasurementRecordType = MeasurementRecordType.Plot
-        Private _errorCheckedRecordType As ErrorCheckedRecordType = 0
+        Private _errorCheckedRecordType As ErrorCheckedRecordType = ErrorCheckedRecordType.Plot
 
         Private _isDeleted As Boolean = False
         Private _isDirty As Boolean = False
@@ -682,11 +682,11 @@ Namespace Inventory
                             fieldvalue = dr.GetValue(ix).ToString
                         End If
                     Else
-                        fieldvalue = "-1"
+                        fieldvalue = NO_VALUE
                     End If
 
                 Else
-                    fieldvalue = "-1"
+                    fieldvalue = NO_VALUE
                 End If
 
                 measurements.Add(fieldname, fieldvalue)

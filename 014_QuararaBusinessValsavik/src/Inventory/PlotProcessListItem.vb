@@ -462,7 +462,7 @@ Namespace Inventory
                 If _PlotMeasurements.ContainsKey(_projectPeriod.PeriodYear) = False Then
                     Dim _emptyMeasurements As New Dictionary(Of String, String)
                     For i As Integer = 13 To dr.FieldCount - 1 'remaining fields are measurements
-                        _emptyMeasurements.Add(dr.GetName(i), "-1")
+                        _emptyMeasurements.Add(dr.GetName(i), NO_VALUE)
                     Next
                     _PlotMeasurements.Add(_projectPeriod.PeriodYear, _emptyMeasurements)
                 End If
@@ -486,10 +486,10 @@ Namespace Inventory
                     Else
                         ' A null column is stored as "-1", the same value used for periods with no
                         ' row. Callers cannot tell the two apart.
-                        _fieldValue = "-1"
+                        _fieldValue = NO_VALUE
                     End If
                 Else
-                    _fieldValue = "-1"
+                    _fieldValue = NO_VALUE
                 End If
                 measurements.Add(_fieldName, _fieldValue)
             Next

@@ -292,10 +292,10 @@ Public Class Regen
                         If Not dr.IsDBNull(El) Then
                             elValue = dr.GetValue(El).ToString
                         Else
-                            elValue = "-1"
+                            elValue = NO_VALUE
                         End If
                     Else
-                        elValue = "-1"
+                        elValue = NO_VALUE
                     End If
                     ' Add throws on a key that is already present, so this must run only once on a
                     ' fresh dictionary.
@@ -321,10 +321,10 @@ Public Class Regen
                         If Not dr.IsDBNull(El) Then
                             elValue = dr.GetValue(El).ToString
                         Else
-                            elValue = "-1"
+                            elValue = NO_VALUE
                         End If
                     Else
-                        elValue = "-1"
+                        elValue = NO_VALUE
                     End If
                     _RegenCalcElements.Add(elName, elValue)
                 Next El

@@ -550,10 +550,10 @@ Public Class Tree
                 If Not dr.IsDBNull(fctr) Then
                     fvalue = dr.GetValue(fctr).ToString()
                 Else
-                    fvalue = "-1"
+                    fvalue = NO_VALUE
                 End If
             Else
-                fvalue = "-1"
+                fvalue = NO_VALUE
             End If
             measurements.Add(fname, fvalue)
         Next
@@ -573,10 +573,10 @@ Public Class Tree
                 If Not dr.IsDBNull(fctr) Then
                     fvalue = dr.GetValue(fctr).ToString()
                 Else
-                    fvalue = "-1"
+                    fvalue = NO_VALUE
                 End If
             Else
-                fvalue = "-1"
+                fvalue = NO_VALUE
             End If
             calculations.Add(fname, fvalue)
         Next
@@ -883,7 +883,7 @@ Public Class Tree
         ' Obtain DMUML
         Dim dmuml As String = "000"
         If Not String.IsNullOrEmpty(GetMeasurementForPeriod(ChangingMeasurementPeriodYear, "DMUML")) Then
-            If Not GetMeasurementForPeriod(ChangingMeasurementPeriodYear, "DMUML").Equals("-1") Then
+            If Not GetMeasurementForPeriod(ChangingMeasurementPeriodYear, "DMUML").Equals(NO_VALUE) Then
                 dmuml = GetMeasurementForPeriod(ChangingMeasurementPeriodYear, "DMUML")
             End If
         End If

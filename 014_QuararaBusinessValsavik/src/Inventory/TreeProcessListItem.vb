@@ -697,13 +697,13 @@ Public Class TreeProcessListItem
                 ' Column names come from the reader's schema, so these entries carry the same keys
                 ' as the loaded periods.
                 For i = FIRST_MEASUREMENT_FIELD To dr.FieldCount - 1
-                    Measurements.Add(dr.GetName(i), "-1")
+                    Measurements.Add(dr.GetName(i), NO_VALUE)
                 Next
                 _TreeMeasurements.Add(projectperiod.PeriodYear, Measurements)
             End If
         Next
 
-        Return incomplete
+        Return onNextTree
     End Function
 
     ''' <summary>
@@ -731,11 +731,11 @@ Public Class TreeProcessListItem
                     End If
                 Else
                     'This is a field which has NULL value.
-                    value = "-1"
+                    value = NO_VALUE
                 End If
             Else
                 'This marks empty values in the application.
-                value = "-1"
+                value = NO_VALUE
             End If
             ' Add throws ArgumentException on a repeated column name. NULL and an empty result
             ' both become "-1" above, so a stored -1 looks the same as no value.
