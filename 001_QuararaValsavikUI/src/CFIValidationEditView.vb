@@ -297,7 +297,7 @@ Public Class CFIValidationEditView
         MyBase.OnViewClosed(Me, EventArgs.Empty)
     End Sub
     ' Close the containing ViewContainer.
-    Private Sub OkayButton_Click(ByVal sender As Object, byvale As EventArgs) Handles OkayButton.Click
+    Private Sub OkayButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OkayButton.Click
         ' Closes only when hosted directly in a Form; otherwise the click does nothing. ViewClosed
         ' is raised before the Form closes.
         Dim isForm As Boolean = TypeOf Parent Is Form

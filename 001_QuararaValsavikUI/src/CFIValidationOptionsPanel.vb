@@ -215,10 +215,10 @@ Public Class CFIValidationOptionsPanel
                                                         [Enum].GetName(selectedValidation.Category.GetType, selectedValidation.Category), _
                                                         selectedValidation.ColumnName, _
                                                         selectedValidation.ValidationDescription)
-            Dim cpation As String = "Removing Validation:"
+            Dim caption As String = "Removing Validation:"
 
             Dim results As DialogResult = MessageBox.Show(promptMessage, _
-                                                          cpation, _
+                                                          caption, _
                                                           MessageBoxButtons.OKCancel, _
                                                           MessageBoxIcon.Question)
             If results = Windows.Forms.DialogResult.OK Then

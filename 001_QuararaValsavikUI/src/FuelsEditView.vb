@@ -42,7 +42,7 @@ Public Class FuelsEditView
         _Presenter = New FuelsEditViewPresenter(controller, Me)
     End Sub
 
-    Private Sub TreeEditView_CurrentPrincipalChanged(sender As Object, e As EventArgs) Handles Me.CurrentPrincipalChanged
+    Private Sub FuelsEditView_CurrentPrincipalChanged(sender As Object, e As EventArgs) Handles Me.CurrentPrincipalChanged
         _Presenter.OnCurrentPrincipalChanged(sender, e)
     End Sub
 

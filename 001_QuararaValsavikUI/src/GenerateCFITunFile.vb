@@ -48,7 +48,7 @@ Public Class GenerateCFITunFile
     Public Overrides Sub Process()
         MyBase.Process()
 
-        Dim plotStopped As Boolean = True
+        Dim referenceLineNeeded As Boolean = True
 
         'Process trees
         SetItemCount(CurrentPlot.PlotTrees.Count)
@@ -61,7 +61,7 @@ Public Class GenerateCFITunFile
         If (Me.ItemCount > 0) Then
 
             ' The item count comes from PlotTrees, but records come from this list. If the
-            ' list yields nothing, plotStopped stays True and the plot falls through to the
+            ' list yields nothing, referenceLineNeeded stays True and the plot falls through to the
             ' regen or empty-plot line.
             Using treelist As IProcessList = Me.Processor.GetTreeListForPlot(CurrentPlot)
                 'Process each tree matching the current measurement status
@@ -76,8 +76,8 @@ Public Class GenerateCFITunFile
 
                     ' This writes exactly one reference line per plot, before the plot's first
                     ' TUN record, carrying that record's ordinal.
-                    If (plotStopped = True) Then
-                        plotStopped = False
+                    If (referenceLineNeeded = True) Then
+                        referenceLineNeeded = False
                         'Write the reference file record for the plot
                         BuildPlotReferenceDataRecordForTree()
                     End If
@@ -113,8 +113,8 @@ Public Class GenerateCFITunFile
 
                     OnStepProcessing("Regen")
 
-                    If (plotStopped = True) Then
-                        plotStopped = False
+                    If (referenceLineNeeded = True) Then
+                        referenceLineNeeded = False
                         'Write the reference file record for the plot
                         BuildPlotReferenceDataRecordForRegen()
                     End If
@@ -134,7 +134,7 @@ Public Class GenerateCFITunFile
 
         ' Neither loop wrote a record, so the plot still gets a reference line, with tree
         ' number 0.
-        If (plotStopped = True) Then
+        If (referenceLineNeeded = True) Then
             'plot w/o valid measured trees, buask the plot-level refrernce file record
             BuildPlotReferencDataRecordForEmptyPlot()
         End If
@@ -586,9 +586,9 @@ Public Class GenerateCFITunFile
     ''' </summary>
     Private Function GetEasternTUNRecordFieldList(ByVal recordType As TUNRecordFieldType) As IList(Of String)
         Dim result As New List(Of String)
-        ' With club False the Defect fields are chosen, and GetTUNFileRecordDataForTree scales
+        ' With useSoundness False the Defect fields are chosen, and GetTUNFileRecordDataForTree scales
         ' them to fractions.
-        Dim club As Boolean = False
+        Dim useSoundness As Boolean = False
 
         With result
             Select Case recordType
@@ -612,7 +612,7 @@ Public Class GenerateCFITunFile
                     .Add("CalcBA")
                     .Add("CalcTotalHeight")
                     .Add("CalcCUFTHeight")
-                    If (club = True) Then
+                    If (useSoundness = True) Then
                         .Add("CalcCUFTSoundness")
                     Else
                         .Add("CalcCUFTDefect")
@@ -620,7 +620,7 @@ Public Class GenerateCFITunFile
                     .Add("CalcCUFTTopDOB")
                     .Add("CalcCUFTGrossVol")
                     .Add("CalcBDFTHeight")
-                    If (club = True) Then
+                    If (useSoundness = True) Then
                         .Add("CalcBDFTSoundness")
                     Else
                         .Add("CalcBDFTDefect")
@@ -639,7 +639,7 @@ Public Class GenerateCFITunFile
     ''' </summary>
     Private Function GetNWROTUNRecordFieldList(ByVal recordType As TUNRecordFieldType) As IList(Of String)
         Dim result As New List(Of String)
-        Dim club As Boolean = False
+        Dim useSoundness As Boolean = False
 
         With result
             Select Case recordType
@@ -662,7 +662,7 @@ Public Class GenerateCFITunFile
                     .Add("CalcBA")
                     .Add("CalcTotalHeight")
                     .Add("CalcCUFTHeight")
-                    If (club = True) Then
+                    If (useSoundness = True) Then
                         .Add("CalcCUFTSoundness")
                     Else
                         .Add("CalcCUFTDefect")
@@ -670,7 +670,7 @@ Public Class GenerateCFITunFile
                     .Add("CalcCUFTTopDOB")
                     .Add("CalcCUFTGrossVol")
                     .Add("CalcTotalHeight")
-                    If (club = True) Then
+                    If (useSoundness = True) Then
                         .Add("CalcBDFTSoundness")
                     Else
                         .Add("CalcBDFTDefect")
@@ -686,7 +686,7 @@ Public Class GenerateCFITunFile
 
     Private Function GetWesternTUNRecordFieldList(ByVal recordType As TUNRecordFieldType) As IList(Of String)
         Dim result As New List(Of String)
-        Dim club As Boolean = False
+        Dim useSoundness As Boolean = False
 
         With result
             Select Case recordType
@@ -708,13 +708,13 @@ Public Class GenerateCFITunFile
                     .Add("CalcDBH")
                     .Add("CalcBA")
                     .Add("CalcTotalHeight")
-                    If (club = True) Then
+                    If (useSoundness = True) Then
                         .Add("CalcCUFTSoundness")
                     Else
                         .Add("CalcCUFTDefect")
                     End If
                     .Add("CalcCUFTGrossVol")
-                    If (club = True) Then
+                    If (useSoundness = True) Then
                         .Add("CalcBDFTSoundness")
                     Else
                         .Add("CalcBDFTDefect")

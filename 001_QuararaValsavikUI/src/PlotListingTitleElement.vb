@@ -10,22 +10,22 @@ Public Class PlotListingTitleElement
 
     Public Sub New(controller As VALSAVIKController, typeofreport As ReportType, plotNumber As Integer, pageNumber As Integer)
         Dim plot As String = String.Empty
-        Dim Times As String = String.Empty
+        Dim title As String = String.Empty
         Dim page As String = String.Empty
 
         'Call Assemble report elements
         plot = String.Format("PLOT NUMBER: {0,7:g0}", plotNumber)
-        Times = String.Format("{0} - {1} {2}", controller.BusinessFacade.ProjectReservationName.ToUpper, controller.BusinessFacade.CurrentMeasurementPeriod.PeriodYear.ToString(), GetReportName(typeofreport))
+        title = String.Format("{0} - {1} {2}", controller.BusinessFacade.ProjectReservationName.ToUpper, controller.BusinessFacade.CurrentMeasurementPeriod.PeriodYear.ToString(), GetReportName(typeofreport))
         page = String.Format("PAGE {0,2} of ", pageNumber.ToString())
 
         AddChildElement(plot)
         ' Left padding that centers the title between the 35 columns kept for the plot text and
         ' the page text. A 41-character title gives (140 - 35 - 41) / 2 = 32. CInt rounds a .5
         ' result to the even number.
-        AddChildElement(Space(CInt((LINEWIDTH - 35 - Times.Length) / 2)))
-        AddChildElement(Times)
+        AddChildElement(Space(CInt((LINEWIDTH - 35 - title.Length) / 2)))
+        AddChildElement(title)
         ' With that title this is 140 - 20 - 32 - 41 - 15 = 32 spaces.
-        AddChildElement(Space(LINEWIDTH - PLOTSPACE - CInt((LINEWIDTH - 35 - Times.Length) / 2) - Times.Length - PAGESPACE))
+        AddChildElement(Space(LINEWIDTH - PLOTSPACE - CInt((LINEWIDTH - 35 - title.Length) / 2) - title.Length - PAGESPACE))
         AddChildElement(page)
         ' This is its own element so InsertPageTotal can find it by its exact text.
         AddChildElement(PAGESELEMENT)

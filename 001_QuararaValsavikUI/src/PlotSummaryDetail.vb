@@ -227,8 +227,8 @@ Public Class PlotSummaryDetail
         DetailPlotMeasurementKey = plotMeasurementKey
     End Sub
 
-    Public Sub SetVolumeKey(ByVal plotMeasurementKey As VolumeKeyType)
-        DetailVolumeKey = plotMeasurementKey
+    Public Sub SetVolumeKey(ByVal volumeKey As VolumeKeyType)
+        DetailVolumeKey = volumeKey
     End Sub
 
     ''' <summary>

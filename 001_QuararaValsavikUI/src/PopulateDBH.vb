@@ -61,14 +61,14 @@ Public Class PopulateDBH
                     ' holds the period handled just before, or 0 on the first pass.
                     For Each periodYear As Integer In CurrentTree.CalculatedPeriods.Keys.Reverse
                         If Processor.ProcessingCanceled Then Exit For
-                        Dim noRealDBH As Single = 0
+                        Dim realDBH As Single = 0
                         Dim sngBA As Single = 0
                         ' DBH is zeroed when the plot was not measured, the tree is off the plot
                         ' or not live, or the diameter is below the species minimum.
-                        If CurrentPlot.IsMeasuredInPeriod(periodYear) Then noRealDBH = CurrentTree.GetRealDBHForPeriod(periodYear)
-                        If Not CurrentTree.IsOnPlotInPeriod(periodYear, Processor.TreeTracking) Then noRealDBH = 0
-                        If Not CurrentTree.IsLive(periodYear, Processor.TreeTracking) Then noRealDBH = 0
-                        If Not CurrentTree.GivenDiameterIsMinimumOrGreater(noRealDBH, speciesMerchantSpecs) Then noRealDBH = 0
+                        If CurrentPlot.IsMeasuredInPeriod(periodYear) Then realDBH = CurrentTree.GetRealDBHForPeriod(periodYear)
+                        If Not CurrentTree.IsOnPlotInPeriod(periodYear, Processor.TreeTracking) Then realDBH = 0
+                        If Not CurrentTree.IsLive(periodYear, Processor.TreeTracking) Then realDBH = 0
+                        If Not CurrentTree.GivenDiameterIsMinimumOrGreater(realDBH, speciesMerchantSpecs) Then realDBH = 0
                         ' The harvest estimate is applied after the zeroing checks, so it replaces
                         ' a DBH that those checks set to 0.
                         If Processor.CalculateHarvestGrowth AndAlso CurrentTree.IsHarvestTreeInPeriod(periodYear, Processor.TreeTracking) Then
@@ -82,17 +82,17 @@ Public Class PopulateDBH
                             End If
                             harvestDBHCalc.GrowthMeasurementPeriod = CurrentPlot.GetGrowthMeasurementPeriodForPeriod(periodYear)
                             harvestDBHCalc.Calculate()
-                            noRealDBH = harvestDBHCalc.CalculatedDBH
+                            realDBH = harvestDBHCalc.CalculatedDBH
                         End If
                         ' If this period's diameter is greater than in the period handled just
                         ' before, and the tree is live then, that period's real DBH is used
                         ' instead.
                         If CurrentTree.HasGreaterDiameterInPeriodThanNextPeriod(periodYear, previousDBHyear) AndAlso CurrentTree.IsLive(previousDBHyear, Processor.TreeTracking) Then
-                            noRealDBH = CurrentTree.GetRealDBHForPeriod(previousDBHyear)
+                            realDBH = CurrentTree.GetRealDBHForPeriod(previousDBHyear)
                         End If
-                        sngBA = CalculateBasalAreaForDBH(noRealDBH)
+                        sngBA = CalculateBasalAreaForDBH(realDBH)
                         previousDBHyear = periodYear
-                        CurrentTree.ChangeCalculatedDBHForPeriod(periodYear, noRealDBH)
+                        CurrentTree.ChangeCalculatedDBHForPeriod(periodYear, realDBH)
                         ' Basal area is stored rounded to 3 decimals. A DBH of 10 gives 0.545.
                         CurrentTree.ChangeCalculatedBasalAreaForPeriod(periodYear, Math.Round(CType(sngBA, Double), 3))
                         CurrentTree.ChangeCalculatedCUFTTopDOBForPeriod(periodYear, CurrentTree.GetRealCUFTMerchTopDOBForPeriod(periodYear))
@@ -124,7 +124,7 @@ Public Class HarvestDBHCalculator
     Private CalculatorEarlierPeriodYear As Integer
     Private CalculatorLaterPeriodDBH As Single
     Private CalculatorEarlierPeriodDBH As Single
-    Private CalculatorGrowthManagementPeriod As Integer
+    Private CalculatorGrowthMeasurementPeriod As Integer
     Private CalculatorDiameterGrowth As Single
     Private CalculatorCalculatedDBH As Single
 
@@ -167,10 +167,10 @@ Public Class HarvestDBHCalculator
 
     Public Property GrowthMeasurementPeriod As Integer
         Get
-            Return Me.CalculatorGrowthManagementPeriod
+            Return Me.CalculatorGrowthMeasurementPeriod
         End Get
         Set(value As Integer)
-            Me.CalculatorGrowthManagementPeriod = value
+            Me.CalculatorGrowthMeasurementPeriod = value
         End Set
     End Property
 

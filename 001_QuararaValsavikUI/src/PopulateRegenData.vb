@@ -44,7 +44,7 @@ Public Class PopulateRegenData
                 While CurrentRegen IsNot Nothing
                     If Processor.ProcessingCanceled Then Exit While
                     OnStepProcessing("Regen")
-                    Dim noRealDBH As Single = 0
+                    Dim realDBH As Single = 0
                     Dim sngBA As Single = 0
                     Dim sngTPA As Single = 0
                     Dim sngSDI As Single = 0
@@ -52,12 +52,12 @@ Public Class PopulateRegenData
                     ' still updated with those zeros.
                     Dim iDBHmeasured As Integer = CurrentRegen.GetMeasuredIDBH
                     If iDBHmeasured > 0 Then
-                        noRealDBH = CalculateRealDBH(iDBHmeasured)
-                        sngBA = CalculateBasalAreaForDBH(noRealDBH)
+                        realDBH = CalculateRealDBH(iDBHmeasured)
+                        sngBA = CalculateBasalAreaForDBH(realDBH)
                     End If
-                    If noRealDBH > 0 Then
+                    If realDBH > 0 Then
                         ' For example, a DBH of 5.0 gives 0.5^1.605 ≈ 0.329.
-                        sngSDI = CSng((noRealDBH / 10&) ^ 1.605!)
+                        sngSDI = CSng((realDBH / 10&) ^ 1.605!)
                     End If
                     Dim sqlcmd As String = "UPDATE RegenMeasurements" &
                         "        INNER JOIN RegenCalculations ON RegenMeasurements.MeasurementID = RegenCalculations.CalculationID" &
@@ -80,7 +80,7 @@ Public Class PopulateRegenData
                                 ' OleDb binds parameters by position, not by name, so the Add
                                 ' order must match the order of the ? marks: DBH, BA, SDI, date,
                                 ' ID.
-                                .Parameters.Add("@CalcDBH", System.Data.OleDb.OleDbType.Single).Value = noRealDBH
+                                .Parameters.Add("@CalcDBH", System.Data.OleDb.OleDbType.Single).Value = realDBH
                                 .Parameters.Add("@CalcBA", System.Data.OleDb.OleDbType.Single).Value = sngBA
                                 .Parameters.Add("@CalcRegenSDI", System.Data.OleDb.OleDbType.Single).Value = sngSDI
                                 ' Only the date is stored; the time of day is dropped.

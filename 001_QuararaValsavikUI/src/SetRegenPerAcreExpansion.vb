@@ -47,7 +47,7 @@ Public Class SetRegenPerAcreExpansion : Inherits ProcessingStepBase
         Dim regenList As New List(Of IRegen)
         ' Kept across records and starting at 0, so a regen without a MinorPlot element uses
         ' the previous record's code.
-        Dim slopeCode As Int16
+        Dim minorPlot As Int16
 
         MyBase.Process()
 
@@ -74,16 +74,16 @@ Public Class SetRegenPerAcreExpansion : Inherits ProcessingStepBase
 
                 If CurrentRegen.LogElements.ContainsKey("MinorPlot") Then
 
-                    slopeCode = CType(CurrentRegen.LogElements("MinorPlot"), Int16)
+                    minorPlot = CType(CurrentRegen.LogElements("MinorPlot"), Int16)
                     ' Negative codes clamp to 0, which is the first PerAcreExpansionList
                     ' entry.
-                    If slopeCode < 0S Then slopeCode = 0S
+                    If minorPlot < 0S Then minorPlot = 0S
 
                 End If
 
                 If CurrentRegen.CalcElements.ContainsKey("PerAcreExpansion") Then
 
-                    CurrentRegen.ChangeCalcElement("PerAcreExpansion", Processor.PerAcreExpansionList(slopeCode).ToString())
+                    CurrentRegen.ChangeCalcElement("PerAcreExpansion", Processor.PerAcreExpansionList(minorPlot).ToString())
 
                 End If
 

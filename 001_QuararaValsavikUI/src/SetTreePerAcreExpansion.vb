@@ -46,7 +46,7 @@ Public Class SetTreePerAcreExpansion : Inherits ProcessingStepBase
         Dim facade As IValsavikBusinessFacade = CType(Controller, IVALSAVIKController).BusinessFacade
         ' Declared outside both loops and starting at 0, so a period without a MinorPlot
         ' measurement reuses the code of the last period or tree that had one.
-        Dim slopeCode As Int16
+        Dim minorPlot As Int16
 
         MyBase.Process()
 

@@ -76,7 +76,7 @@ Public Module mod14b_GenerateWTU
         ' their slots; absent fields stay 0.
         Dim position As Integer = 1
         ' Same pre-increment scheme: measurement k, field i lands at slot 8*k + i.
-        Dim Cusp As Integer = -1
+        Dim calcPosition As Integer = -1
 
         ' Slots are filled in the dictionary's key enumeration order, not sorted by year.
         For Each measureYr As Integer In atree.Measurements.Keys
@@ -109,7 +109,7 @@ Public Module mod14b_GenerateWTU
             Next
 
             For i = 0 To BiggerWestCFields.Length - 1
-                Cusp += 1
+                calcPosition += 1
                 fld = BiggerWestCFields(i)
                 ' PerAcreExpansion is read without a key check, and only exactly -1 maps to 0;
                 ' other negative values are kept.
@@ -117,9 +117,9 @@ Public Module mod14b_GenerateWTU
                     '***** THIS CALCULATION IS DIFFERENT***********************************************************
                     If Not String.IsNullOrEmpty(atree.CalculatedPeriods(measureYr)(fld)) AndAlso _
                         CSng(atree.CalculatedPeriods(measureYr)(fld)) <> -1 Then
-                        CurrentRecord.CData(Cusp) = CSng(atree.CalculatedPeriods(measureYr)(fld))
+                        CurrentRecord.CData(calcPosition) = CSng(atree.CalculatedPeriods(measureYr)(fld))
                     Else
-                        CurrentRecord.CData(Cusp) = 0
+                        CurrentRecord.CData(calcPosition) = 0
                     End If
                     '***** TO HERE *******************************************************************************
 
@@ -135,9 +135,9 @@ Public Module mod14b_GenerateWTU
 
                                 ' Stores the sound fraction, e.g. 20 becomes (100 - 20) * 0.01 =
                                 ' 0.8.
-                                CurrentRecord.CData(Cusp) = ((100 - CSng(atree.CalculatedPeriods(measureYr)(fld))) * 0.01)
+                                CurrentRecord.CData(calcPosition) = ((100 - CSng(atree.CalculatedPeriods(measureYr)(fld))) * 0.01)
                             Else
-                                CurrentRecord.CData(Cusp) = 0
+                                CurrentRecord.CData(calcPosition) = 0
                             End If
                         Else
                             '***************** MUST DIVIDE BY 100 to return it back to the way GABRIEL did it
@@ -148,7 +148,7 @@ Public Module mod14b_GenerateWTU
 
                                     ' Stores a fraction, e.g. 20 becomes 0.2; an invalid value
                                     ' leaves the 0 from initialization.
-                                    CurrentRecord.CData(Cusp) = (CSng(atree.CalculatedPeriods(measureYr)(fld)) * 0.01)
+                                    CurrentRecord.CData(calcPosition) = (CSng(atree.CalculatedPeriods(measureYr)(fld)) * 0.01)
                                 End If
                             End If
                         End If
@@ -157,13 +157,13 @@ Public Module mod14b_GenerateWTU
                         If Not String.IsNullOrEmpty(atree.CalculatedPeriods(measureYr)(fld)) AndAlso _
                         CSng(atree.CalculatedPeriods(measureYr)(fld)) > -1 Then
 
-                            CurrentRecord.CData(Cusp) = CSng(atree.CalculatedPeriods(measureYr)(fld))
+                            CurrentRecord.CData(calcPosition) = CSng(atree.CalculatedPeriods(measureYr)(fld))
                         Else
-                            CurrentRecord.CData(Cusp) = 0
+                            CurrentRecord.CData(calcPosition) = 0
                         End If
                     End If
                 Else
-                    CurrentRecord.CData(Cusp) = 0
+                    CurrentRecord.CData(calcPosition) = 0
                 End If
             Next
         Next

@@ -970,7 +970,7 @@ Public Module mod17_GenFVSDb
                 If String.IsNullOrEmpty(atree.Measurements(iyear).Item("Problem1")) = False Then
                     myProblemVal = CType(atree.Measurements.Item(iyear).Item("Problem1"), Integer)
                 End If
-                Dim Problem1_Found_This_Time As Boolean = False
+                Dim damageMatchFound As Boolean = False
                 For iData As Integer = 1 To 20
                     If strDamageConvert(iData, 3) <> "" Then
                         If myProblemVal = CType(strDamageConvert(iData, 3), Integer) Then
@@ -984,7 +984,7 @@ Public Module mod17_GenFVSDb
                                     SeverityVal = "0"
                                     _report.WriteLine("Found match in Severity1 Else ," & myProblemVal.ToString & "," & SeverityVal.ToString)
                                 End If
-                                Problem1_Found_This_Time = True
+                                damageMatchFound = True
                                 _report.WriteLine("Exiting Sub1" & DamageVal & "," & SeverityVal)
                                 Exit Sub
                             Else
@@ -996,7 +996,7 @@ Public Module mod17_GenFVSDb
 
                     End If
                 Next
-                If Problem1_Found_This_Time = False Then
+                If damageMatchFound = False Then
                     If String.IsNullOrEmpty(atree.Measurements.Item(iyear).Item("Problem2")) = False Then
                         myProblemVal = CType(atree.Measurements.Item(iyear).Item("Problem2"), Integer)
                     End If
@@ -1014,7 +1014,7 @@ Public Module mod17_GenFVSDb
                                         SeverityVal = "0"
                                         _report.WriteLine("Found match in Severity2 Else ," & myProblemVal.ToString & "," & SeverityVal.ToString)
                                     End If
-                                    Problem1_Found_This_Time = True
+                                    damageMatchFound = True
                                     _report.WriteLine("Exiting Sub2" & DamageVal & "," & SeverityVal)
                                     Exit Sub
                                 Else
@@ -1025,7 +1025,7 @@ Public Module mod17_GenFVSDb
                         End If
                     Next
                 End If
-                If Problem1_Found_This_Time = False Then
+                If damageMatchFound = False Then
                     If String.IsNullOrEmpty(atree.Measurements.Item(iyear).Item("Problem3")) = False Then
                         myProblemVal = CType(atree.Measurements.Item(iyear).Item("Problem3"), Integer)
                     End If
@@ -1040,7 +1040,7 @@ Public Module mod17_GenFVSDb
                                     Else
                                         SeverityVal = "0"
                                     End If
-                                    Problem1_Found_This_Time = True
+                                    damageMatchFound = True
                                     Exit For
                                 End If
                             Else

@@ -261,12 +261,12 @@ Public Class ListSelectorPanel
         End If
     End Sub
 
-    Private Function BuildAutoCompleteList(ByVal numberlist As IList) As String()
+    Private Function BuildAutoCompleteList(ByVal items As IList) As String()
         Dim Builder As New StringBuilder
         If Not String.IsNullOrEmpty(DisplayMember) Then
-            For I As Integer = 0 To numberlist.Count - 1
-                Builder.Append(CallByName(numberlist(I), DisplayMember, Microsoft.VisualBasic.CallType.Get))
-                If I < numberlist.Count - 1 Then Builder.Append(",")
+            For I As Integer = 0 To items.Count - 1
+                Builder.Append(CallByName(items(I), DisplayMember, Microsoft.VisualBasic.CallType.Get))
+                If I < items.Count - 1 Then Builder.Append(",")
             Next
         End If
 

@@ -11,12 +11,12 @@ Public Class EventTopics
         Public ReadOnly Property TopicHandlerObject As Object = Nothing
         Public ReadOnly Property TopicHandlerProcedure As String = String.Empty
 
-        Public Sub New(ByVal handlername As String, ByVal handlerobject As Object, ByVal handlerprocedure As String)
+        Public Sub New(ByVal topicName As String, ByVal handlerobject As Object, ByVal handlerprocedure As String)
             ' This is the identity of a listener. Topic Saved, an object whose ToString is Orders
             ' and procedure Refresh give [Saved]-Orders.Refresh, so distinct objects with equal
             ' ToString count as one listener.
-            Me.ID = String.Format("[{0}]-{1}.{2}", handlername, handlerobject.ToString, handlerprocedure)
-            Me.TopicName = handlername
+            Me.ID = String.Format("[{0}]-{1}.{2}", topicName, handlerobject.ToString, handlerprocedure)
+            Me.TopicName = topicName
             Me.TopicHandlerObject = handlerobject
             Me.TopicHandlerProcedure = handlerprocedure
         End Sub

@@ -111,7 +111,7 @@ Partial Public Class ConnectionEditView
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub ProjectNavigatorView_CurrentPrincipalChanged(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.CurrentPrincipalChanged
+    Private Sub ConnectionEditView_CurrentPrincipalChanged(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.CurrentPrincipalChanged
         ' Principal changes are passed straight to the presenter.
         Me._Presenter.OnCurrentPrincipalChanged(sender, e)
     End Sub

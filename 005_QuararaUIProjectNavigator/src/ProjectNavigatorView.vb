@@ -184,8 +184,8 @@ Public Class ProjectNavigatorView
         Dim prntNode As TreeNode
         Dim lnkNode As TreeNode
         Dim prjNode As ProjectNavigatorItem
-        Dim tbBoughtProjectNode As TreeNode
-        Dim tbFundedByNode As TreeNode
+        Dim agencyNode As TreeNode
+        Dim regionNode As TreeNode
         Dim tbReservationNode As TreeNode
 
         With ProjectNavigatorTreeView
@@ -210,8 +210,8 @@ Public Class ProjectNavigatorView
 
                 ' These are reset on each pass so a broken-link item never reuses nodes from the
                 ' previous project.
-                tbFundedByNode = Nothing
-                tbBoughtProjectNode = Nothing
+                regionNode = Nothing
+                agencyNode = Nothing
                 tbReservationNode = Nothing
                 lnkNode = Nothing
 
@@ -221,21 +221,21 @@ Public Class ProjectNavigatorView
                     ' "north" share the first node created. An empty or Nothing name never
                     ' matches, so each such project gets its own group node.
                     If Not prntNode.Nodes.ContainsKey(prjNode.RegionName) Then
-                        tbFundedByNode = prntNode.Nodes.Add(prjNode.RegionName, prjNode.RegionName)
+                        regionNode = prntNode.Nodes.Add(prjNode.RegionName, prjNode.RegionName)
                     Else
-                        tbFundedByNode = prntNode.Nodes(prjNode.RegionName)
+                        regionNode = prntNode.Nodes(prjNode.RegionName)
                     End If
                     ''add FundedByAgency
-                    If Not tbFundedByNode.Nodes.ContainsKey(prjNode.AgencyName) Then
-                        tbBoughtProjectNode = tbFundedByNode.Nodes.Add(prjNode.AgencyName, prjNode.AgencyName)
+                    If Not regionNode.Nodes.ContainsKey(prjNode.AgencyName) Then
+                        agencyNode = regionNode.Nodes.Add(prjNode.AgencyName, prjNode.AgencyName)
                     Else
-                        tbBoughtProjectNode = tbFundedByNode.Nodes(prjNode.AgencyName)
+                        agencyNode = regionNode.Nodes(prjNode.AgencyName)
                     End If
                     'add ReservationPool
-                    If Not tbBoughtProjectNode.Nodes.ContainsKey(prjNode.ReservationName) Then
-                        tbReservationNode = tbBoughtProjectNode.Nodes.Add(prjNode.ReservationName, prjNode.ReservationName)
+                    If Not agencyNode.Nodes.ContainsKey(prjNode.ReservationName) Then
+                        tbReservationNode = agencyNode.Nodes.Add(prjNode.ReservationName, prjNode.ReservationName)
                     Else
-                        tbReservationNode = tbBoughtProjectNode.Nodes(prjNode.ReservationName)
+                        tbReservationNode = agencyNode.Nodes(prjNode.ReservationName)
                     End If
                     'add ProjectName
                     lnkNode = tbReservationNode.Nodes.Add(prjNode.ID, prjNode.ProjectName)
@@ -299,35 +299,35 @@ Public Class ProjectNavigatorView
     Public Sub AddNewNode(project As ProjectNavigatorItem)
         Dim prntNode As TreeNode
         Dim lnkNode As TreeNode
-        Dim tbBoughtProjectNode As TreeNode
-        Dim tbFundedByNode As TreeNode
+        Dim agencyNode As TreeNode
+        Dim regionNode As TreeNode
         Dim tbReservationNode As TreeNode
 
         ' This assumes the tree was filled first. Without the root node, Item returns Nothing.
         prntNode = ProjectNavigatorTreeView.Nodes.Item("QUARARA")
 
-        tbFundedByNode = Nothing
-        tbBoughtProjectNode = Nothing
+        regionNode = Nothing
+        agencyNode = Nothing
         tbReservationNode = Nothing
         lnkNode = Nothing
 
         'add regions
         If Not prntNode.Nodes.ContainsKey(project.RegionName) Then
-            tbFundedByNode = prntNode.Nodes.Add(project.RegionName, project.RegionName)
+            regionNode = prntNode.Nodes.Add(project.RegionName, project.RegionName)
         Else
-            tbFundedByNode = prntNode.Nodes(project.RegionName)
+            regionNode = prntNode.Nodes(project.RegionName)
         End If
         ''add FundedByAgency
-        If Not tbFundedByNode.Nodes.ContainsKey(project.AgencyName) Then
-            tbBoughtProjectNode = tbFundedByNode.Nodes.Add(project.AgencyName, project.AgencyName)
+        If Not regionNode.Nodes.ContainsKey(project.AgencyName) Then
+            agencyNode = regionNode.Nodes.Add(project.AgencyName, project.AgencyName)
         Else
-            tbBoughtProjectNode = tbFundedByNode.Nodes(project.AgencyName)
+            agencyNode = regionNode.Nodes(project.AgencyName)
         End If
         'add ReservationPool
-        If Not tbBoughtProjectNode.Nodes.ContainsKey(project.ReservationName) Then
-            tbReservationNode = tbBoughtProjectNode.Nodes.Add(project.ReservationName, project.ReservationName)
+        If Not agencyNode.Nodes.ContainsKey(project.ReservationName) Then
+            tbReservationNode = agencyNode.Nodes.Add(project.ReservationName, project.ReservationName)
         Else
-            tbReservationNode = tbBoughtProjectNode.Nodes(project.ReservationName)
+            tbReservationNode = agencyNode.Nodes(project.ReservationName)
         End If
         'add ProjectName
         lnkNode = tbReservationNode.Nodes.Add(project.ID, project.ProjectName)

@@ -161,9 +161,9 @@ Public Class QuararaApplicationContext
             ' framework version.
             .ApplicationDotNetVersion = System.Reflection.Assembly.GetEntryAssembly().ImageRuntimeVersion()
             Dim modList As New List(Of Tuple(Of String, String))
-            For Each mod1 In ModuleLibrary.Values
-                Dim modver As String = mod1.ID.Split(",")(1).Split("=")(1)
-                modList.Add(New Tuple(Of String, String)(mod1.Name, modver))
+            For Each moduleInfo In ModuleLibrary.Values
+                Dim moduleVersion As String = moduleInfo.ID.Split(",")(1).Split("=")(1)
+                modList.Add(New Tuple(Of String, String)(moduleInfo.Name, moduleVersion))
             Next
             .ModuleList = modList
             .ShowDialog()

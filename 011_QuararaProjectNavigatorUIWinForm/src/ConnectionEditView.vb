@@ -51,7 +51,7 @@ Public Class ConnectionEditView
 
     End Sub
 
-    Private Sub ProjectNavigatorView_CurrentPrincipalChanged(sender As Object, e As EventArgs) Handles Me.CurrentPrincipalChanged
+    Private Sub ConnectionEditView_CurrentPrincipalChanged(sender As Object, e As EventArgs) Handles Me.CurrentPrincipalChanged
         _Presenter.OnCurrentPrincipalChanged(sender, e)
     End Sub
 

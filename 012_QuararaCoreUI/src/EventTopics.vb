@@ -48,13 +48,13 @@ Public Class EventTopics
             End Get
         End Property
 
-        Public Sub New(handlername As String, handlerobject As Object, handlerprocedure As String)
+        Public Sub New(topicName As String, handlerobject As Object, handlerprocedure As String)
 
             ' Example: topic "Saved", an object whose ToString gives "MainForm" and procedure
             ' "OnSaved" give "[Saved]-MainForm.OnSaved". Two objects with the same ToString
             ' text count as the same listener.
-            Me._ID = String.Format("[{0}]-{1}.{2}", handlername, handlerobject.ToString, handlerprocedure)
-            Me._TopicName = handlername
+            Me._ID = String.Format("[{0}]-{1}.{2}", topicName, handlerobject.ToString, handlerprocedure)
+            Me._TopicName = topicName
             Me._TopicHandlerObject = handlerobject
             Me._TopicHandlerProcedure = handlerprocedure
 

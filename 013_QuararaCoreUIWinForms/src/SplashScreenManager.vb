@@ -127,7 +127,7 @@ Public Class SplashScreenManager
 
   End Sub
 
-  Private Sub ContextSplashTimer_Tick(sender As Object, e As EventArgs) Handles SplashShowTimer.Tick
+  Private Sub SplashShowTimer_Tick(sender As Object, e As EventArgs) Handles SplashShowTimer.Tick
 
     ' Counted before the null check, so time passes even with no form assigned.
     SplashDisplaySecondsCount += 1

@@ -46,13 +46,13 @@ Public Class WorkspaceBase
 
     ' Every child control is cast to IView, so only views may be added to Controls.
     If CurrentView Is Nothing OrElse Not CurrentView.ID.Equals(viewToShow.ID) Then
-      For Each keyValueControl As IView In Controls
-        If keyValueControl.ID.Equals(viewToShow.ID) Then
+      For Each view As IView In Controls
+        If view.ID.Equals(viewToShow.ID) Then
           ' The old view is deactivated before the new one is activated.
           If CurrentView IsNot Nothing Then WorkspaceCurrentView.DeactivateView()
-          CType(keyValueControl, Control).BringToFront()
-          WorkspaceCurrentView = keyValueControl
-          keyValueControl.ActivateView()
+          CType(view, Control).BringToFront()
+          WorkspaceCurrentView = view
+          view.ActivateView()
           Exit For
         End If
       Next
@@ -105,8 +105,8 @@ Public Class WorkspaceBase
 
   Public Overridable Sub Clear() Implements IWorkspace.Clear
 
-    For Each keyValuePairControl As IView In Controls
-      keyValuePairControl.CloseView()
+    For Each view As IView In Controls
+      view.CloseView()
     Next
     ' Cleared here so the workspace ends empty whatever each view did on CloseView.
     Controls.Clear()

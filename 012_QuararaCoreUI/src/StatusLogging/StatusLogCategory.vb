@@ -48,23 +48,23 @@ Namespace StatusLogging
         ''' </summary>
         Public ReadOnly Property Status As StatusLogItemStatusType
             Get
-                Dim cstatus As StatusLogItemStatusType = StatusLogItemStatusType.Success
+                Dim itemsStatus As StatusLogItemStatusType = StatusLogItemStatusType.Success
                 For Each item As KeyValuePair(Of String, IStatusLogItem) In Me._LogItems
                     If item.Value.Status = StatusLogItemStatusType.Fail Then
-                        cstatus = StatusLogItemStatusType.Fail
+                        itemsStatus = StatusLogItemStatusType.Fail
                         Exit For
                     End If
                 Next
-                Dim ccstatus As StatusLogItemStatusType = StatusLogItemStatusType.Success
-                If cstatus = StatusLogItemStatusType.Success Then
+                Dim subCategoriesStatus As StatusLogItemStatusType = StatusLogItemStatusType.Success
+                If itemsStatus = StatusLogItemStatusType.Success Then
                     For Each subcat As KeyValuePair(Of String, StatusLogCategory) In Me._SubCategories
                         If subcat.Value.Status = StatusLogItemStatusType.Fail Then
-                            ccstatus = StatusLogItemStatusType.Fail
+                            subCategoriesStatus = StatusLogItemStatusType.Fail
                             Exit For
                         End If
                     Next
                 End If
-                If cstatus = StatusLogItemStatusType.Fail OrElse ccstatus = StatusLogItemStatusType.Fail Then
+                If itemsStatus = StatusLogItemStatusType.Fail OrElse subCategoriesStatus = StatusLogItemStatusType.Fail Then
                     Return StatusLogItemStatusType.Fail
                 Else
                     Return StatusLogItemStatusType.Success

@@ -20,42 +20,42 @@ Public Class StatusLogViewer
         With StatusLogTreeView
             .BeginUpdate()
             For Each pair In _Log.StatusLogItems
-                Dim ctgynode As TreeNode
-                ctgynode = Nothing
+                Dim categoryNode As TreeNode
+                categoryNode = Nothing
                 If IsNothing(pair.Value.ParentCategory) Then
-                    ctgynode = .Nodes.Add(pair.Value.Name, pair.Value.Name)
+                    categoryNode = .Nodes.Add(pair.Value.Name, pair.Value.Name)
                 Else
-                    Dim stk As New Stack(Of StatusLogCategory)
+                    Dim parentCategories As New Stack(Of StatusLogCategory)
                     Dim currentcategory As StatusLogCategory = pair.Value.ParentCategory
                     Dim currentnode As TreeNode = Nothing
 
                     While Not IsNothing(currentcategory)
-                        stk.Push(currentcategory)
+                        parentCategories.Push(currentcategory)
                         currentcategory = currentcategory.ParentCategory
                     End While
                     ' The stack holds ancestors nearest first, so popping walks from the root
                     ' down. For A > B > C the path is Nodes("A").Nodes("B").
-                    While stk.Count > 0
+                    While parentCategories.Count > 0
                         If IsNothing(currentnode) Then
-                            currentnode = .Nodes(stk.Pop().Name)
+                            currentnode = .Nodes(parentCategories.Pop().Name)
                         Else
-                            currentnode = currentnode.Nodes(stk.Pop().Name)
+                            currentnode = currentnode.Nodes(parentCategories.Pop().Name)
                         End If
                     End While
-                    ctgynode = currentnode.Nodes.Add(pair.Value.Name, pair.Value.Name)
+                    categoryNode = currentnode.Nodes.Add(pair.Value.Name, pair.Value.Name)
                 End If
 
                 If pair.Value.LogItems.Count > 0 Then
                     For Each item In pair.Value.LogItems
-                        Dim n As TreeNode = ctgynode.Nodes.Add(item.Value.Name, $"{item.Value.Name}-{item.Value.LogText}")
+                        Dim n As TreeNode = categoryNode.Nodes.Add(item.Value.Name, $"{item.Value.Name}-{item.Value.LogText}")
                         ' Status is used as the image index, so 0 shows Invalid and 1 shows Valid,
                         ' matching the image list keys.
                         n.ImageIndex = CInt(item.Value.Status)
                         n.SelectedImageIndex = CInt(item.Value.Status)
                     Next
                 End If
-                ctgynode.ImageIndex = CInt(pair.Value.Status)
-                ctgynode.SelectedImageIndex = CInt(pair.Value.Status)
+                categoryNode.ImageIndex = CInt(pair.Value.Status)
+                categoryNode.SelectedImageIndex = CInt(pair.Value.Status)
             Next
             .EndUpdate()
         End With

@@ -55,7 +55,7 @@ Public Class StartTests
                                         exitItem.PerformClick()
                                     End Sub
         clickLater.Start()
-        ctx.Run()
+        Context.Run()
         RemoveHandler Application.ApplicationExit, onExit
         Assert.That(DirectCast(MainForm(), Form).Visible, [Is].False)
         Assert.That(exitRaised, [Is].True)
