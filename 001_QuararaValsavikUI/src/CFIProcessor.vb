@@ -396,7 +396,7 @@ Public Class CFIProcessor
                             If Not reader.IsDBNull(reader.GetOrdinal("MinorPlot")) Then
                                 minorPlot = reader.GetInt16(reader.GetOrdinal("MinorPlot"))
                                 If Not reader.IsDBNull(reader.GetOrdinal("PerAcreExpansion")) Then
-                                    perAcreExpansion = CSng(reader.GetFloat(reader.GetOrdinal("PerAcreExpansion")))
+                                    perAcreExpansion = reader.GetFloat(reader.GetOrdinal("PerAcreExpansion"))
                                 Else
                                     perAcreExpansion = Single.MinValue
                                 End If
@@ -442,7 +442,7 @@ Public Class CFIProcessor
                             If Not reader.IsDBNull(reader.GetOrdinal("SpeciesCode")) Then
                                 speciesCode = reader.GetInt16(reader.GetOrdinal("SpeciesCode"))
                                 If Not reader.IsDBNull(reader.GetOrdinal("DefaultValue")) Then
-                                    defaultValue = CSng(reader.GetFloat(reader.GetOrdinal("DefaultValue")))
+                                    defaultValue = reader.GetFloat(reader.GetOrdinal("DefaultValue"))
                                 Else
                                     defaultValue = Single.MinValue
                                 End If

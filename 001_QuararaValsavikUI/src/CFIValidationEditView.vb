@@ -230,9 +230,9 @@ Public Class CFIValidationEditView
             Dim first As Boolean = True
             For Each yr As String In APeriodCheckedListBox.CheckedItems
                 If first Then
-                    periodsSelected = yr.ToString
+                    periodsSelected = yr
                 Else
-                    periodsSelected += "," & yr.ToString
+                    periodsSelected += "," & yr
                 End If
                 first = False
             Next

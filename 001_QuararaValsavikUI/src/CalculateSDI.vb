@@ -91,7 +91,7 @@ Public Class CalculateSDI
                     Select Case CType(Me.CurrentPlot.PlotTypeID, PlotType)
                         Case PlotType.FixedRadius
                             ' reineke SDI = (DBH in inches / 10) ^ 1.605
-                            sdi = CSng(CSng(dbh / 10) ^ 1.605)
+                            sdi = CSng((dbh / 10) ^ 1.605)
                         Case PlotType.VariableRadius
                             sdi = CSng((Math.Abs(pa) / ba) * dbh / 40.271703432545905)
                     End Select

@@ -88,7 +88,7 @@ Public Class CalculateTopDIB
                         CurrentTree.ChangeCalculatedBDFTTopDIBForPeriod(Period, bdft_dib)
                     Next
 
-                    DirectCast(CurrentTree, IMeasurementRecord).Save()
+                    CurrentTree.Save()
                     SetCurrentTree(trees.NextItem)
                 Loop
 

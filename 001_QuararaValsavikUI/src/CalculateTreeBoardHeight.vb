@@ -104,7 +104,7 @@ Public Class CalculateTreeBoardHeight
                         CurrentTree.ChangeCalculatedField(Period, height_calculator.CalculatedTopDOBField, Math.Round(MeasuredTopDOB, 0))
                     Next
 
-                    DirectCast(CurrentTree, IMeasurementRecord).Save()
+                    CurrentTree.Save()
                     SetCurrentTree(trees.NextItem)
                 Loop
 

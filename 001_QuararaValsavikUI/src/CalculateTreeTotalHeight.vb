@@ -87,7 +87,7 @@ Public Class CalculateTreeTotalHeight
                         CurrentTree.ChangeCalculatedTotalHeightForPeriod(Period, height_calculator.CalculatedHeight)
                     Next
 
-                    DirectCast(CurrentTree, IMeasurementRecord).Save()
+                    CurrentTree.Save()
                     IncrementProcessedItemCount()
                     SetCurrentTree(trees.NextItem)
                 Loop

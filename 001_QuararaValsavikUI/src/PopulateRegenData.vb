@@ -103,11 +103,11 @@ Public Class PopulateRegenData
 #Region "Private methods"
 
     Private Function CalculateRealDBH(iDBH As Integer) As Single
-        Dim noRealDBH As Single
-        noRealDBH = CType(iDBH * DBHConversionFactor, Single)
+        Dim realDBH As Single
+        realDBH = iDBH * DBHConversionFactor
         ' Rounding to one decimal removes Single error in the product. For example, 37 × 0.1 is
         ' stored as 3.7.
-        Return CSng((Math.Round(CType(noRealDBH, Double), 1)))
+        Return CSng((Math.Round(CType(realDBH, Double), 1)))
     End Function
 
     Private Function CalculateBasalAreaForDBH(dbh As Single) As Single

@@ -36,7 +36,7 @@ Public Class SetPlotPerAcreExpansion
             If Processor.ProcessingCanceled Then Exit For
             OnStepProcessing("Measurement Period")
             If CurrentPlot.Measurements(mkey).Count > -1 Then _
-                 CurrentPlot.PerAcreExpansion = CShort(Processor.PerAcreExpansionList(CType(0, Short)))
+                 CurrentPlot.PerAcreExpansion = CShort(Processor.PerAcreExpansionList(0S))
             IncrementProcessedItemCount()
         Next
 

@@ -94,7 +94,7 @@ Public Class SetTreeDefects : Inherits ProcessingStepBase
                     Next
 
                     ' Saved once per tree, also when the period loop stopped on cancel.
-                    CType(CurrentTree, IMeasurementRecord).Save()
+                    CurrentTree.Save()
 
                     IncrementProcessedItemCount()
                     SetCurrentTree(CType(tcList.NextItem(), ITree))

@@ -78,19 +78,19 @@ Public Class SetTreePerAcreExpansion : Inherits ProcessingStepBase
                             Exit For
                         End If
 
-                        If CType(CurrentTree, IMeasurementRecord).Measurements(k).ContainsKey("MinorPlot") Then
+                        If CurrentTree.Measurements(k).ContainsKey("MinorPlot") Then
 
-                            slopeCode = CType(CType(CurrentTree, IMeasurementRecord).Measurements(k)("MinorPlot"), Int16)
+                            minorPlot = CType(CurrentTree.Measurements(k)("MinorPlot"), Int16)
                             ' Negative codes are clamped to 0, so -1 takes the first entry of
                             ' PerAcreExpansionList.
-                            If slopeCode < 0S Then slopeCode = 0S
+                            If minorPlot < 0S Then minorPlot = 0S
 
                         End If
 
                         ' Periods without a PerAcreExpansion field are left unchanged.
                         If CurrentTree.CalculatedPeriods(k).ContainsKey("PerAcreExpansion") Then
                             Dim perAcreExpansion As Single
-                            perAcreExpansion = Processor.PerAcreExpansionList(slopeCode)
+                            perAcreExpansion = Processor.PerAcreExpansionList(minorPlot)
 
                             CurrentTree.ChangeCalculatedField(k, "PerAcreExpansion", perAcreExpansion.ToString)
 
@@ -100,7 +100,7 @@ Public Class SetTreePerAcreExpansion : Inherits ProcessingStepBase
 
                     ' Saved once per tree after its periods. A cancel seen partway through a
                     ' tree still saves the periods already set.
-                    CType(CurrentTree, IMeasurementRecord).Save()
+                    CurrentTree.Save()
 
                     IncrementProcessedItemCount()
                     SetCurrentTree(CType(tcList.NextItem(), ITree))

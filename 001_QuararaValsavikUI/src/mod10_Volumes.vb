@@ -327,7 +327,7 @@ Public Module mod10_Volumes
                                 ByRef TreeVolume As Single, _
                                 ByRef Calcerror As Boolean)
 
-        Dim DobCalc As Single = CSng(dbh)
+        Dim DobCalc As Single = dbh
         Dim Stone(1) As Single
         Dim Int2Scrib(3) As Single
         Dim MerchVolume As Single

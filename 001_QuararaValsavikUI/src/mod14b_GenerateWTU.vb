@@ -95,7 +95,7 @@ Public Module mod14b_GenerateWTU
                             If CSng(atree.Measurements(measureYr)(fld)) > ShortTestAgainst Then
                                 ' Assigning to a Short converts the text; a non-numeric value or
                                 ' one outside -32768..32767 raises an exception here.
-                                CurrentRecord.IData(position) = CStr(atree.Measurements(measureYr)(fld))
+                                CurrentRecord.IData(position) = atree.Measurements(measureYr)(fld)
                             Else
                                 CurrentRecord.IData(position) = 0
                             End If

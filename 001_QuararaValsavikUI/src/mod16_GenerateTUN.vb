@@ -337,7 +337,7 @@ Friend Module mod16_GenerateTUN
         For Each Period As IProjectPeriod In BizFacade.MeasurementPeriods
             Dim PerY As Integer = Period.PeriodYear
             Dim PerStatus As Integer
-            PerStatus = CInt(CType(Currentplot, IMeasurementRecord).GetMeasurementForPeriod(PerY, "PlotStatus"))
+            PerStatus = CInt(Currentplot.GetMeasurementForPeriod(PerY, "PlotStatus"))
             ' A period with plot status above 3 is written as year 0000. For example, 2010 with
             ' status 5 gives " 0000".
             If PerStatus > 3 Then PerY = 0
@@ -348,7 +348,7 @@ Friend Module mod16_GenerateTUN
             Dim PerStatus As Integer
             ' Measurements(PerY) is indexed directly here, unlike the GetMeasurementForPeriod call
             ' above.
-            PerStatus = CInt(CType(Currentplot, IMeasurementRecord).Measurements(PerY).Item("PlotStatus"))
+            PerStatus = CInt(Currentplot.Measurements(PerY).Item("PlotStatus"))
             If PerStatus < 0 Then PerStatus = 0
             Percluster = Percluster & PerStatus.ToString(" 0000")
         Next
@@ -358,7 +358,7 @@ Friend Module mod16_GenerateTUN
         For Each Period As IProjectPeriod In BizFacade.MeasurementPeriods
             Dim PerY As Integer = Period.PeriodYear
             Dim PerStatus As Integer
-            PerStatus = CInt(CType(Currentplot, IMeasurementRecord).Measurements(PerY).Item("GMP"))
+            PerStatus = CInt(Currentplot.Measurements(PerY).Item("GMP"))
             If PerStatus < 0 Then PerStatus = 0
 
             ' GMP is written for every period except the first, so this section has one value

@@ -41,7 +41,7 @@ Public Class ListSelectorPanel
                 ' whatever that list holds at that time. Items are appended to the working source
                 ' list without clearing it, and the list box is not refreshed until UpdatePanel
                 ' runs.
-                _OriginalList = DirectCast(value, IList)
+                _OriginalList = value
 
                 Dim aObject As Object
                 For Each aObject In value

@@ -146,8 +146,8 @@ Partial Public Class ProjectNavigatorView
         If (TypeOf CType(sender, ToolStripMenuItem).Tag Is RemoveProjectCommand) Then
             Dim command = DirectCast(CType(sender, ToolStripMenuItem).Tag, RemoveProjectCommand)
 
-            If Not CType(Me.ProjectNavigatorTreeView.SelectedNode.Tag, ProjectNavigatorItem).CanConnect Then
-                ViewPresenter.RemoveBrokenLink(CType(Me.ProjectNavigatorTreeView.SelectedNode.Tag, ProjectNavigatorItem))
+            If Not projectItem.CanConnect Then
+                ViewPresenter.RemoveBrokenLink(projectItem)
                 Me.ProjectNavigatorTreeView.SelectedNode.Remove()
                 Exit Sub
             End If

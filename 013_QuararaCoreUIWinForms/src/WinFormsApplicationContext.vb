@@ -64,7 +64,7 @@ Partial Public Class WinFormsApplicationContext
     Get
 
       If ContextApplicationController Is Nothing Then
-        ContextApplicationController = New WinFormsApplicationController(CType(Me, IApplicationContext))
+        ContextApplicationController = New WinFormsApplicationController(Me)
       End If
 
       Return ContextApplicationController

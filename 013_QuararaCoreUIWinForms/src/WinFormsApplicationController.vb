@@ -24,7 +24,7 @@ Public Class WinFormsApplicationController
     Dim formToReturn As Form = Nothing
 
     If ControllerForms.ContainsKey(name) Then
-      formToReturn = CType(ControllerForms(name), Form)
+      formToReturn = ControllerForms(name)
     End If
 
     Return formToReturn
@@ -38,7 +38,7 @@ Public Class WinFormsApplicationController
     Dim uiSiteToReturn As Object = Nothing
 
     If ControllerUISites.ContainsKey(name) Then
-      uiSiteToReturn = CType(ControllerUISites(name), Object)
+      uiSiteToReturn = ControllerUISites(name)
     Else
       uiSiteToReturn = MyBase.GetUISiteByName(name)
     End If
@@ -72,13 +72,13 @@ Public Class WinFormsApplicationController
         If Not ControllerForms.ContainsKey(name) Then
           collectionItemToReturn = Nothing
         Else
-          collectionItemToReturn = CType(ControllerForms(name), Form)
+          collectionItemToReturn = ControllerForms(name)
         End If
       Case GetType(MenuStrip), GetType(StatusStrip), GetType(ToolStrip), GetType(ToolStripMenuItem), GetType(ToolStripStatusLabel), GetType(Control)
         If Not ControllerUISites.ContainsKey(name) Then
           collectionItemToReturn = Nothing
         Else
-          collectionItemToReturn = CType(ControllerUISites(name), Object)
+          collectionItemToReturn = ControllerUISites(name)
         End If
       Case Else
         collectionItemToReturn = MyBase.GetByName(objectType, name)
@@ -97,13 +97,13 @@ Public Class WinFormsApplicationController
       Case GetType(Form).Name
         ' Dictionary.Add throws ArgumentException if the name is already registered.
         ControllerForms.Add(name, CType(item, Form))
-        collectionItemToReturn = CType(ControllerForms(name), Form)
+        collectionItemToReturn = ControllerForms(name)
       Case GetType(MenuStrip).Name, GetType(StatusStrip).Name,
         GetType(ToolStrip).Name, GetType(ToolStripMenuItem).Name,
         GetType(ToolStripStatusLabel).Name, GetType(Control).Name
 
         ControllerUISites.Add(name, item)
-        collectionItemToReturn = CType(ControllerUISites(name), Object)
+        collectionItemToReturn = ControllerUISites(name)
       Case Else
         collectionItemToReturn = MyBase.Add(name, item)
 

@@ -27,7 +27,7 @@ Public Class WorkspaceBase
     CType(viewToAdd, Control).Dock = viewDockingStyle
     Controls.Add(CType(viewToAdd, Control))
     ViewDictionary.Add(viewToAdd.ID, viewToAdd)
-    viewToAdd.ContainingWorkspace = CType(Me, IWorkspace)
+    viewToAdd.ContainingWorkspace = Me
 
     ' Lets a view close itself. The workspace then drops it in CloseView.
     AddHandler viewToAdd.ViewClosed, AddressOf OnViewClosed

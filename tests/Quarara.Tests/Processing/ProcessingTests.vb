@@ -39,7 +39,7 @@ Public Class ProcessingTests
     ''' The Processing tab, shown.
     ''' </summary>
     Private Function ProcessingView() As CFIProcessingView
-        Dim main = DirectCast(Context.MainForm, IMainForm)
+        Dim main = Context.MainForm
         DirectCast(main, Form).Show()
         Dim tabs = DirectCast(main.MainAppWorkspace.CurrentView, CFIMainView).CFIProjectTabSpace
         tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage).Single(Function(p) TypeOf p.Tag Is CFIProcessingView)
