@@ -60,8 +60,7 @@ Public Class CFIInventoryPresenter
 
         ' The DbConnectionStringBuilder indexer throws when the key is absent, so the connection
         ' string must contain a Data Source entry.
-        Dim d = cstring.Item("Data Source").ToString
-        _View.SetDatabaseText(d)
+        _View.SetDatabaseText(cstring.Item("Data Source").ToString)
     End Sub
 
     Private Sub FillPlotList()

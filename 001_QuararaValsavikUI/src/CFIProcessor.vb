@@ -217,18 +217,15 @@ Public Class CFIProcessor
     End Function
 
     Public Function GetPlotProcessingList() As IProcessList Implements IProcessor.GetPlotProcessingList
-        Dim processList = Controller.BusinessFacade.GetPlotProcessList()
-        Return processList
+        Return Controller.BusinessFacade.GetPlotProcessList()
     End Function
 
     Public Function GetTreeListForPlot(ByVal plot As IPlot) As IProcessList Implements IProcessor.GetTreeListForPlot
-        Dim processList = Controller.BusinessFacade.GetTreeCalculationList(plot.PlotKey)
-        Return processList
+        Return Controller.BusinessFacade.GetTreeCalculationList(plot.PlotKey)
     End Function
 
     Public Function GetRegenListForPlot(ByVal plot As IPlot) As IProcessList Implements IProcessor.GetRegenListForPlot
-        Dim processList = Controller.BusinessFacade.GetRegenProcessList(plot.PlotKey)
-        Return processList
+        Return Controller.BusinessFacade.GetRegenProcessList(plot.PlotKey)
     End Function
 
     Public Function GetPeriodForYear(ByVal periodYear As Integer) As IPeriod Implements IProcessor.GetPeriodForYear

@@ -535,12 +535,10 @@ Public Class SpeciesNationalVolumeParameters
             "       FROM SpeciesNationalVolumeParms " &
             "        WHERE SpeciesNationalVolumeParms.SpeciesCode=" & species.ToString() & ";"
 
-        Dim vCpos = controller
-
         ' The controller must implement IVALSAVIKController, or this cast throws
         ' InvalidCastException. A Nothing controller passes the cast and then fails on the
         ' property access with NullReferenceException.
-        Dim connString = CType(vCpos, IVALSAVIKController).DBConnectionString
+        Dim connString = CType(controller, IVALSAVIKController).DBConnectionString
 
         ' The nested Using blocks close the reader, command and connection even when a
         ' conversion below throws partway through the row.

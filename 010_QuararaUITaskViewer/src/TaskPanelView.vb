@@ -26,13 +26,12 @@ Public Class TaskPanelView
         ' folder>\TaskPanelPages\testpanel.htm. The file must sit there.
         Dim executeFile As New IO.FileInfo(Application.ExecutablePath)
         Dim strPathName As String = executeFile.DirectoryName
-        Dim ProxyLeg As String = IO.Path.Combine("TaskPanelPages", "testpanel.htm")
-        Dim TaskPageLocation As String = IO.Path.Combine(strPathName, ProxyLeg)
-        Dim TaskPageAddr As Uri = New Uri(TaskPageLocation)
-        TaskPanelWebBrowser.Url = TaskPageAddr
+        Dim taskPagePath As String = IO.Path.Combine("TaskPanelPages", "testpanel.htm")
+        Dim TaskPageLocation As String = IO.Path.Combine(strPathName, taskPagePath)
+        TaskPanelWebBrowser.Url = New Uri(TaskPageLocation)
     End Sub
 
-    Private Sub ProjectNavigatorView_CurrentPrincipalChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.CurrentPrincipalChanged
+    Private Sub TaskPanelView_CurrentPrincipalChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.CurrentPrincipalChanged
         ViewPresenter.OnCurrentPrincipalChanged(sender, e)
     End Sub
 

@@ -11,15 +11,14 @@ ExportMetadata("ModuleName", "Task Panel Viewer")> _
 Public Class TaskViewerInitializer
     Inherits ModuleInitializerBase
     Public Overrides Function Load() As IModuleController
-        Dim module1 As TaskViewerController = New TaskViewerController(Me.AppController)
-        Return module1
+        Return New TaskViewerController(Me.AppController)
     End Function
     Public Overrides Function Run() As IModuleController
         ' Run goes through Load, so every call builds a fresh controller. The cast holds
         ' because Load always returns TaskViewerController.
-        Dim module1 As TaskViewerController = CType(Me.Load(), TaskViewerController)
-        module1.Run()
-        Return module1
+        Dim controller As TaskViewerController = CType(Me.Load(), TaskViewerController)
+        controller.Run()
+        Return controller
     End Function
 
 

@@ -90,7 +90,6 @@ Public Class EventTopics
 
     Public Sub AddListener(eventname As String, handlerobject As Object, handlername As String)
 
-        Dim topicname As String = String.Format("{0}.{1}", handlerobject.ToString, eventname)
         ' Adding a listener also registers its topic, so no separate AddEvent call is needed.
         If Not Me._EventTopics.ContainsKey(eventname) Then
             Me._EventTopics.Add(eventname, eventname)

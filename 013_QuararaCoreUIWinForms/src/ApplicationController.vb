@@ -120,8 +120,7 @@ Public MustInherit Class ApplicationController
     End Function
 
     Public Overridable Function GetByName(Of ItemType)(ByVal name As String) As ItemType Implements IApplicationController.GetByName
-        Dim getByTypeValue As Object = Me.GetByName(GetType(ItemType), name)
-        Return CType(getByTypeValue, ItemType)
+        Return CType(Me.GetByName(GetType(ItemType), name), ItemType)
     End Function
 
     Public Overridable Function Add(ByVal name As String, ByVal item As Object) As Object Implements IApplicationController.Add

@@ -28,23 +28,21 @@ Public Class StartTests
     Public Sub SplashShowsItsMinimumTimeThenTheMainWindowHasMenusToolbarStatusAndWorkspaces()
         Dim clock = Stopwatch.StartNew()
         Context = StartProgram(3)
-        Dim ctx = Context
         Assert.That(clock.Elapsed.TotalSeconds, [Is].GreaterThanOrEqualTo(2.9))
-        Assert.That(ctx.SplashScreenManager.SplashVisible, [Is].False)
+        Assert.That(Context.SplashScreenManager.SplashVisible, [Is].False)
 
         Dim menus = MainForm().MainAppMenu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text.Replace("&", "")).ToList()
         Assert.That(menus, [Is].EqualTo({"File", "Reports", "Tools", "Help"}))
         Assert.That(MainForm().MainAppToolBar.Items.Count, [Is].GreaterThan(0))
         Assert.That(MainForm().MainAppStatusStripLabel.Owner, [Is].SameAs(MainForm().MainAppStatus))
         For Each workspace In {"MainNavigationWorkspace", "MainSummaryWorkSpace", "MainApplicationWorkspace", "MainTaskWorkSpace"}
-            Assert.That(ctx.ApplicationController.GetWorkspaceByName(workspace), [Is].Not.Null, workspace)
+            Assert.That(Context.ApplicationController.GetWorkspaceByName(workspace), [Is].Not.Null, workspace)
         Next
     End Sub
 
     <Test>
     Public Sub FileExitEndsTheProgramAndRaisesTheExitThatSavesSettings()
         Context = StartProgram(0)
-        Dim ctx = Context
         Dim exitRaised As Boolean = False
         Dim onExit As EventHandler = Sub(s, e) exitRaised = True
         AddHandler Application.ApplicationExit, onExit

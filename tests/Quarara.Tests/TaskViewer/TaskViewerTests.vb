@@ -16,8 +16,7 @@ Public Class TaskViewerTests
     End Sub
 
     Private Function TaskPanel() As Control
-        Dim workspace = DirectCast(Context.ApplicationController.GetWorkspaceByName("MainTaskWorkSpace"), Control)
-        Return DirectCast(DirectCast(workspace, IWorkspace).GetViewByName("Task Panel Viewer Panel"), Control)
+        Return DirectCast(Context.ApplicationController.GetWorkspaceByName("MainTaskWorkSpace").GetViewByName("Task Panel Viewer Panel"), Control)
     End Function
 
     <Test>
