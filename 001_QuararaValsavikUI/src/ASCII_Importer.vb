@@ -169,9 +169,7 @@ Module ASCII_Importer
     ''' </summary>
     Private Function GetTree(controller As IModuleController, containingplot As IPlot, treedata As String()) As ITree
         Dim atree As ITree = Nothing
-        ' The literal indices 1, 2 and 4 are TreeMeasurementIndex.TreeID, TreeNumber and
-        ' SpeciesCode. Keep them in step with that enum.
-        Dim treeid As New System.Guid(treedata(1))
+        Dim treeid As New System.Guid(treedata(TreeMeasurementIndex.TreeID))
         Dim CFIDBF = DirectCast(controller, VALSAVIKController).BusinessFacade
 
         If CFIDBF.TreeExists(treeid) Then
@@ -180,15 +178,15 @@ Module ASCII_Importer
             atree = CFIDBF.NewTree(containingplot.PlotID, treeid)
             ' A blank field becomes Short.MinValue. CShort throws on text outside -32768..32767,
             ' for example "40000".
-            If String.IsNullOrEmpty(treedata(2)) Then
+            If String.IsNullOrEmpty(treedata(TreeMeasurementIndex.TreeNumber)) Then
                 atree.TreeNumber = Short.MinValue
             Else
-                atree.TreeNumber = CShort(treedata(2))
+                atree.TreeNumber = CShort(treedata(TreeMeasurementIndex.TreeNumber))
             End If
-            If String.IsNullOrEmpty(treedata(4)) Then
+            If String.IsNullOrEmpty(treedata(TreeMeasurementIndex.SpeciesCode)) Then
                 atree.SpeciesCode = Short.MinValue
             Else
-                atree.SpeciesCode = CShort(treedata(4))
+                atree.SpeciesCode = CShort(treedata(TreeMeasurementIndex.SpeciesCode))
             End If
         End If
 
@@ -201,7 +199,7 @@ Module ASCII_Importer
     ''' </summary>
     Private Function GetRegen(controller As IModuleController, containingplot As IPlot, regendata As String()) As IRegen
         Dim aregen As IRegen = Nothing
-        Dim regenID As New Guid(regendata(1))
+        Dim regenID As New Guid(regendata(RegenMeasurementIndex.RegenKey))
         Dim CFIDBF = DirectCast(controller, VALSAVIKController).BusinessFacade
         If CFIDBF.RegenExists(regenID) Then
             aregen = CFIDBF.GetRegen(regenID)

@@ -121,7 +121,7 @@ Public Class PlotSummaryAccumulator
 
     Private Sub AddTreeToLiveAllGrossValues()
         AddTreeToLiveExpansionValuesFor(VolumeKeyType.AllLive)
-        With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(0)
+        With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(VolumeKeyType.AllLive)
             .CUFTVolume += GetPlotSummaryCUFTGrossVolumeForPeriod(AccumulatorTree, AccumulatorPeriodYear)
             .CUFTSawTimber += GetPlotSummaryCUFTGrossSawTimberVolumeForPeriod(AccumulatorTree, AccumulatorPeriodYear)
             .BDFTVolume += GetPlotSummaryBDFTGrossVolumeForPeriod(AccumulatorTree, AccumulatorPeriodYear)
@@ -135,7 +135,7 @@ Public Class PlotSummaryAccumulator
 
     Private Sub AddTreeToLiveTimberlandNetValues()
         AddTreeToLiveExpansionValuesFor(VolumeKeyType.TimberLive)
-        With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(1)
+        With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(VolumeKeyType.TimberLive)
             .CUFTVolume += GetPlotSummaryCUFTNetVolumeForPeriod(AccumulatorTree, AccumulatorPeriodYear)
             .CUFTSawTimber += GetPlotSummaryCUFTNetSawTimberVolumeForPeriod(AccumulatorTree, AccumulatorPeriodYear)
             .BDFTVolume += GetPlotSummaryBDFTNetVolumeForPeriod(AccumulatorTree, AccumulatorPeriodYear)
@@ -147,7 +147,7 @@ Public Class PlotSummaryAccumulator
 
     Private Sub AddTreeToLiveWoodlandNetValues()
         AddTreeToLiveExpansionValuesFor(VolumeKeyType.WoodlandLive)
-        With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(2)
+        With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(VolumeKeyType.WoodlandLive)
             .CUFTVolume += GetPlotSummaryCUFTNetVolumeForPeriod(AccumulatorTree, AccumulatorPeriodYear)
             .CUFTSawTimber += GetPlotSummaryCUFTNetSawTimberVolumeForPeriod(AccumulatorTree, AccumulatorPeriodYear)
             .BDFTVolume += GetPlotSummaryBDFTNetVolumeForPeriod(AccumulatorTree, AccumulatorPeriodYear)
@@ -184,7 +184,7 @@ Public Class PlotSummaryAccumulator
     ''' zero.
     ''' </summary>
     Private Sub AddTreeToHarvestValues()
-        With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(3)
+        With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(VolumeKeyType.Harvest)
             If AccumulatorDoHarvestGrowth Then
                 If AccumulatorPreviousPeriodYear = 0 Then
                     .TreesPerAcre += GetPlotSummaryAdjustedPerAcreExpansionForPeriod(AccumulatorTree, AccumulatorPeriodYear)
@@ -227,7 +227,7 @@ Public Class PlotSummaryAccumulator
     ''' then only trees per acre falls back to the current period.
     ''' </summary>
     Private Sub AddTreeToMortalityValues()
-        With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(4)
+        With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(VolumeKeyType.Mortality)
             If AccumulatorPreviousPeriodYear = 0 Then
                 .TreesPerAcre += GetPlotSummaryAdjustedPerAcreExpansionForPeriod(AccumulatorTree, AccumulatorPeriodYear)
             Else
@@ -262,20 +262,20 @@ Public Class PlotSummaryAccumulator
     Private Sub RemoveMortalityFromLiveGrossAndTimber()
         Dim growthmeasperiod As Integer = GetGrowthMeasurementPeriodForPeriod(AccumulatorPlot, AccumulatorPeriodYear)
         If AccumulatorPreviousPeriodYear > 0 AndAlso growthmeasperiod > 0 Then
-            With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(0)
+            With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(VolumeKeyType.AllLive)
                 .CUFTGrowth -= GetPlotSummaryCUFTGrossVolumeForPeriod(AccumulatorTree, AccumulatorPreviousPeriodYear) / growthmeasperiod
                 .BDFTGrowth -= GetPlotSummaryBDFTGrossVolumeForPeriod(AccumulatorTree, AccumulatorPreviousPeriodYear) / growthmeasperiod
             End With
-            With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(1)
+            With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(VolumeKeyType.TimberLive)
                 .CUFTGrowth -= GetPlotSummaryCUFTNetVolumeForPeriod(AccumulatorTree, AccumulatorPreviousPeriodYear) / growthmeasperiod
                 .BDFTGrowth -= GetPlotSummaryBDFTNetVolumeForPeriod(AccumulatorTree, AccumulatorPreviousPeriodYear) / growthmeasperiod
             End With
         Else
-            With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(0)
+            With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(VolumeKeyType.AllLive)
                 .CUFTGrowth = 0
                 .BDFTGrowth = 0
             End With
-            With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(1)
+            With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(VolumeKeyType.TimberLive)
                 .CUFTGrowth = 0
                 .BDFTGrowth = 0
             End With
@@ -305,7 +305,7 @@ Public Class PlotSummaryAccumulator
         ' For example, an expansion of 6000 times 6 stems gives 36000 and throws. Here that
         ' exception is not wrapped, unlike the timber path.
         Dim expandedstemcount As Int16 = CType(GetAdjustedPerAcreExpansion(AccumulatorRegen) * GetMeasuredStemCount(AccumulatorRegen), Int16)
-        With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(0)
+        With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(VolumeKeyType.AllLive)
             ' The seedling and sapling checks are separate, so a regen matching more than one
             ' class adds its count to each.
             If IsSeedling(AccumulatorRegen) Then
@@ -329,7 +329,7 @@ Public Class PlotSummaryAccumulator
         Catch ex As OverflowException
             Throw New Exception("Expanded per acre Regen stem count exceeds capacity.", ex)
         End Try
-        With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(0)
+        With AccumulatorPlotSummaries.Item(AccumulatorPeriodYear).Item(VolumeKeyType.AllLive)
             Try
                 If IsSeedling(AccumulatorRegen) Then
                     .TimbSeedAcre += expandedstemcount

@@ -139,7 +139,7 @@ Public Class AnalysisTabTests
 
         Assert.That(ListedRuns(), [Is].EqualTo({SampleRun, "Plots 1 and 2"}))
         Dim saved = StoredRun("Plots 1 and 2")
-        Assert.That(saved.PlotSelectionBasis, [Is].EqualTo(2))
+        Assert.That(saved.PlotSelectionBasis, [Is].EqualTo(CShort(PlotBasisType.Inclusive)))
         Assert.That(saved.PlotList, [Is].EqualTo("1,2"))
         Dim specs = saved.AnalysisRunSpecificationsList.Cast(Of IAnalysisRunSpecification).Select(Function(s) s.FieldName & " " & s.ComparisonTypeID.ToString & " " & s.ValueSet)
         Assert.That(specs, [Is].EquivalentTo({"StandAge GreaterThan 50", "PlotStatus InList 1,Forested"}))

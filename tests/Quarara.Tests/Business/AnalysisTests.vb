@@ -40,7 +40,7 @@ Public Class AnalysisTests
 
         Dim run = Facade.NewAnalysisRun(Facade.CFIProject)
         run.Title = "Douglas-fir plots"
-        run.PlotSelectionBasis = 2
+        run.PlotSelectionBasis = PlotBasisType.Inclusive
         run.PlotList = "1,2"
         Dim spec = run.AnalysisRunSpecificationsList.Add(run.RunID)
         spec.FieldNameID = sampleSpec.FieldNameID
