@@ -1,11 +1,11 @@
 #!/bin/sh
 # Makes a project database (an SQLite file, named .mdb) from the schema and the sample data in
-# 014_QuararaBusinessValsavik/src/Schema, with the sqlite3 CLI (Debian package sqlite3).
+# src/Quarara.Business.Valsavik/Schema, with the sqlite3 CLI (Debian package sqlite3).
 # The sample analysis project's folders (CFIData, CFIAnalysis) become folders beside the database,
 # in the folder <name>-analysis; CFIData gets the analysis generator stand-in (stubs/CFIReports) if built.
 set -e
 if [ -z "$1" ]; then echo "usage: $0 <out.mdb>" >&2; exit 2; fi
-schema="$(dirname "$0")/../014_QuararaBusinessValsavik/src/Schema"
+schema="$(dirname "$0")/../src/Quarara.Business.Valsavik/Schema"
 rm -f "$1"
 cat "$schema/ProjectDatabase.sql" "$schema/SampleData.sql" | sqlite3 -bail "$1"
 analysis="$(cd "$(dirname "$1")" && pwd)/$(basename "$1" .mdb)-analysis"

@@ -1,8 +1,8 @@
 Imports Mono.Data.Sqlite
 
 ''' <summary>
-''' Makes project databases as tools/make-sample-db.sh does: the 014 schema and the sample data set
-''' in a new SQLite file (the Jet stand-in's project database).
+''' Makes project databases as tools/make-sample-db.sh does: the business layer's schema and the
+''' sample data set in a new SQLite file (the Jet stand-in's project database).
 ''' </summary>
 Public Module SampleDatabase
 
@@ -10,10 +10,10 @@ Public Module SampleDatabase
 
     Public Function SchemaFolder() As String
         Dim root = New DirectoryInfo(TestContext.CurrentContext.TestDirectory)
-        While Not Directory.Exists(Path.Combine(root.FullName, "014_QuararaBusinessValsavik"))
+        While Not Directory.Exists(Path.Combine(root.FullName, "src", "Quarara.Business.Valsavik"))
             root = root.Parent
         End While
-        Return Path.Combine(root.FullName, "014_QuararaBusinessValsavik", "src", "Schema")
+        Return Path.Combine(root.FullName, "src", "Quarara.Business.Valsavik", "Schema")
     End Function
 
     ''' <summary>

@@ -3,7 +3,7 @@ Imports System.Data.OleDb
 
 ''' <summary>
 ''' Jet rules kept by the OleDb stand-in (stubs/OleDb), run on a fresh copy of the sample project
-''' database (014 Schema/ProjectDatabase.sql and SampleData.sql).
+''' database (the business layer's Schema/ProjectDatabase.sql and SampleData.sql).
 ''' </summary>
 <TestFixture>
 Public Class JetStandInTests

@@ -5,7 +5,7 @@ Imports Quarara.ProjectNavigator.UI.WinForms
 Imports Quarara.Valsavik.UI
 
 ''' <summary>
-''' The CFI module (001) as the project navigator opens and closes it. Each test links copies of
+''' The CFI module as the project navigator opens and closes it. Each test links copies of
 ''' the sample project database in the catalogue, runs the program's Main and works the navigator
 ''' once the main window shows. Message boxes are answered OK from a timer and their titles kept.
 ''' </summary>
