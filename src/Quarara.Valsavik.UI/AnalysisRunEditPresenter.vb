@@ -139,6 +139,7 @@ Public Class AnalysisRunEditPresenter
            ' The handler is removed so that the presenter holds no reference from the closed
            ' dialog.
            RemoveHandler dlg.FormClosing, AddressOf SpecificationEditViewFormClosing
+           dlg.Dispose()
 
        End Sub
 
@@ -180,14 +181,14 @@ Public Class AnalysisRunEditPresenter
        Public Sub OnListItemSelected(runSpec As Business.Valsavik.Analysis.IAnalysisRunSpecification)
 
            Dim dlg As Form = New Form
-           Using busy As New StatusBusy(String.Format("Creating New Specification"), DirectCast(Controller.AppController.GetUISiteByName("MainStatusStripLabel"), ToolStripStatusLabel))
+           Using busy As New StatusBusy(String.Format("Editing Specification"), DirectCast(Controller.AppController.GetUISiteByName("MainStatusStripLabel"), ToolStripStatusLabel))
                Dim aform As AnalysisRunEditSpecificationView = New AnalysisRunEditSpecificationView(Controller, runSpec)
                dlg.Width = aform.Width + (dlg.Width - dlg.ClientRectangle.Width)
                dlg.Height = aform.Height + (dlg.Height - dlg.ClientRectangle.Height)
                dlg.MinimumSize = New System.Drawing.Size(aform.Width + (dlg.Width - dlg.ClientRectangle.Width), aform.Height + (dlg.Height - dlg.ClientRectangle.Height))
                dlg.StartPosition = FormStartPosition.CenterScreen
                dlg.ShowInTaskbar = False
-               dlg.Text = String.Format("Run Specification - [New]")
+               dlg.Text = String.Format("Run Specification - [Edit]")
                AddHandler dlg.FormClosing, AddressOf SpecificationEditViewFormClosing
 
                aform.Dock = DockStyle.Fill
@@ -202,6 +203,7 @@ Public Class AnalysisRunEditPresenter
            End If
            _View.SpecificationsListLoad(_Run.AnalysisRunSpecificationsList)
            RemoveHandler dlg.FormClosing, AddressOf SpecificationEditViewFormClosing
+           dlg.Dispose()
        End Sub
 
        Public Sub OnSpecificationRemoveButtonClicked(aSpec As Business.Valsavik.Analysis.IAnalysisRunSpecification)
