@@ -152,7 +152,12 @@ Public Class AnalysisRunEditSpecificationView
         Dim comparatorType As ComparatorType = CType(ComparatorTypeComboBox.SelectedItem, ComparatorType)
         Dim comparatorView As IView = Nothing
         ' Replaces the previous sub-view so only one comparator editor is ever shown.
+        Dim oldViews(ComparatorPanel.Controls.Count - 1) As Control
+        ComparatorPanel.Controls.CopyTo(oldViews, 0)
         ComparatorPanel.Controls.Clear()
+        For Each oldView As Control In oldViews
+            oldView.Dispose()
+        Next
         Select Case comparatorType
             Case ComparatorType.NotEqualTo,
                 ComparatorType.EqualTo,
