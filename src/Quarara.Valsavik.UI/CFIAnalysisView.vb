@@ -79,7 +79,9 @@ Public Class CFIAnalysisView
     End Sub
 
     Private Sub AnalysisRunView_DoubleClick(sender As Object, e As EventArgs) Handles AnalysisRunListView.DoubleClick
-        _Presenter.OnEditExistingRun(DirectCast(DirectCast(sender, ListView).SelectedItems(0).Tag, IAnalysisRunListItem))
+        If DirectCast(sender, ListView).SelectedItems.Count > 0 Then
+            _Presenter.OnEditExistingRun(DirectCast(DirectCast(sender, ListView).SelectedItems(0).Tag, IAnalysisRunListItem))
+        End If
     End Sub
 
     Private Sub EditRunToolStripButton_Click(sender As Object, e As EventArgs) Handles EditRunToolStripButton.Click
