@@ -187,6 +187,8 @@ Public Class CFIInventoryPresenter
                 newForm.Controls.Add(editView)
 
             Catch ex As Exception
+                newForm?.Dispose()
+                newForm = Nothing
                 Logger.Warn("Error retrieving selected plot.", ex)
                 MessageBox.Show($"Encountered the following error retrieving selected plot:{Environment.NewLine}{Environment.NewLine}{ex.Message}{Environment.NewLine}{Environment.NewLine}Unable to retrieve plot.{Environment.NewLine}See log for details.", "Plot Retrieval Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
@@ -199,6 +201,7 @@ Public Class CFIInventoryPresenter
             ' Detached once the dialog has returned, so the form no longer refers to this
             ' presenter's handler.
             RemoveHandler newForm.FormClosing, AddressOf PlotEditViewFormClosing
+            newForm.Dispose()
 
         End If
 
@@ -223,12 +226,13 @@ Public Class CFIInventoryPresenter
     ''' </summary>
     Public Sub GeneratePlotListing(plotIDList As List(Of Guid))
         Try
-            Dim view As New FileViewer With {
+            Using view As New FileViewer With {
                 .ReportFilePath = Controller.OutputFile
             }
             Valsavik.UI.GenericReport.PrintReports.GeneratePlotReport(Controller, ReportType.PlotListing, plotIDList)
             view.Text = "Plot Listing Viewer"
             view.ShowDialog()
+            End Using
 
         Catch ex As Exception
             Logger.Error("Error generating a Plot Listing.", ex)
@@ -240,12 +244,13 @@ Public Class CFIInventoryPresenter
 
     Public Sub GeneratePlotErrorListing(plotIDList As List(Of Guid))
         Try
-            Dim view As New FileViewer With {
+            Using view As New FileViewer With {
                 .ReportFilePath = Controller.OutputFile
             }
             Valsavik.UI.GenericReport.PrintReports.GeneratePlotReport(Controller, ReportType.ErrorCheckListing, plotIDList)
             view.Text = "Plot Error Listing Viewer"
             view.ShowDialog()
+            End Using
 
         Catch ex As Exception
             Logger.Error("Error generating a Plot Error Listing.", ex)
@@ -257,12 +262,13 @@ Public Class CFIInventoryPresenter
 
     Public Sub GeneratePlotTally(plotIDList As List(Of Guid))
         Try
-            Dim view As New FileViewer With {
+            Using view As New FileViewer With {
                 .ReportFilePath = Controller.OutputFile
             }
             Valsavik.UI.GenericReport.PrintReports.GeneratePlotReport(Controller, ReportType.PlotTally, plotIDList)
             view.Text = "Plot Tally Viewer"
             view.ShowDialog()
+            End Using
 
         Catch ex As Exception
             Logger.Error("Error generating a Plot Tally.", ex)
@@ -272,12 +278,13 @@ Public Class CFIInventoryPresenter
 
     Public Sub GenerateBlankTallySheet()
         Try
-            Dim view As New FileViewer With {
+            Using view As New FileViewer With {
                 .ReportFilePath = Controller.OutputFile
             }
             Valsavik.UI.GenericReport.PrintReports.GenerateBlankTally(Controller)
             view.Text = "Plot Blank Tally Viewer"
             view.ShowDialog()
+            End Using
 
         Catch ex As Exception
             Logger.Error("Error generating a Blank Plot Tally.", ex)
