@@ -13,10 +13,10 @@ Public Class CFIProcessingView
 
     Dim _Presenter As CFIProcessingPresenter = Nothing
     ''' <summary>
-    ''' The bound is the top index, so this holds 19 flags, indexes 0 to 18. It is used only when
+    ''' The bound is the top index, so this holds 20 flags, indexes 0 to 19. It is used only when
     ''' ProcessMethod is OldMethod.
     ''' </summary>
-    Dim _ProcessesChecked(18) As Boolean
+    Dim _ProcessesChecked(19) As Boolean
 
 #Region " Constructors "
 
@@ -143,7 +143,7 @@ Public Class CFIProcessingView
     Friend Sub ResetProcessesCheckedArray()
         Dim index As Integer
 
-        For index = 0 To 18
+        For index = 0 To 19
             _ProcessesChecked(index) = False
         Next
 
@@ -204,7 +204,9 @@ Public Class CFIProcessingView
             Case ProcessMethodEnum.OldMethod
                 ' Index is the node's position among its siblings, not its position in the whole
                 ' tree.
-                _ProcessesChecked(e.Node.Index) = e.Node.Checked
+                If e.Node.Parent IsNot Nothing Then
+                    _ProcessesChecked(e.Node.Index) = e.Node.Checked
+                End If
         End Select
 
     End Sub
