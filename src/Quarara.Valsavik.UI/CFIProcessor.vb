@@ -175,7 +175,7 @@ Public Class CFIProcessor
     End Sub
 
     Public Sub SetTreeTrackingType(ByVal trackingType As TreeTrackingType) Implements IProcessor.SetTreeTrackingType
-        ProcessorTreeTracking = DirectCast(ProcessorController, IVALSAVIKController).ProjectTreeTracking
+        ProcessorTreeTracking = trackingType
     End Sub
 
     Public Sub SetToCalculateHarvestGrowth() Implements IProcessor.SetToCalculateHarvestGrowth
