@@ -143,6 +143,7 @@ Public Class CFIValidationEditPresenter
         Else
 
         End If
+        newForm.Dispose()
 
 
     End Sub
@@ -174,6 +175,7 @@ Public Class CFIValidationEditPresenter
             _Valid.ConditionCollection.Remove(thisNewRule.ValidationID)
 
         End If
+        newForm.Dispose()
         _View.FillComplexValidationTree()
     End Sub
 
@@ -199,6 +201,7 @@ Public Class CFIValidationEditPresenter
             rule.Reset()
 
         End If
+        newForm.Dispose()
         _View.FillComplexValidationTree()
     End Sub
 
