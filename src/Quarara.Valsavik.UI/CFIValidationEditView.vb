@@ -281,9 +281,13 @@ Public Class CFIValidationEditView
                                                   [Enum].GetName(valid.Category.GetType, valid.Category), valid.ColumnName, valid.ValidationDescription, valid.CustomValidationMessage)
                 Dim title As String = "Removing Validation:"
                 If MessageBox.Show(msg, title, MessageBoxButtons.OKCancel, MessageBoxIcon.Question) = DialogResult.OK Then
-                    _Presenter.RemoveValidation(valid)
-                    ' Rebuilt so the removed rule disappears from the tree.
-                    FillComplexValidationTree()
+                    Try
+                        _Presenter.RemoveValidation(valid)
+                        ' Rebuilt so the removed rule disappears from the tree.
+                        FillComplexValidationTree()
+                    Catch removeEx As Exception
+                        MessageBox.Show(removeEx.Message, "Validation Error:", MessageBoxButtons.OK, MessageBoxIcon.Hand)
+                    End Try
                 End If
             End If
         Catch ex As Exception
