@@ -222,13 +222,17 @@ Public Class CFIValidationOptionsPanel
                                                           MessageBoxButtons.OKCancel, _
                                                           MessageBoxIcon.Question)
             If results = Windows.Forms.DialogResult.OK Then
-                _Presenter.RemoveValidation(selectedValidation)
-                ' Only the tree on the active tab is rebuilt after a removal.
-                If TreeTabControl.SelectedTab.Equals(SingleTabPage) Then
-                    FillSingleValidationTree()
-                Else
-                    FillComplexValidationTree()
-                End If
+                Try
+                    _Presenter.RemoveValidation(selectedValidation)
+                    ' Only the tree on the active tab is rebuilt after a removal.
+                    If TreeTabControl.SelectedTab.Equals(SingleTabPage) Then
+                        FillSingleValidationTree()
+                    Else
+                        FillComplexValidationTree()
+                    End If
+                Catch removeEx As Exception
+                    MessageBox.Show(removeEx.Message, caption, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End Try
             End If
         Catch ex As Exception
             Dim promptMessage As String = "Please select a validation to remove."
