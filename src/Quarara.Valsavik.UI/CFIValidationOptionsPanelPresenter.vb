@@ -101,6 +101,7 @@ Public Class CFIValidationOptionsPanelPresenter
 
         End If
         RemoveHandler newForm.FormClosing, AddressOf ValidationFormClosing
+        newForm.Dispose()
 
 
     End Sub
@@ -132,6 +133,7 @@ Public Class CFIValidationOptionsPanelPresenter
         If editDiag = DialogResult.Cancel Then
 
             _ValidCollection.Remove(thisNewRule.ValidationID)
+            _View.OptionsUpdated = _ValidCollection.isDirty
 
         Else
             thisNewRule.SetOriginals()
@@ -139,6 +141,7 @@ Public Class CFIValidationOptionsPanelPresenter
         _View.FillSingleValidationTree()
         _View.FillComplexValidationTree()
         RemoveHandler newForm.FormClosing, AddressOf ValidationFormClosing
+        newForm.Dispose()
 
     End Sub
 
@@ -158,11 +161,13 @@ Public Class CFIValidationOptionsPanelPresenter
         Dim editDiag As DialogResult = newForm.ShowDialog()
         If editDiag = DialogResult.Cancel Then
             rule.Reset()
+            _View.OptionsUpdated = _ValidCollection.isDirty
 
         End If
         _View.FillSingleValidationTree()
         _View.FillComplexValidationTree()
         RemoveHandler newForm.FormClosing, AddressOf ValidationFormClosing
+        newForm.Dispose()
     End Sub
 
     Public Sub RemoveValidation(ByVal rule As ICFIValidation)
