@@ -40,10 +40,11 @@ Public Class CalculatePlotSummary
     Public Property Accumulator() As IPlotSummaryAccumulator
         Get
             If ProcessStepAccumulator Is Nothing Then
-                Dim pLst As IProcessList = Processor.GetPlotProcessingList()
-                pLst.IDAcceptList = New List(Of Guid)() From {CurrentPlot.PlotID}
-                Dim plot As IPlot = CType(pLst.NextItem, IPlot)
-                ProcessStepAccumulator = New PlotSummaryAccumulator(Processor, plot)
+                Using pLst As IProcessList = Processor.GetPlotProcessingList()
+                    pLst.IDAcceptList = New List(Of Guid)() From {CurrentPlot.PlotID}
+                    Dim plot As IPlot = CType(pLst.NextItem, IPlot)
+                    ProcessStepAccumulator = New PlotSummaryAccumulator(Processor, plot)
+                End Using
             End If
             Return ProcessStepAccumulator
         End Get
