@@ -338,7 +338,7 @@ Public Class CalculateSiteIndex
         If SIAge.Equals(0) Then Throw New ArgumentException("Site Index Age is 0(zero).", "SIAge")
 
         ' Math.Round rounds half to even, so 68.5 gives 68 and 69.5 gives 70.
-        Dim SI As Integer = Math.Round((100.43 - (((1.198632 - (0.00283073 * SIAge)) + (8.44441 / SIAge)) * (128.8952205 * (1.0 - (Math.Exp((-0.016959 * SIAge)) ^ 1.23114)))) + (((1.198632 - (0.00283073 * SIAge)) + (8.4441 / SIAge)) * (SIHeight - 4.5))))
+        Dim SI As Integer = Math.Round((100.43 - (((1.198632 - (0.00283073 * SIAge)) + (8.44441 / SIAge)) * (128.8952205 * ((1.0 - Math.Exp((-0.016959 * SIAge))) ^ 1.23114))) + (((1.198632 - (0.00283073 * SIAge)) + (8.44441 / SIAge)) * (SIHeight - 4.5))))
 
         Return SI
 
@@ -350,7 +350,7 @@ Public Class CalculateSiteIndex
 
         If SIAge.Equals(0) Then Throw New ArgumentException("Site Index Age is 0(zero).", "SIAge")
 
-        Dim SpeciesCode As Integer
+        Dim SpeciesCode As Integer = SISpecies
         Dim nb, na, BX9, BX8, BX7, Ht, Age2, Age1, BX4, BX2, B0, BX1, BX3, BX5 As Double
         Dim BX6 As Single
         Dim C1 As Double
@@ -572,8 +572,8 @@ Public Class CalculateSiteIndex
 
         'Calculate Site Index
         If Not SIAge = 0 Then
-            ' Rounded the same way as in SI_ALEX. Age 45 is class 4 and age 47 is class 5.
-            AgeClass = SIAge / 10
+            ' Truncated to whole decades. Age 45 is class 4 and age 47 is also class 4.
+            AgeClass = SIAge \ 10
             If AgeClass > 30 Then AgeClass = 30
 
         Else
@@ -1002,7 +1002,7 @@ Public Class CalculateSiteIndex
         DBH = SIHeight
         Age = SIAge
 
-        obj = DBH + 0.3216 + DBH * (10000 / Age * Age) - 4 - (9846.9 * DBH * ((Age ^ -2.5) - 0.000056568542494923805)) - (0.001225 * DBH * DBH * ((10000 / (Age * Age)) - 4)) + (1.0662 * (DBH ^ 3) * ((Age ^ -2.75) - 47007.53866357992)) - (0.0000000080895 * (DBH ^ 4) * ((100 / Age) - 2))
+        obj = DBH + 0.3216 * DBH * ((10000 / (Age * Age)) - 4) - (9846.9 * DBH * ((Age ^ -2.5) - 0.000056568542494923805)) - (0.001225 * DBH * DBH * ((10000 / (Age * Age)) - 4)) + (1.0662 * (DBH ^ 3) * ((Age ^ -2.75) - (1 / 47007.53866357992))) - (0.0000000080895 * (DBH ^ 4) * ((100 / Age) - 2))
 
         SI = obj
 
@@ -1313,11 +1313,8 @@ Public Class CalculateSiteIndex
             DBHmet = CInt(DBHmet + 0.2379545 * DBHmet - 0.000475909 * Age * DBHmet)
         End If
 
-        obj1 = (((DBHmet * 0.3048 - 1.3) * (0.05027 + 0.01411 * Age + 0.000097667 * Age * Age)) / (Age * Age - (DBHmet * 0.3048 - 1.3) * (-3.11785 - 0.02465 * Age + 0.00174 * Age * Age)))
+        obj1 = (((DBHmet - 1.3) * (0.05027 + 0.01411 * Age + 0.000097667 * Age * Age)) / (Age * Age - (DBHmet - 1.3) * (-3.11785 - 0.02465 * Age + 0.00174 * Age * Age)))
         obj = 8202.099737532808 * obj1 + 4.5
-
-        ' The 3.28 factor converts the result back to feet, matching the divisor used above.
-        obj = obj * 3.28
 
         obj = obj + 0.49
 

@@ -266,6 +266,16 @@ Public Class ProcessingTests
     End Sub
 
     <Test>
+    Public Sub TheBarrettEquationRaisesTheWholeGrowthTermToItsPower()
+        Value("UPDATE SpeciesMerchantabilityStandards SET SiteIndexEquation = 'SI_BARRETT_PNW232' WHERE SpeciesCode = 122")
+        RunSteps("Calculate Site Index")
+
+        ' Ponderosa pine of 105 ft at 90 years: 100.43 - 1.0377 * 128.9 * (1 - e^(-1.526))^1.231 +
+        ' 1.0377 * (105 - 4.5) = 105.8.
+        Assert.That(Value("SELECT CalcSiteIndex FROM PlotMeasurements WHERE PlotMeasKey = 'P000002-01'"), [Is].EqualTo(106))
+    End Sub
+
+    <Test>
     Public Sub StandDensityIndexFollowsThePlotType()
         RunSteps("Populate DBH", "Set Per Acre Expansion", "Calculate SDI")
 
