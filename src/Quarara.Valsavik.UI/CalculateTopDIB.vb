@@ -67,7 +67,7 @@ Public Class CalculateTopDIB
                         Dim merchantability_specs = Processor.GetSpeciesMerchantabilitySpecifications(CurrentTree.SpeciesCode)
 
                         cuft_dob = CurrentTree.GetCalculatedCUFTTopDOBForPeriod(Period)
-                        bdft_dob = CurrentTree.GetCalculatedBDFTTopDIBForPeriod(Period)
+                        bdft_dob = CurrentTree.GetCalculatedBDFTTopDOBForPeriod(Period)
 
                         ' Only exactly zero falls back to the species default; any other value,
                         ' negatives included, goes through the equation unchanged.

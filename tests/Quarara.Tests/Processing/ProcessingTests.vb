@@ -276,6 +276,16 @@ Public Class ProcessingTests
     End Sub
 
     <Test>
+    Public Sub TopDiameterInsideBarkComesFromTheStoredOutsideBarkDiameterOnEveryRun()
+        Value("UPDATE TreeCalculations SET CalcBDFTTopDOB = 8 WHERE TreeMeasKey = 'P000001-0001-01'")
+        RunSteps("Calculate Top DIB")
+        RunSteps("Calculate Top DIB")
+
+        ' Douglas-fir: -0.1667 + 0.9667 * 8 = 7.6.
+        Assert.That(Calculation("P000001-0001-01", "CalcBDFTTopDIB"), [Is].EqualTo(7.6).Within(0.001))
+    End Sub
+
+    <Test>
     Public Sub StandDensityIndexFollowsThePlotType()
         RunSteps("Populate DBH", "Set Per Acre Expansion", "Calculate SDI")
 
