@@ -605,7 +605,7 @@ Public Class CalculateVolumes
     End If
 
   End Sub
-  Private Sub VolEq_Kemps(ByVal ispc As Integer, ByVal dbh As Single, ByVal ht As Single, ByVal MinDBH As Single, ByVal MinTop As Single, ByVal strVolEq As String, ByVal CalcCUFTVolume As Double, ByVal CalcBDFTVolume As Double, ByRef Calcerror As Boolean)
+  Private Sub VolEq_Kemps(ByVal ispc As Integer, ByVal dbh As Single, ByVal ht As Single, ByVal MinDBH As Single, ByVal MinTop As Single, ByVal strVolEq As String, ByRef CalcCUFTVolume As Double, ByRef CalcBDFTVolume As Double, ByRef Calcerror As Boolean)
 
     CalcCUFTVolume = Constants.ZERO
     ' The two D²H lines switch at 21 in. Example: dbh 10, height 50 gives 0.204 × 5000/100 −
@@ -1204,7 +1204,7 @@ Public Class CalculateVolumes
           End If
         End If
 
-      Else
+      ElseIf Not .Region.Equals(8) Then
         .VolumeEquation = natParameters.VolumeEquation
       End If
 

@@ -276,6 +276,15 @@ Public Class ProcessingTests
     End Sub
 
     <Test>
+    Public Sub TheKempsEquationStoresItsCubicVolume()
+        Value("UPDATE SpeciesMerchantabilityStandards SET VolumeEquation = 'Kemps' WHERE SpeciesCode = 202")
+        RunSteps("Populate DBH", "Calculate Total Tree Heights", "Calculate Tree Volume")
+
+        ' Douglas-fir of 17.1 in and 112 ft: 0.204 * 17.1^2 * 112 / 100 - 0.749 = 66.06.
+        Assert.That(Calculation("P000001-0001-02", "CalcCUFTGrossVol"), [Is].EqualTo(66.06).Within(0.001))
+    End Sub
+
+    <Test>
     Public Sub TopDiameterInsideBarkComesFromTheStoredOutsideBarkDiameterOnEveryRun()
         Value("UPDATE TreeCalculations SET CalcBDFTTopDOB = 8 WHERE TreeMeasKey = 'P000001-0001-01'")
         RunSteps("Calculate Top DIB")
