@@ -269,6 +269,7 @@ Public Module FDRDataProvider
                             FDRTreeDownload(controller, currentplot, currenttree, csvwriter)
                         Catch ex As Exception
                             csvwriter.Close()
+                            progressmeter.Close()
                             Throw New Exception(String.Format("Writing an FDR tree measurement encountered the following:{0}{0}{1}{0}{0}Download aborted.", Environment.NewLine, ex.Message))
                         End Try
                         currenttree = CType(treelist.NextItem(), ITree)
@@ -294,6 +295,7 @@ Public Module FDRDataProvider
                             FDRRegenDownload(controller, currentplot, currentregen, csvwriter)
                         Catch ex As Exception
                             csvwriter.Close()
+                            progressmeter.Close()
                             Throw New Exception(String.Format("Writing an FDR regeneration measurement encountered the following:{0}{0}{1}{0}{0}Download aborted.", Environment.NewLine, ex.Message))
                         End Try
                         currentregen = CType(regenlist.NextItem(), IRegen)
@@ -309,6 +311,7 @@ Public Module FDRDataProvider
                     currentplot = CType(plotlist.NextItem(), IPlot)
                 Catch ex As Exception
                     csvwriter.Close()
+                    progressmeter.Close()
                     Throw New Exception(String.Format("Attempting to retrieve the next plot record encountered the following:{0}{0}{1}{0}{0}Download aborted.", Environment.NewLine, ex.Message))
                 End Try
 
@@ -856,7 +859,12 @@ Public Module FDRDataProvider
         End Try
 
         'Checks each record in the plot data file to verify that it contains the correct record description. 
-        CheckUploadRecords(controller, datafileparts, datarecordlogstatus)
+        Try
+            CheckUploadRecords(controller, datafileparts, datarecordlogstatus)
+        Catch ex As Exception
+            datalogstatus.Name &= "-" & "data file upload aborted."
+            Exit Sub
+        End Try
 
         ' CheckUploadRecords throws at the first unknown record type, so every record is validated
         ' before any record is processed.
@@ -1428,6 +1436,7 @@ Public Module FDRDataProvider
                 Using datardr As OleDbDataReader = updatecmd.ExecuteReader
                     While datardr.Read
                         datafieldloc += 1
+                        plotheaderdatatable = 0
                         If Not datardr.IsDBNull(datardr.GetOrdinal(DATA_TABLE_FIELD)) Then
                             plotheaderdatatable = datardr.GetInt32(datardr.GetOrdinal(DATA_TABLE_FIELD))
                         End If
@@ -1491,6 +1500,7 @@ Public Module FDRDataProvider
                         ' catches.
                         Dim logentry As IStatusLogItem = New PlotStatusLogItem(itemlabel, logmessage, StatusLogItemStatusType.Success)
 
+                        plotmeasureddatatable = 0
                         If Not datardr.IsDBNull(datardr.GetOrdinal(DATA_TABLE_FIELD)) Then
                             plotmeasureddatatable = datardr.GetInt32(datardr.GetOrdinal(DATA_TABLE_FIELD))
                             fieldname = datardr.GetString(datardr.GetOrdinal(FIELD_NAME_FIELD))
@@ -1627,8 +1637,7 @@ Public Module FDRDataProvider
                             logentry.Status = StatusLogItemStatusType.Fail
                             Throw New FDRDataProviderException(logmessage, ex)
                         Finally
-                            ' Rows with a null table ID read before any row with a table are not
-                            ' logged.
+                            ' Rows with a null table ID are not logged.
                             If plotmeasureddatatable <> 0 Then
                                 logentry.LogText = logmessage
                                 fieldlogentry.AddLogItem(logentry)
@@ -1664,6 +1673,7 @@ Public Module FDRDataProvider
                         Dim itemlabel As String = String.Empty
                         Dim logentry As IStatusLogItem = New TreeStatusLogItem(itemlabel, logmessage, StatusLogItemStatusType.Success)
 
+                        treemeasureddatatable = 0
                         If Not datardr.IsDBNull(datardr.GetOrdinal(DATA_TABLE_FIELD)) Then
                             treemeasureddatatable = datardr.GetInt32(datardr.GetOrdinal(DATA_TABLE_FIELD))
                             fieldname = datardr.GetString(datardr.GetOrdinal(FIELD_NAME_FIELD))
@@ -1761,6 +1771,7 @@ Public Module FDRDataProvider
                         Dim itemlabel As String = String.Empty
                         Dim logentry As IStatusLogItem = New RegenStatusLogItem(itemlabel, logmessage, StatusLogItemStatusType.Success)
 
+                        regenmeasureddatatable = 0
                         If Not datardr.IsDBNull(datardr.GetOrdinal(DATA_TABLE_FIELD)) Then
                             regenmeasureddatatable = datardr.GetInt32(datardr.GetOrdinal(DATA_TABLE_FIELD))
                             fieldname = datardr.GetString(datardr.GetOrdinal(FIELD_NAME_FIELD))
@@ -1838,7 +1849,7 @@ Public Module FDRDataProvider
         Dim dlgsave As New SaveFileDialog
         dlgsave.InitialDirectory = CType(controller, VALSAVIKController).DBDirectory
         dlgsave.FileName = "FieldCodes.txt"
-        dlgsave.ShowDialog()
+        If dlgsave.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
         file = dlgsave.FileName
         reportfile = New StreamWriter(file)
 
@@ -2042,8 +2053,9 @@ Public Module FDRDataProvider
             xtw.WriteNode(valrulecollection.ToXMLNode(xdocument, "", "").CreateNavigator, False)
             xtw.WriteEndDocument()
         Catch ex As Exception
+            MsgBox("Writing the validation rules file encountered the following: " & ex.Message)
         Finally
-            ' Errors while writing are not reported, and the writer is closed in every case, so
+            ' Errors while writing are reported to the user, and the writer is closed in every case, so
             ' the file can be left partly written.
             xtw.Close()
         End Try

@@ -160,8 +160,11 @@ Public Class InventoryReportsTests
             "2,{33333333-2222-3333-4444-555555555555},2014,1,1,202,2,60,,20,45,,,,,,,50,,"})
         File.WriteAllLines(Path.Combine(Picked, "PLT0002.out"), {
             "0,{9F829D5C-BD0D-517D-BFA7-70F6A7431CFA},-1.0,   2,2014-07-22,1,ZZ"})
+        File.WriteAllLines(Path.Combine(Picked, "PLT0003.out"), {
+            "0,{2F6C0D27-379C-54DD-B6F0-C2D3AF28CF1A},2.0,   3,2014-07-22,1,QQ",
+            "X,{2F6C0D27-379C-54DD-B6F0-C2D3AF28CF1A}"})
         WhenShown("Open", Sub(dialog)
-                              WhenAsked("Open", """PLT0001.csv"" ""PLT0002.out"" ""PLT0004.csv""", "Open")
+                              WhenAsked("Open", """PLT0001.csv"" ""PLT0002.out"" ""PLT0003.out"" ""PLT0004.csv""", "Open")
                               AllControls(dialog).OfType(Of ComboBox).Single(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Picked
                               ClickButton(dialog, "Open")
                           End Sub)
@@ -191,6 +194,7 @@ Public Class InventoryReportsTests
         Assert.That(nodes, Has.Member("{22222222-2222-3333-4444-555555555555} Missing Tree Number-Data upload for record aborted."))
         Assert.That(nodes, Has.Member("Check Version-Incorrect plot data file version."))
         Assert.That(nodes, Has.Member(Path.Combine(Picked, "PLT0002.out") & "-data file upload aborted."))
+        Assert.That(nodes, Has.Member(Path.Combine(Picked, "PLT0003.out") & "-data file upload aborted."))
     End Sub
 
     <Test>
