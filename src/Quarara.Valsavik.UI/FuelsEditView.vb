@@ -142,7 +142,7 @@ Public Class FuelsEditViewPresenter
     End Sub
 
     Friend Sub OnCancelEntryClicked(sender As Object, e As EventArgs)
-        ' Cancel clears Edited so callers reading Edited after close see no edit.
+        ' Cancel clears Edited; if the close prompt then saves the tree, UnsavedDataWarning sets it again.
         _Edited = False
         _View.CloseView()
     End Sub
@@ -174,6 +174,7 @@ Public Class FuelsEditViewPresenter
         ' On No the tree is not saved here and keeps its changes.
         If saveCondition = DialogResult.Yes Then
             _Tree.Save()
+            _Edited = True
         End If
     End Sub
 End Class
