@@ -50,9 +50,10 @@ Public Class GenerateFVSDb
         Try
             report = New VALSAVIKTextReport(New System.IO.StreamWriter(CType(Controller, VALSAVIKController).OutputFile, False, System.Text.Encoding.UTF8), 80)
         Catch
-            report.Close()
+            If report IsNot Nothing Then report.Close()
             report = New VALSAVIKTextReport(New System.IO.StreamWriter(CType(Controller, VALSAVIKController).OutputFile, False, System.Text.Encoding.UTF8), 80)
         End Try
+        Try
         ' Deletes this plot's existing records before writing new ones, so a rerun replaces them
         ' rather than adding duplicates.
         FVSDeletePlot(Controller, New List(Of IPlotNumberListItem) From {New PlotNumberListItem(CurrentPlot.PlotID, CurrentPlot.PlotNumber)}, report)
@@ -111,7 +112,9 @@ Public Class GenerateFVSDb
             OnStepProcessing($"{Space(3)}Plot {CurrentPlot.PlotNumber.ToString()}: No Regen")
         End If
         If True Then Gen_FVS_CreateTreeIndex(Controller)
-        report.Close()
+        Finally
+            report.Close()
+        End Try
         ClearProcessingDetail()
     End Sub
 End Class
