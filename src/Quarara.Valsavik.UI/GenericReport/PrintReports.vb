@@ -53,6 +53,7 @@ Public Module PrintReports
         ' The output file is overwritten rather than appended, and written as UTF-8.
         Report = New VALSAVIKTextReport(New IO.StreamWriter(theController.OutputFile, False, Encoding.UTF8), 80)
 
+        Try
         Select Case typeofreport
             Case ReportType.PlotListing
                 progressDialog.Text = "Generating Plot Listing"
@@ -70,7 +71,6 @@ Public Module PrintReports
         progressDialog.Show()
         System.Windows.Forms.Application.DoEvents()
 
-        Try
             ' LinesPerPage must be loaded before the loop, because every page-fit test compares it
             ' with LineCount.
             AdjustLinesPerPage(theController, Report, typeofreport)
@@ -649,11 +649,6 @@ Public Module PrintReports
         Dim prtTallyTreeRemarks As String = ""
 
         ' Print trees
-        If (report.LineCount + aplot.Measurements.Keys.Count) > report.LinesPerPage Then
-            ' A new page with the tree header starts when the plot's number of measurement periods
-            ' no longer fits in the lines left on the page.
-            PrintReportTreeHeader(controller, iPlotCount, "Tree", 2, aplot, report, typeofreport)
-        End If
 
         Using olecon = New OleDbConnection(controller.DBConnectionString)
             olecon.Open()
@@ -678,6 +673,12 @@ Public Module PrintReports
                     End If
                 End Using
             End Using
+
+            If (report.LineCount + aplot.Measurements.Keys.Count * maxReportLinesPerPage + 2) > report.LinesPerPage Then
+                ' A new page with the tree header starts when the tree's lines, one per group for
+                ' each measurement period plus the remarks lines, no longer fit on the page.
+                PrintReportTreeHeader(controller, iPlotCount, "Tree", 2, aplot, report, typeofreport)
+            End If
 
             Dim PrtTreeNumber As String = String.Empty
             ' The tree number prints only on the first TreeNumber column met for this tree, across
@@ -745,7 +746,6 @@ Public Module PrintReports
                                         If (skipTreeNumbers) Then
                                             ' Print 1rst blank line
                                             report.WriteLine("")
-                                            report.LineCount = report.LineCount + 1
                                         End If
                                 End Select
 
@@ -790,13 +790,17 @@ Public Module PrintReports
                                                                     oleread.Item("FieldFormat").ToString(),
                                                                     oleread.Item("TallyFormat").ToString())
 
-                                                    '  Preformat the tree remarks fields.
-                                                    PrtTreeRemarks = String.Format(prtAllColumns.ToString, PeriodYear)
-                                                    ' Remarks are held back and written after all
-                                                    ' periods. prtTallyColumns can carry TallyFormat
-                                                    ' text, and a literal brace there makes
-                                                    ' String.Format throw FormatException.
-                                                    prtTallyTreeRemarks = String.Format(prtTallyColumns.ToString)
+                                                    '  Preformat the tree remarks fields. Remarks are held
+                                                    ' back and written after all periods, so the cell in
+                                                    ' the period line stays blank.
+                                                    Dim treeRemarks As String = String.Empty
+                                                    If (atree.Measurements(PeriodYear).ContainsKey(oleread.Item("ColumnName").ToString())) Then
+                                                        treeRemarks = atree.Measurements(PeriodYear).Item(oleread.Item("ColumnName").ToString())
+                                                    End If
+                                                    SetPrtVariables(treeRemarks, PrtTreeRemarks, prtTallyTreeRemarks, PrtTreeRemarks, prtTallyTreeRemarks,
+                                                                    UCase(oleread.Item("ColumnName").ToString()),
+                                                                    oleread.Item("FieldFormat").ToString(),
+                                                                    oleread.Item("TallyFormat").ToString())
                                                 Case Else
                                                     If (atree.Measurements(PeriodYear).ContainsKey(oleread.Item("ColumnName").ToString())) Then
                                                         anyTreeNumber = atree.Measurements(PeriodYear).Item(oleread.Item("ColumnName").ToString())
