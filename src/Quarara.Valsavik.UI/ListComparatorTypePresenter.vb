@@ -21,13 +21,13 @@ Public Class ListComparatorTypePresenter
     ''' </summary>
     Friend Function MakeValueSetList() As IList(Of KeyValuePair(Of String, String))
         Dim valueSetList As IList(Of KeyValuePair(Of String, String)) = New List(Of KeyValuePair(Of String, String))
-        If _Specification.ValueSet Is String.Empty Then
+        If String.IsNullOrEmpty(_Specification.ValueSet) Then
         Else
             Dim pieces() As String = _Specification.ValueSet.Split(New Char() {"|"c})
             For Each piece As String In pieces
-                Dim fields() As String = piece.Split(New Char() {","c})
-                ' Only the first two comma parts are kept, so the rebuilt display text has exactly
-                ' one comma.
+                Dim fields() As String = piece.Split(New Char() {","c}, 2)
+                ' The piece is split at the first comma only, so the rebuilt display text keeps
+                ' any commas in the description.
                 Dim pkvp As KeyValuePair(Of String, String) = New KeyValuePair(Of String, String)(fields(0), fields(0) & "," & fields(1))
                 valueSetList.Add(pkvp)
             Next
