@@ -283,7 +283,7 @@ Public Class MeasurementRecordPresenter
 
                         'Define the control for the measurement item
                         Dim mtb_dynamicmaskedtextbox As New MaskedTextBox()
-                        If rowCounter = 0 Then
+                        If rowCounter = 0 AndAlso year.Equals(CType(ModuleController, VALSAVIKController).CFIProject.Periods.CurrentMeasurementPeriod.PeriodYear) Then
                             _FirstFieldOfCurrentMeasurement = mtb_dynamicmaskedtextbox
                         End If
                         ' This name is what the Leave handler and MeasurementItemValueChanged
