@@ -7,6 +7,7 @@ Public Class PlotEditPresenter
     Private WithEvents _Plot As Business.Valsavik.Inventory.IPlot = Nothing
     Private _BusObjectService As Business.Valsavik.IValsavikBusinessFacade = Nothing
     Private _ViewIsLoading As Boolean = False
+    Private _LastSaveFailed As Boolean = False
     Private Logger As log4net.ILog = log4net.LogManager.GetLogger(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType)
 #End Region
 
@@ -157,6 +158,9 @@ Public Class PlotEditPresenter
 #Region "Control Button Functions"
     Friend Sub OnOKClicked(sender As Object, e As EventArgs)
         SavePlot()
+        If _LastSaveFailed Then
+            Return
+        End If
         _View.CloseView()
         ' The view is only sometimes hosted directly in a Form. DialogResult is set before Close
         ' so the dialog's caller sees OK.
@@ -435,13 +439,15 @@ Public Class PlotEditPresenter
     End Sub
 
     ''' <summary>
-    ''' OleDb failures are shown and not rethrown, so callers carry on as after a successful save.
-    ''' OK, for example, still closes the view. Any other exception propagates to the caller.
+    ''' OleDb failures are shown and not rethrown; they are recorded in _LastSaveFailed, so OK
+    ''' keeps the view open. Any other exception propagates to the caller.
     ''' </summary>
     Private Sub SavePlot()
+        _LastSaveFailed = False
         Try
             _Plot.Save()
         Catch ex As System.Data.OleDb.OleDbException
+            _LastSaveFailed = True
             MessageBox.Show(String.Format("Encountered the following error attempting to save plot:{0}{1}{2}", Environment.NewLine, Space(3), ex.Message), "Data Save Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Catch ex As Exception
             Throw ex
