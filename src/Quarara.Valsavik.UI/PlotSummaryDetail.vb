@@ -92,8 +92,8 @@ Public Class PlotSummaryDetail
     End Property
 
     ''' <summary>
-    ''' The getter rewrites the cached field each time TreesPerAcre is positive. Otherwise it
-    ''' returns the last value computed, or 0 if there is none. With 100 trees and a stored value of
+    ''' The getter rewrites the cached field each time it is read. If TreesPerAcre is zero or
+    ''' negative the result is 0. With 100 trees and a stored value of
     ''' 1600 the diameter is 4, and the index is 100 * 0.4 ^ 1.605, about 23.0. A negative
     ''' QuadraticMeanDiameter makes the root NaN.
     ''' </summary>
@@ -102,6 +102,8 @@ Public Class PlotSummaryDetail
             If TreesPerAcre > 0 Then
                 Dim diameter As Double = Math.Sqrt(QuadraticMeanDiameter / TreesPerAcre)
                 DetailReinekeSDI = CSng(TreesPerAcre * Math.Pow(diameter / 10, 1.605))
+            Else
+                DetailReinekeSDI = 0
             End If
             Return DetailReinekeSDI
         End Get
