@@ -191,14 +191,17 @@ Public Class HarvestDBHCalculator
 
     ''' <summary>
     ''' Sets CalculatedDBH only when LaterPeriodDBH is above 0. Otherwise the previous result stays.
-    ''' The first branch requires a nonzero GrowthMeasurementPeriod.
+    ''' The first branch takes the growth per year over the years from EarlierPeriodYear to
+    ''' LaterPeriodYear, or over GrowthMeasurementPeriod when those years are not apart.
     ''' </summary>
     Public Sub Calculate()
         If Me.EarlierPeriodDBH > 0 Then
             If Me.LaterPeriodDBH > 0 Then
                 ' Adds half a period of observed annual growth. For example, earlier 8.0 and later
                 ' 10.0 over 10 years gives 0.2 per year × 5 = 11.0.
-                Me.CalculatorCalculatedDBH = Me.LaterPeriodDBH + (((Me.LaterPeriodDBH - Me.EarlierPeriodDBH) / Me.GrowthMeasurementPeriod) * CType(Me.GrowthMeasurementPeriod / 2, Single))
+                Dim years As Integer = Me.LaterPeriodYear - Me.EarlierPeriodYear
+                If years <= 0 Then years = Me.GrowthMeasurementPeriod
+                Me.CalculatorCalculatedDBH = Me.LaterPeriodDBH + (((Me.LaterPeriodDBH - Me.EarlierPeriodDBH) / years) * CType(Me.GrowthMeasurementPeriod / 2, Single))
             End If
         ElseIf Me.LaterPeriodDBH > 0 Then
             ' With no earlier DBH, the default annual growth is used instead. For example, later
