@@ -738,6 +738,16 @@ Public Class SpeciesNationalVolumeParameters
                             Else
                                 Me.CdSFlg = 0
                             End If
+                            If Not String.IsNullOrEmpty(reader("MerchDBHPrimary").ToString) Then
+                                Me.DBHOB = CSng(reader("MerchDBHPrimary"))
+                            Else
+                                Me.DBHOB = 0
+                            End If
+                            If Not String.IsNullOrEmpty(reader("MerchDBHSecondary").ToString) Then
+                                Me.DRCOB = CSng(reader("MerchDBHSecondary"))
+                            Else
+                                Me.DRCOB = 0
+                            End If
 
                             ' This is the one merchantability rule held as a String. A NULL
                             ' here becomes String.Empty rather than 0, and no numeric
