@@ -34,6 +34,9 @@ Public Class SpeciesRegressionStrataItem
     Private StrataPeriodNumber As Int16
     Public ReadOnly Property PeriodNumber As Short Implements ISpeciesRegressionStrataItem.PeriodNumber
         Get
+            If StrataPeriodNumber <= 0 AndAlso MeasuredPeriodYear > 0 Then
+                Return StrataController.CFIProject.Periods.GetPeriodForYear(MeasuredPeriodYear).Number
+            End If
             Return StrataPeriodNumber
         End Get
     End Property
@@ -58,7 +61,8 @@ Public Class SpeciesRegressionStrataItem
     Private StratComparatorType As ComparatorType
     ''' <summary>
     ''' MeasuredPlot, MeasuredTree and MeasuredPeriodYear are not loaded from the database. The
-    ''' caller must set them before calling IsMet.
+    ''' caller must set them before calling IsMet, and MeasuredPeriodYear also before reading
+    ''' PeriodNumber, which for a criterion stored without a period is the period of that year.
     ''' </summary>
     Private StrataMeasurementPlot As IPlot
     Public Property MeasuredPlot As IPlot Implements ISpeciesRegressionStrataItem.MeasuredPlot
@@ -142,7 +146,7 @@ Public Class SpeciesRegressionStrataItem
         If PeriodNumber > StrataController.CFIProject.Periods.CurrentMeasurementPeriod.Number Then
             StrataPeriodNumber = StrataController.CFIProject.Periods.CurrentMeasurementPeriod.Number
         End If
-        If PeriodNumber <= 0 Then
+        If PeriodNumber <= 0 AndAlso MeasuredPeriodYear > 0 Then
             StrataPeriodNumber = StrataController.CFIProject.Periods.GetPeriodForYear(MeasuredPeriodYear).Number
         End If
 
@@ -194,9 +198,9 @@ Public Class SpeciesRegressionStrataItem
 
         Select Case StratComparatorType
             Case ComparatorType.EqualTo
-                Return measuredValue.Equals(ValueList)
+                Return String.Equals(measuredValue, ValueList)
             Case ComparatorType.NotEqualTo
-                Return Not measuredValue.Equals(ValueList)
+                Return Not String.Equals(measuredValue, ValueList)
             Case ComparatorType.GreaterThan
                 Return CDbl(measuredValue) > CDbl(ValueList)
             Case ComparatorType.LessThan
