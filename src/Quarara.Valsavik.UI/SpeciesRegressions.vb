@@ -183,6 +183,10 @@ Public Class SpeciesRegression
         ' Only strata for the period containing MeasuredPeriodYear are tested, and every one
         ' of them must be met. If no strata belong to that period, the regression counts as
         ' fitting and this returns True.
+        If RegressionStrata Is Nothing Then Return True
+        For Each StrataItem In RegressionStrata
+            StrataItem.MeasuredPeriodYear = MeasuredPeriodYear
+        Next
         For Each StrataItem In RegressionStrata.Where(Function(s) s.PeriodNumber = RegressionController.CFIProject.Periods.GetPeriodForYear(MeasuredPeriodYear).Number).Select(Function(s) s)
             ' The strata items are shared objects, so the measured context is copied onto each
             ' one before IsMet reads it.
