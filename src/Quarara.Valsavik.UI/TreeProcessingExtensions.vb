@@ -300,9 +300,9 @@ Public Module TreeProcessingExtensions
     <Extension()>
     Public Function GetCalculatedCUFTTopDOBForPeriod(tree As ITree, periodYear As Integer) As Single
         Dim dob As Single = 0
-        If tree.Measurements(periodYear).ContainsKey("CalcCUFTTopDOB") = False Then
+        If String.IsNullOrEmpty(tree.GetCalculationForPeriod(periodYear, "CalcCUFTTopDOB")) Then
             Return dob
-        ElseIf String.IsNullOrEmpty(tree.GetCalculationForPeriod(periodYear, "CalcCUFTTopDOB")) Then
+        ElseIf tree.GetCalculationForPeriod(periodYear, "CalcCUFTTopDOB").Equals("-1") Then
             Return dob
         Else
             dob = CType(tree.GetCalculationForPeriod(periodYear, "CalcCUFTTopDOB"), Single)
@@ -313,9 +313,9 @@ Public Module TreeProcessingExtensions
     <Extension()>
     Public Function GetCalculatedBDFTTopDOBForPeriod(tree As ITree, periodYear As Integer) As Single
         Dim dob As Single = 0
-        If tree.Measurements(periodYear).ContainsKey("CalcBDFTTopDOB") = False Then
+        If String.IsNullOrEmpty(tree.GetCalculationForPeriod(periodYear, "CalcBDFTTopDOB")) Then
             Return dob
-        ElseIf String.IsNullOrEmpty(tree.GetCalculationForPeriod(periodYear, "CalcBDFTTopDOB")) Then
+        ElseIf tree.GetCalculationForPeriod(periodYear, "CalcBDFTTopDOB").Equals("-1") Then
             Return dob
         Else
             dob = CType(tree.GetCalculationForPeriod(periodYear, "CalcBDFTTopDOB"), Single)
