@@ -36,7 +36,7 @@ Public Module mod00_ProcessData
             ' below does the same.
             Plotfile = New VALSAVIKTextReport(New StreamWriter(CType(controller, VALSAVIKController).OutputFile, False, Encoding.UTF8), 80)
         Catch
-            Plotfile.Close()
+            If Plotfile IsNot Nothing Then Plotfile.Close()
             Plotfile = New VALSAVIKTextReport(New StreamWriter(CType(controller, VALSAVIKController).OutputFile, False, Encoding.UTF8), 80)
         End Try
 
@@ -252,6 +252,7 @@ Public Module mod00_ProcessData
         CFIPlotReferenceDataFile = Nothing
         CFIPlotTreeDataFile = Nothing
         CFIBinaryDataFile = Nothing
+        Try
 
         If processChecked(15) = True Then
             Dim strDirect As String = CType(controller, VALSAVIKController).DBDirectory 'Mod for control
@@ -668,6 +669,15 @@ Public Module mod00_ProcessData
             CFIBinaryDataFile.Close()
             CFIPlotTreeDataFile.Close()
         End If
+        Catch
+            Plotfile.Close()
+            Errorfile.Close()
+            progressDialog.Close()
+            If CFIPlotReferenceDataFile IsNot Nothing Then CFIPlotReferenceDataFile.Close()
+            If CFIBinaryDataFile IsNot Nothing Then CFIBinaryDataFile.Close()
+            If CFIPlotTreeDataFile IsNot Nothing Then CFIPlotTreeDataFile.Close()
+            Throw
+        End Try
         Dim EndTimer As Date
         EndTimer = TimeOfDay
     End Sub
@@ -773,6 +783,7 @@ Public Module mod00_ProcessData
                         ' writing and shows a message.
                         If intRowCounter <> intCFIIndex Then
                             MsgBox("CFI Index are not in sequence. Load Aborted")
+                            BLKStream.Close()
                             Exit Sub
                         End If
                         If Not String.IsNullOrEmpty(reader("WoodlandKey").ToString()) Then
