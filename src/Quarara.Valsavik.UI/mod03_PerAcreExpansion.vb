@@ -22,6 +22,10 @@ Public Module mod03_PerAcreExpansion
             End If
             ' Trees without this calculated field are left unchanged.
             If Not atree.HasCalculatedField("PerAcreExpansion") Then Continue For
+            If MinorPlot >= PerAcreExpansion.Length Then
+                BadCalc = True
+                Continue For
+            End If
             atree.ChangeCalculatedField(period, "PerAcreExpansion", PerAcreExpansion(MinorPlot).ToString)
         Next
     End Sub
