@@ -79,20 +79,20 @@ Public Module mod05_CalcHeights
             Dim TreeStatus = 0
 
             If whichstatus = Business.Valsavik.Inventory.TreeTrackingType.Status Then
-                If String.IsNullOrEmpty(currentTree.Measurements(MeasurementID).Item("TreeStatus")) = True Or CType(currentTree.Measurements(MeasurementID).Item("TreeStatus"), Integer) < 0 Then
+                If String.IsNullOrEmpty(currentTree.Measurements(MeasurementID).Item("TreeStatus")) = True OrElse CType(currentTree.Measurements(MeasurementID).Item("TreeStatus"), Integer) < 0 Then
                     TreeStatus = -1
                 Else
                     TreeStatus = CType(currentTree.Measurements(MeasurementID).Item("TreeStatus"), Integer)
                 End If
             ElseIf whichstatus = Business.Valsavik.Inventory.TreeTrackingType.[Class] Then
 
-                If String.IsNullOrEmpty(currentTree.Measurements(MeasurementID).Item("TreeClass")) = True Or CType(currentTree.Measurements(MeasurementID).Item("TreeClass"), Integer) < 0 Then
+                If String.IsNullOrEmpty(currentTree.Measurements(MeasurementID).Item("TreeClass")) = True OrElse CType(currentTree.Measurements(MeasurementID).Item("TreeClass"), Integer) < 0 Then
                     TreeStatus = -1
                 Else
                     TreeStatus = CType(currentTree.Measurements(MeasurementID).Item("TreeClass"), Integer)
                 End If
             ElseIf whichstatus = Business.Valsavik.Inventory.TreeTrackingType.History Then
-                If String.IsNullOrEmpty(currentTree.Measurements(MeasurementID).Item("TreeHistory")) = True Or CType(currentTree.Measurements(MeasurementID).Item("TreeHistory"), Integer) < 0 Then
+                If String.IsNullOrEmpty(currentTree.Measurements(MeasurementID).Item("TreeHistory")) = True OrElse CType(currentTree.Measurements(MeasurementID).Item("TreeHistory"), Integer) < 0 Then
                     TreeStatus = -1
                 Else
                     TreeStatus = CType(currentTree.Measurements(MeasurementID).Item("TreeHistory"), Integer)
@@ -103,7 +103,7 @@ Public Module mod05_CalcHeights
 
             ' A blank or negative DBH becomes -1, which fails every cutoff test below when the
             ' cutoff is zero or more.
-            If String.IsNullOrEmpty(currentTree.CalculatedPeriods(MeasurementID)(strCalcDBHField)) Or CType(currentTree.CalculatedPeriods(MeasurementID)(strCalcDBHField), Single) < 0 Then
+            If String.IsNullOrEmpty(currentTree.CalculatedPeriods(MeasurementID)(strCalcDBHField)) OrElse CType(currentTree.CalculatedPeriods(MeasurementID)(strCalcDBHField), Single) < 0 Then
                 sngcalcDBH(intMeasID) = -1
             Else
                 sngcalcDBH(intMeasID) = CType(currentTree.CalculatedPeriods(MeasurementID)(strCalcDBHField), Single)
@@ -126,7 +126,7 @@ Public Module mod05_CalcHeights
 
             ' Only a value above 0 counts as measured during calibration. Blank or negative
             ' becomes -1, while a recorded 999 or a tree below the DBH cutoff becomes 0.
-            If String.IsNullOrEmpty(currentTree.Measurements(MeasurementID).Item(MeasHeightField)) Or CType(currentTree.Measurements(MeasurementID).Item(MeasHeightField), Single) < 0 Then
+            If String.IsNullOrEmpty(currentTree.Measurements(MeasurementID).Item(MeasHeightField)) OrElse CType(currentTree.Measurements(MeasurementID).Item(MeasHeightField), Single) < 0 Then
                 sngMeasHT(intMeasID) = -1
             Else
                 If sngcalcDBH(intMeasID) >= sngDBHCutOff Then
@@ -144,7 +144,7 @@ Public Module mod05_CalcHeights
             ' A blank or negative top DOB takes the species default, except board-foot trees below
             ' the cutoff, which get -1. Cubic-foot trees get the default at any DBH.
             If MeasHeightField = "BDFTMerchHeight" Or MeasHeightField = "CUFTMerchHeight" Then
-                If String.IsNullOrEmpty(currentTree.Measurements(MeasurementID).Item(strMerchTopDOBField)) Or CType(currentTree.Measurements(MeasurementID).Item(strMerchTopDOBField), Single) < 0 Then
+                If String.IsNullOrEmpty(currentTree.Measurements(MeasurementID).Item(strMerchTopDOBField)) OrElse CType(currentTree.Measurements(MeasurementID).Item(strMerchTopDOBField), Single) < 0 Then
 
                     If MeasHeightField = "BDFTMerchHeight" Then
                         If sngcalcDBH(intMeasID) >= sngDBHCutOff Then
@@ -158,7 +158,7 @@ Public Module mod05_CalcHeights
                 Else
                     ' The 999 test is on the height field, so with a 999 height any recorded top
                     ' DOB is replaced by the species default.
-                    If CType(currentTree.Measurements(MeasurementID).Item(MeasHeightField), Single) <> 999 Then
+                    If String.IsNullOrEmpty(currentTree.Measurements(MeasurementID).Item(MeasHeightField)) OrElse CType(currentTree.Measurements(MeasurementID).Item(MeasHeightField), Single) <> 999 Then
                         sngMerchTopDOB(intMeasID) = CType(currentTree.Measurements(MeasurementID).Item(strMerchTopDOBField), Single)
                     Else
                         If MeasHeightField = "BDFTMerchHeight" Then
