@@ -29,7 +29,7 @@ Public Module mod08_FormClass
             Dim sngCalcDBH As Single = 0
             ' A blank or negative DBH becomes -1 and fails the DBH test unless the minimum is
             ' below -1.
-            If String.IsNullOrEmpty(atree.CalculatedPeriods(MeasurementID)(strCalcDBHField)) Or CType(atree.CalculatedPeriods(MeasurementID)(strCalcDBHField), Single) < 0 Then
+            If String.IsNullOrEmpty(atree.CalculatedPeriods(MeasurementID)(strCalcDBHField)) OrElse CType(atree.CalculatedPeriods(MeasurementID)(strCalcDBHField), Single) < 0 Then
                 sngCalcDBH = -1
             Else
                 sngCalcDBH = CType(atree.CalculatedPeriods(MeasurementID)(strCalcDBHField), Single)
@@ -40,7 +40,7 @@ Public Module mod08_FormClass
             Dim sngCalcHeight As Single = 0
             ' Reads CalcTotalHeight, so total heights must already be calculated for the period;
             ' blank or negative gives -1.
-            If String.IsNullOrEmpty(atree.CalculatedPeriods(MeasurementID)(strCalcHeightField)) Or CType(atree.CalculatedPeriods(MeasurementID)(strCalcHeightField), Single) < 0 Then
+            If String.IsNullOrEmpty(atree.CalculatedPeriods(MeasurementID)(strCalcHeightField)) OrElse CType(atree.CalculatedPeriods(MeasurementID)(strCalcHeightField), Single) < 0 Then
                 sngCalcHeight = -1
             Else
                 sngCalcHeight = CType(atree.CalculatedPeriods(MeasurementID)(strCalcHeightField), Single)
