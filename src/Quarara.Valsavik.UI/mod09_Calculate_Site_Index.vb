@@ -47,8 +47,8 @@ Public Module mod09_Calculate_Site_Index
 		Dim bf As IValsavikBusinessFacade = DirectCast(controller, VALSAVIKController).BusinessFacade
 		Dim currentmeasnum As Integer = bf.CurrentMeasurementPeriod.Number
 
-		_report.WriteLine(am)
 		am = "Plot     MEAS Spc  HT   AGE  SI   EQN"
+		_report.WriteLine(am)
 
 		' The key is also passed to SI_Meyer, which reads this measurement's PlotMeasKey with
 		' it.
@@ -113,6 +113,7 @@ Public Module mod09_Calculate_Site_Index
 				' last one read wins. A null SiteIndexEquation reads as an empty string
 				' through ToString and becomes "XX", which no Case matches, so it is reported
 				' as unknown.
+				modelName = Nothing
 				Using conn = New OleDbConnection(DirectCast(controller, VALSAVIKController).DBConnectionString)
 					conn.Open()
 
@@ -302,10 +303,10 @@ Public Module mod09_Calculate_Site_Index
 				' {0,4:n0} right-aligns each number in 4 characters with no decimals and group
 				' separators: 202 gives " 202", while 1500 gives "1,500" and widens the line.
 				am = am & Space(3) & String.Format("{0,4:n0}", SISpecies)
+				am = am & Space(3) & String.Format("{0,4:n0}", SIHeight)
 				am = am & Space(3) & String.Format("{0,4:n0}", SIAge)
-				am = am & Space(3) & String.Format("{0,4:n0}", SIHeight)
-				am = am & Space(3) & String.Format("{0,4:n0}", SIHeight)
 				am = am & Space(3) & String.Format("{0,4:n0}", CalcSI)
+				am = am & Space(3) & modelName
 
 				_report.WriteLine(am)
 
@@ -509,7 +510,7 @@ Public Module mod09_Calculate_Site_Index
 		Dim prediction As Double
 
 		prediction = 100.43 - (1.198632 - 0.00283073 * SIAge + 8.44441 / SIAge) * (128.8952205 *
-			(1.0# - Math.Exp(-0.016959 * SIAge) ^ 1.23114)) + (1.198632 - 0.00283073 * SIAge + 8.4441 / SIAge) * (SIHeight - 4.5)
+			((1.0# - Math.Exp(-0.016959 * SIAge)) ^ 1.23114)) + (1.198632 - 0.00283073 * SIAge + 8.44441 / SIAge) * (SIHeight - 4.5)
 		' No +0.49 here: CInt rounds half to even, so 100.5 is stored as 100.
 		CalcSI = CInt(prediction)
 
@@ -601,7 +602,7 @@ Public Module mod09_Calculate_Site_Index
 
 
 		' populate PNW232 array
-		Select Case ispc
+		Select Case SISpecies
 			Case 119 '(Lodgepole Pine)
 				beta2 = 0.37504453
 				beta3 = 0.92503
@@ -769,8 +770,11 @@ Public Module mod09_Calculate_Site_Index
 		temp3 = temp3 + 0.5
 		tmpreal = CInt(temp3)
 
-		' When all three flags are 0 this divisor is 0. The Double division then gives
-		' Infinity or NaN, and CInt throws OverflowException on either.
+		' When all three flags are 0 this divisor would be 0, so no site index is
+		' calculated and CalcSI is left as it was.
+		If a = 0.0# And b = 0.0# And c = 0.0# Then
+			Exit Sub
+		End If
 		temp4 = (temp3 + 10.753) / (0.74795 * a + 0.71465 * b + 0.69648 * c)
 
 		' Round off
@@ -1143,8 +1147,8 @@ Public Module mod09_Calculate_Site_Index
 		iage = SIAge
 		' Compute site index for loblolly pine (Plains / Gulf Coastal areas)
 
-		out3 = iht + 0.3216 + iht * ((10000 / iage) * iage) - 4.0# - 9846.9 * iht * (iage ^ -2.5 - 0.000056568542494923805) -
-			   0.001225 * iht * iht * (10000 / (iage * iage) - 4) + 1.0662 * iht ^ 3 * (iage ^ -2.75 - 47007.53866357992) -
+		out3 = iht + 0.3216 * iht * (10000 / (iage * iage) - 4.0#) - 9846.9 * iht * (iage ^ -2.5 - 0.000056568542494923805) -
+			   0.001225 * iht * iht * (10000 / (iage * iage) - 4) + 1.0662 * iht ^ 3 * (iage ^ -2.75 - 1.0# / 47007.53866357992) -
 			   0.0000000080895 * iht ^ 4 * (100 / iage - 2)
 		CalcSI = CInt(out3)
 
@@ -1186,9 +1190,12 @@ Public Module mod09_Calculate_Site_Index
 
 		o1 = 0.0#
 		o2 = 0.0#
-		' Ages 20-49 use the first pair and 50 and above the second. Below age 20, (iage - 20)
-		' is negative and a fractional power of it is NaN; the same happens above age 300 with
-		' (300 - iage). CInt then throws OverflowException.
+		' Ages 20-49 use the first pair and 50 and above the second. Below age 20 the
+		' equation has no value, so CalcSI is left as it was. Above age 300, (300 - iage) is
+		' negative and a fractional power of it is NaN, and CInt then throws OverflowException.
+		If iage < 20.0# Then
+			Exit Sub
+		End If
 		If (iage < 50.0#) Then
 
 			o1 = 7.3214 - 0.08797 * (iage - 20.0#) ^ 1.3
@@ -1582,9 +1589,9 @@ Public Module mod09_Calculate_Site_Index
 			Exit Sub
 		End If
 
-		' CInt rounds half to even: 43 gives class 4, 45 gives 4, 46 gives 5, 55 gives 6. Ages
-		' of 300 and more all use class 30.
-		Dim age0 As Short = CInt(SIAge / 10.0F)
+		' Truncated to whole decades: 43, 45 and 46 give class 4, 55 gives 5. Ages of 300 and
+		' more all use class 30.
+		Dim age0 As Short = SIAge \ 10
 		If age0 > 30 Then
 			age0 = 30
 		End If
@@ -2223,13 +2230,10 @@ Public Module mod09_Calculate_Site_Index
 
 		' Compute site index
 
-		site = 8202.099737532808 * (((iHEmeters) * 0.3048 - 1.3) *
+		site = 8202.099737532808 * (((iHEmeters) - 1.3) *
 			 (0.05027 + 0.01411 * iage + 0.000097667 * iage * iage) /
-			  (iage * iage - (iHEmeters * 0.3048 - 1.3) * (-3.11785 - 0.02465 * iage + 0.00174 * iage * iage))) + 4.5
-		' Convert back to English standard
-
-		site = site * 3.28
-		' The scaled value is rounded with the same +0.49 rule.
+			  (iage * iage - (iHEmeters - 1.3) * (-3.11785 - 0.02465 * iage + 0.00174 * iage * iage))) + 4.5
+		' The value is rounded with the same +0.49 rule.
 		site = site + 0.49
 		CalcSI = CInt(site)
 
