@@ -63,25 +63,25 @@ Public Module mod10_NormalizeData
                 evaluation1 = CInt(aplot.Measurements(measurement1)("LastGrowingSeason"))
 
                 ' A negative stored value counts as missing and is kept as -1.
-                If String.IsNullOrEmpty(atree.CalculatedPeriods(measurement1)("CalcDBH")) Or CInt(atree.CalculatedPeriods(measurement1)("CalcDBH")) < 0 Then
+                If String.IsNullOrEmpty(atree.CalculatedPeriods(measurement1)("CalcDBH")) OrElse CInt(atree.CalculatedPeriods(measurement1)("CalcDBH")) < 0 Then
                     earlyDBH = -1   '' Missing value
                 Else
                     earlyDBH = CSng(atree.CalculatedPeriods(measurement1)("CalcDBH"))
                 End If
 
-                If String.IsNullOrEmpty(atree.CalculatedPeriods(measurement1)("CalcTotalHeight")) Or CInt(atree.CalculatedPeriods(measurement1)("CalcTotalHeight")) < 0 Then
+                If String.IsNullOrEmpty(atree.CalculatedPeriods(measurement1)("CalcTotalHeight")) OrElse CInt(atree.CalculatedPeriods(measurement1)("CalcTotalHeight")) < 0 Then
                     earlyCalcTotalHeight = -1   '' Missing value
                 Else
                     earlyCalcTotalHeight = CSng(atree.CalculatedPeriods(measurement1)("CalcTotalHeight"))
                 End If
 
-                If String.IsNullOrEmpty(atree.CalculatedPeriods(measurement1)("CalcBDFTHeight")) Or CInt(atree.CalculatedPeriods(measurement1)("CalcBDFTHeight")) < 0 Then
+                If String.IsNullOrEmpty(atree.CalculatedPeriods(measurement1)("CalcBDFTHeight")) OrElse CInt(atree.CalculatedPeriods(measurement1)("CalcBDFTHeight")) < 0 Then
                     earlyCalcBDFTHeight = -1   '' Missing value
                 Else
                     earlyCalcBDFTHeight = CSng(atree.CalculatedPeriods(measurement1)("CalcBDFTHeight"))
                 End If
 
-                If String.IsNullOrEmpty(atree.CalculatedPeriods(measurement1)("CalcCUFTHeight")) Or CInt(atree.CalculatedPeriods(measurement1)("CalcCUFTHeight")) < 0 Then
+                If String.IsNullOrEmpty(atree.CalculatedPeriods(measurement1)("CalcCUFTHeight")) OrElse CInt(atree.CalculatedPeriods(measurement1)("CalcCUFTHeight")) < 0 Then
                     earlyCalcCUFTHeight = -1   '' Missing value
                 Else
                     earlyCalcCUFTHeight = CSng(atree.CalculatedPeriods(measurement1)("CalcCUFTHeight"))
@@ -98,25 +98,25 @@ Public Module mod10_NormalizeData
                 '' Get year that the actual evaluation was completed from the plot ("LastGrowingSeason" in the event that this is a different year than year 2 in the Tree
                 evaluation2 = CInt(aplot.Measurements(measurement2)("LastGrowingSeason"))
 
-                If String.IsNullOrEmpty(atree.CalculatedPeriods(measurement2)("CalcDBH")) Or CInt(atree.CalculatedPeriods(measurement2)("CalcDBH")) < 0 Then
+                If String.IsNullOrEmpty(atree.CalculatedPeriods(measurement2)("CalcDBH")) OrElse CInt(atree.CalculatedPeriods(measurement2)("CalcDBH")) < 0 Then
                     lateDBH = -1   '' Missing value
                 Else
                     lateDBH = CSng(atree.CalculatedPeriods(measurement2)("CalcDBH"))
                 End If
 
-                If String.IsNullOrEmpty(atree.CalculatedPeriods(measurement2)("CalcTotalHeight")) Or CInt(atree.CalculatedPeriods(measurement2)("CalcTotalHeight")) < 0 Then
+                If String.IsNullOrEmpty(atree.CalculatedPeriods(measurement2)("CalcTotalHeight")) OrElse CInt(atree.CalculatedPeriods(measurement2)("CalcTotalHeight")) < 0 Then
                     lateCalcTotalHeight = -1   '' Missing value
                 Else
                     lateCalcTotalHeight = CSng(atree.CalculatedPeriods(measurement2)("CalcTotalHeight"))
                 End If
 
-                If String.IsNullOrEmpty(atree.CalculatedPeriods(measurement2)("CalcBDFTHeight")) Or CInt(atree.CalculatedPeriods(measurement2)("CalcBDFTHeight")) < 0 Then
+                If String.IsNullOrEmpty(atree.CalculatedPeriods(measurement2)("CalcBDFTHeight")) OrElse CInt(atree.CalculatedPeriods(measurement2)("CalcBDFTHeight")) < 0 Then
                     lateCalcBDFTHeight = -1   '' Missing value
                 Else
                     lateCalcBDFTHeight = CSng(atree.CalculatedPeriods(measurement2)("CalcBDFTHeight"))
                 End If
 
-                If String.IsNullOrEmpty(atree.CalculatedPeriods(measurement2)("CalcCUFTHeight")) Or CInt(atree.CalculatedPeriods(measurement2)("CalcCUFTHeight")) < 0 Then
+                If String.IsNullOrEmpty(atree.CalculatedPeriods(measurement2)("CalcCUFTHeight")) OrElse CInt(atree.CalculatedPeriods(measurement2)("CalcCUFTHeight")) < 0 Then
                     lateCalcCUFTHeight = -1   '' Missing value
                 Else
                     lateCalcCUFTHeight = CSng(atree.CalculatedPeriods(measurement2)("CalcCUFTHeight"))
@@ -128,6 +128,7 @@ Public Module mod10_NormalizeData
                 ' A last growing season of -1 keeps the early values as they are.
                 If evaluation1 = -1 Then
                     normDBH = earlyDBH
+                    If normDBH >= 0 Then normBA = CSng(Math.Round(0.005454 * (normDBH ^ 2), 3))
                     normTotalHeight = earlyCalcTotalHeight
                     normBDFTHeight = earlyCalcBDFTHeight
                     normCUFTHeight = earlyCalcCUFTHeight
@@ -135,6 +136,7 @@ Public Module mod10_NormalizeData
                     If evaluation1 = measurement1 Then
                         '' if the evaluation year is equal to year 1, the normalized variables are equal to early values
                         normDBH = earlyDBH
+                        If normDBH >= 0 Then normBA = CSng(Math.Round(0.005454 * (normDBH ^ 2), 3))
                         normTotalHeight = earlyCalcTotalHeight
                         normBDFTHeight = earlyCalcBDFTHeight
                         normCUFTHeight = earlyCalcCUFTHeight
