@@ -128,7 +128,7 @@ Public Module mod10_Volumes
                 If .Measurements(p).ContainsKey("TreeAge") Then
                     ' Age is used only by the CompVol species swap. Missing or negative ages
                     ' become -1.
-                    If String.IsNullOrEmpty(.Measurements(p)("TreeAge")) Or CInt(.Measurements(p)("TreeAge")) < 0 Then  'process error, old code wrote -1 here
+                    If String.IsNullOrEmpty(.Measurements(p)("TreeAge")) OrElse CInt(.Measurements(p)("TreeAge")) < 0 Then  'process error, old code wrote -1 here
                         iage = -1
                     Else
                         iage = CInt(.Measurements(p)("TreeAge"))
@@ -140,7 +140,7 @@ Public Module mod10_Volumes
                 If .Measurements(p).ContainsKey("StemCount") Then
                     ' A stem count of 1 selects the single-stem coefficients in the woodland and
                     ' hardwood equations.
-                    If String.IsNullOrEmpty(.Measurements(p)("StemCount")) Or CInt(.Measurements(p)("StemCount")) <= 0 Then
+                    If String.IsNullOrEmpty(.Measurements(p)("StemCount")) OrElse CInt(.Measurements(p)("StemCount")) <= 0 Then
                         iStemCount = 1
                     Else
                         iStemCount = CInt(.Measurements(p)("StemCount"))
@@ -156,14 +156,14 @@ Public Module mod10_Volumes
                 ' woodland trees use dbh. The equations read whichever matches their type, and the
                 ' national library receives them as dbhob and drcob.
                 If TreeMerchSpecs.Woodland_key = 0 Then
-                    If String.IsNullOrEmpty(.CalculatedPeriods(p).Item(whichCalc & "DBH")) Or CSng(.CalculatedPeriods(p).Item(whichCalc & "DBH")) < 0 Then  'process error, old code wrote -1.0 here
+                    If String.IsNullOrEmpty(.CalculatedPeriods(p).Item(whichCalc & "DBH")) OrElse CSng(.CalculatedPeriods(p).Item(whichCalc & "DBH")) < 0 Then  'process error, old code wrote -1.0 here
                         s_dbh = 0.0
                     Else
                         s_dbh = CSng(.CalculatedPeriods(p).Item(whichCalc & "DBH"))
                     End If
                     dbh = 0.0
                 Else
-                    If String.IsNullOrEmpty(.CalculatedPeriods(p).Item(whichCalc & "DBH")) Or CSng(.CalculatedPeriods(p).Item(whichCalc & "DBH")) < 0 Then   'process error, old code wrote -1.0 here
+                    If String.IsNullOrEmpty(.CalculatedPeriods(p).Item(whichCalc & "DBH")) OrElse CSng(.CalculatedPeriods(p).Item(whichCalc & "DBH")) < 0 Then   'process error, old code wrote -1.0 here
                         dbh = 0.0
                     Else
                         dbh = CSng(.CalculatedPeriods(p).Item(whichCalc & "DBH"))
@@ -173,25 +173,25 @@ Public Module mod10_Volumes
 
                 ' Each height falls back to 0 when empty or negative. The check uses CInt but the
                 ' stored value uses CSng, so fractions are kept.
-                If String.IsNullOrEmpty(.CalculatedPeriods(p).Item(whichCalc & "TotalHeight")) Or CInt(.CalculatedPeriods(p).Item(whichCalc & "TotalHeight")) < 0 Then  'this should never happen
+                If String.IsNullOrEmpty(.CalculatedPeriods(p).Item(whichCalc & "TotalHeight")) OrElse CInt(.CalculatedPeriods(p).Item(whichCalc & "TotalHeight")) < 0 Then  'this should never happen
                     ht = 0
                 Else
                     ht = CSng(.CalculatedPeriods(p).Item(whichCalc & "TotalHeight"))
                 End If
 
-                If String.IsNullOrEmpty(.CalculatedPeriods(p).Item(whichCalc & "BDFTHeight")) Or CInt(.CalculatedPeriods(p).Item(whichCalc & "BDFTHeight")) < 0 Then 'this should never happen
+                If String.IsNullOrEmpty(.CalculatedPeriods(p).Item(whichCalc & "BDFTHeight")) OrElse CInt(.CalculatedPeriods(p).Item(whichCalc & "BDFTHeight")) < 0 Then 'this should never happen
                     bdftHt = 0
                 Else
                     bdftHt = CSng(.CalculatedPeriods(p).Item(whichCalc & "BDFTHeight"))
                 End If
 
-                If String.IsNullOrEmpty(.CalculatedPeriods(p).Item(whichCalc & "CUFTHeight")) Or CInt(.CalculatedPeriods(p).Item(whichCalc & "CUFTHeight")) < 0 Then 'this should never happen
+                If String.IsNullOrEmpty(.CalculatedPeriods(p).Item(whichCalc & "CUFTHeight")) OrElse CInt(.CalculatedPeriods(p).Item(whichCalc & "CUFTHeight")) < 0 Then 'this should never happen
                     cuftHt = 0
                 Else
                     cuftHt = CSng(.CalculatedPeriods(p).Item(whichCalc & "CUFTHeight"))
                 End If
 
-                If String.IsNullOrEmpty(.CalculatedPeriods(p).Item(whichCalc & "FormClass")) Or CInt(.CalculatedPeriods(p).Item(whichCalc & "FormClass")) < 0 Then  'this should never happen
+                If String.IsNullOrEmpty(.CalculatedPeriods(p).Item(whichCalc & "FormClass")) OrElse CInt(.CalculatedPeriods(p).Item(whichCalc & "FormClass")) < 0 Then  'this should never happen
                     FormClass = 0
                 Else
                     FormClass = CSng(.CalculatedPeriods(p).Item(whichCalc & "FormClass"))
@@ -1495,8 +1495,8 @@ Public Module mod10_Volumes
             cmd_cn.CommandText = sql
             cmd_cn.Parameters.AddWithValue("SpeciesCode", ispc)
             Using rdr As OleDbDataReader = cmd_cn.ExecuteReader
-                ' With no matching row, nothing is assigned and every module field keeps the
-                ' previous species' values. With several rows, the last one read wins.
+                ' With no matching row, every module field is set to its default, 0 or "".
+                ' With several rows, the last one read wins.
                 If rdr.HasRows Then
                     While rdr.Read
                         ' A NULL column reads as an empty string and sets the default, 0 or "".
@@ -1693,6 +1693,37 @@ Public Module mod10_Volumes
                         End If
 
                     End While
+                Else
+                    AVGZ1 = 0.0
+                    AVGZ2 = 0.0
+                    BA = 0
+                    BFPFLG = 0
+                    BTR = 0.0
+                    CDPFLG = 0
+                    CONSPEC = ""
+                    PROD = ""
+                    CUPFLG = 0
+                    CUTFLG = 0
+                    DBTBH = 0.0
+                    FCLASS = 0
+                    FORST = ""
+                    HTREF = 0
+                    HTTFLL = 0
+                    HTTYPE = ""
+                    LIVE = ""
+                    MTOPP = 0.0
+                    MTOPS = 0.0
+                    REGN = ""
+                    sCTYPE = ""
+                    SI = 0
+                    SPFLG = 0
+                    STUMP = 0.0
+                    UPSD1 = 0.0
+                    UPSD2 = 0.0
+                    UPSHT1 = 0.0
+                    UPSHT2 = 0.0
+                    CUSFLG = 0
+                    CDSFLG = 0
                 End If
             End Using
         End Using
