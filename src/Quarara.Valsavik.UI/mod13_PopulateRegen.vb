@@ -1,4 +1,5 @@
 Imports System.Data.OleDb
+Imports System.Globalization
 Imports Quarara.Business.Valsavik
 Imports Quarara.Business.Valsavik.Entities
 
@@ -32,25 +33,25 @@ Public Module mod13_PopulateRegen
                 BA = 0
             End If
         End If
-        ' SDI is computed only for a positive DBH, which keeps the division below from dividing by
-        ' zero. Otherwise it is written as 0.
+        ' SDI is computed only for a positive DBH; the second form divides by BA, which rounds to 0
+        ' for a DBH of 0.3 or less, so it also needs a positive BA. Otherwise it is written as 0.
         If DBH > 0 Then
             If ExpFac < 0 Then
                 RegenSDI = Math.Abs(ExpFac) * DBH / (10 ^ 1.605)
-            Else
-                RegenSDI = Math.Abs(ExpFac) / DBH * DBH / (10 ^ 1.605)
+            ElseIf BA > 0 Then
+                RegenSDI = Math.Abs(ExpFac) / BA * DBH / (10 ^ 1.605)
             End If
         End If
 
-        ' Numbers enter the SQL text through ToString and so follow the current culture's decimal
-        ' separator.
+        ' Numbers enter the SQL text through ToString with the invariant culture, so the decimal
+        ' separator is always a point.
         Dim CmdCalc As String = ("UPDATE RegenMeasurements " _
                     & "       INNER JOIN RegenCalculations ON RegenMeasurements.MeasurementID = RegenCalculations.CalculationID " _
                     & "SET    RegenCalculations.CalculationID = [RegenMeasurements]![MeasurementID], " _
                     & "       RegenCalculations.RegenMeasKey = [RegenMeasurements]![RegenMeasKey], " _
-                    & "       RegenCalculations.CalcDBH = " & DBH.ToString & ", " _
-                    & "       RegenCalculations.CalcBA = " & BA.ToString & ", " _
-                    & "       RegenCalculations.CalcRegenSDI = " & RegenSDI.ToString & " " _
+                    & "       RegenCalculations.CalcDBH = " & DBH.ToString(CultureInfo.InvariantCulture) & ", " _
+                    & "       RegenCalculations.CalcBA = " & BA.ToString(CultureInfo.InvariantCulture) & ", " _
+                    & "       RegenCalculations.CalcRegenSDI = " & RegenSDI.ToString(CultureInfo.InvariantCulture) & " " _
                     & "WHERE  RegenCalculations.CalculationID= '{" & Replace(regenitem.LogElements("MeasurementID"), "'", "''") & "}'")
 
         Using CnCalc = New OleDbConnection(CType(controller, VALSAVIKController).DBConnectionString)
