@@ -1,4 +1,5 @@
 Imports System.Data.OleDb
+Imports System.Globalization
 Imports Quarara.Business.Core.Entities
 Imports Quarara.Business.Valsavik.Entities
 Imports Quarara.Business.Valsavik.Interfaces
@@ -388,18 +389,18 @@ Public Module mod14_CalcFuels
                                 Using connection3 = New OleDbConnection(CType(controller, VALSAVIKController).DBConnectionString)
                                     connection3.Open()
 
-                                    Using command3 As OleDbCommand = connection1.CreateCommand()
+                                    Using command3 As OleDbCommand = connection3.CreateCommand()
                                         ' Values are written as text through ToString, matched to
                                         ' the one transect row by its GUID in braces.
                                         Dim AggrStand_Fuels_CommandString As String = ("UPDATE FuelsTransects SET " _
-                                    & "   FuelsTransects.TransectTotalTonsAcre = " & TotalFuelsTonsAcre.ToString & ", " _
-                                    & "       FuelsTransects.TransectTons1Hour = " & Fuels1Hour.ToString & ", " _
-                                    & "       FuelsTransects.TransectTons10Hour = " & Fuels10Hour.ToString & ", " _
-                                    & "       FuelsTransects.TransectTons100Hour =  " & Fuels100Hour.ToString & ", " _
-                                    & "       FuelsTransects.TransectTons1000SHour =  " & Fuels1000S.ToString & ", " _
-                                    & "       FuelsTransects.TransectTons1000RHour = " & Fuels1000R.ToString & ", " _
-                                    & "       FuelsTransects.TransectAverageLitterDepth = " & FuelsTransAvg.ToString & ", " _
-                                    & "       FuelsTransects.TransectAverageDuffDepth = " & FuelsDuffAvg.ToString _
+                                    & "   FuelsTransects.TransectTotalTonsAcre = " & TotalFuelsTonsAcre.ToString(CultureInfo.InvariantCulture) & ", " _
+                                    & "       FuelsTransects.TransectTons1Hour = " & Fuels1Hour.ToString(CultureInfo.InvariantCulture) & ", " _
+                                    & "       FuelsTransects.TransectTons10Hour = " & Fuels10Hour.ToString(CultureInfo.InvariantCulture) & ", " _
+                                    & "       FuelsTransects.TransectTons100Hour =  " & Fuels100Hour.ToString(CultureInfo.InvariantCulture) & ", " _
+                                    & "       FuelsTransects.TransectTons1000SHour =  " & Fuels1000S.ToString(CultureInfo.InvariantCulture) & ", " _
+                                    & "       FuelsTransects.TransectTons1000RHour = " & Fuels1000R.ToString(CultureInfo.InvariantCulture) & ", " _
+                                    & "       FuelsTransects.TransectAverageLitterDepth = " & FuelsTransAvg.ToString(CultureInfo.InvariantCulture) & ", " _
+                                    & "       FuelsTransects.TransectAverageDuffDepth = " & FuelsDuffAvg.ToString(CultureInfo.InvariantCulture) _
                                     & " WHERE  FuelsTransects.FuelTransectID= {" & FuelsTransectID.ToString & "} ;")
                                         command3.CommandType = CommandType.Text
                                         With command3
