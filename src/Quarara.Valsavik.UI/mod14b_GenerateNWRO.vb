@@ -59,7 +59,7 @@ Public Module mod14b_GenerateNWRO
                 If atree.Measurements(period).ContainsKey(strKey) Then
                     ' Values of -1 or below are written as 0. Kept values are assigned to a Short
                     ' field.
-                    If Not String.IsNullOrEmpty(atree.Measurements(period)(strKey)) And CSng(atree.Measurements(period)(strKey)) > -1 Then
+                    If Not String.IsNullOrEmpty(atree.Measurements(period)(strKey)) AndAlso CSng(atree.Measurements(period)(strKey)) > -1 Then
                         tmpData.IData(j) = atree.Measurements(period)(strKey)
                     Else
                         tmpData.IData(j) = 0
@@ -72,7 +72,7 @@ Public Module mod14b_GenerateNWRO
                 If strKey = "PerAcreExpansion" Then
                     ' Only exactly -1 is treated as missing here. Other negative expansions are
                     ' written as they are.
-                    If Not String.IsNullOrEmpty(atree.CalculatedPeriods(period)(strKey)) And Not CSng(atree.CalculatedPeriods(period)(strKey)) = -1 Then
+                    If atree.CalculatedPeriods(period).ContainsKey(strKey) AndAlso Not String.IsNullOrEmpty(atree.CalculatedPeriods(period)(strKey)) AndAlso Not CSng(atree.CalculatedPeriods(period)(strKey)) = -1 Then
                         tmpData.CData(k) = CSng(atree.CalculatedPeriods(period)(strKey))
                     Else
                         tmpData.CData(k) = 0.0
@@ -84,7 +84,7 @@ Public Module mod14b_GenerateNWRO
                         ' scaled.
                         If (i = 5 Or i = 9) Then      'Only CUFTDefect and BDFTDefect are affected by DoSoundness
                             If blnDoSoundness Then
-                                If Not String.IsNullOrEmpty(atree.CalculatedPeriods(period)(strKey)) And CSng(atree.CalculatedPeriods(period)(strKey)) > -1.0! Then
+                                If Not String.IsNullOrEmpty(atree.CalculatedPeriods(period)(strKey)) AndAlso CSng(atree.CalculatedPeriods(period)(strKey)) > -1.0! Then
                                     ' Soundness is written as a fraction of 100 minus the percent,
                                     ' so a defect of 15 gives 0.85.
                                     tmpData.CData(k) = CSng((100.0! - CSng(atree.CalculatedPeriods(period)(strKey))) * 0.01) 'cast to single 'nwro files use soundness = 100- defect
@@ -92,14 +92,14 @@ Public Module mod14b_GenerateNWRO
                                     tmpData.CData(k) = 0.0!
                                 End If
                             Else    'CUFTDefect is expected to be as printed
-                                If Not String.IsNullOrEmpty(atree.CalculatedPeriods(period)(strKey)) And CSng(atree.CalculatedPeriods(period)(strKey)) > -1.0! Then
+                                If Not String.IsNullOrEmpty(atree.CalculatedPeriods(period)(strKey)) AndAlso CSng(atree.CalculatedPeriods(period)(strKey)) > -1.0! Then
                                     ' Defect is written as a fraction, so 15 becomes 0.15. A value
                                     ' of -1 or below leaves the zero set earlier.
                                     tmpData.CData(k) = CSng(CSng(atree.CalculatedPeriods(period)(strKey)) * 0.01)
                                 End If
                             End If
                         Else
-                            If Not String.IsNullOrEmpty(atree.CalculatedPeriods(period)(strKey)) And CSng(atree.CalculatedPeriods(period)(strKey)) > -1.0! Then
+                            If Not String.IsNullOrEmpty(atree.CalculatedPeriods(period)(strKey)) AndAlso CSng(atree.CalculatedPeriods(period)(strKey)) > -1.0! Then
                                 tmpData.CData(k) = CSng(atree.CalculatedPeriods(period)(strKey))
                             Else
                                 tmpData.CData(k) = 0.0!
@@ -202,19 +202,19 @@ Public Module mod14b_GenerateNWRO
             tmpData.IData(((intPeriod - 1) * 11) + 3) = iSC
         End If
         strKey = "PerAcreExpansion"
-        If currentRegenItem.CalcElements.ContainsKey(strKey) Then rEx = CSng(currentRegenItem.CalcElements(strKey))
+        If currentRegenItem.CalcElements.ContainsKey(strKey) AndAlso Not String.IsNullOrEmpty(currentRegenItem.CalcElements(strKey)) Then rEx = CSng(currentRegenItem.CalcElements(strKey))
         iFCP = (intPeriod - 1) * 13
         ' The expansion goes in the first real slot of the period's 13-slot block, matching
         ' NWROCFields(0) in tree records.
         tmpData.CData((intPeriod - 1) * 13) = rEx
         strKey = "IDBH"
-        If currentRegenItem.LogElements.ContainsKey(strKey) Then
+        If currentRegenItem.LogElements.ContainsKey(strKey) AndAlso Not String.IsNullOrEmpty(currentRegenItem.LogElements(strKey)) Then
             ' IDBH is scaled by 0.1, so 45 becomes 4.5.
             rDbh = CSng(CSng(currentRegenItem.LogElements(strKey)) * 0.1)
             tmpData.CData(((intPeriod - 1) * 13) + 1) = rDbh
         End If
         strKey = "IDBH"
-        If currentRegenItem.LogElements.ContainsKey(strKey) Then
+        If currentRegenItem.LogElements.ContainsKey(strKey) AndAlso Not String.IsNullOrEmpty(currentRegenItem.LogElements(strKey)) Then
             ' 0.005454 times diameter squared is the usual basal-area factor for square feet from
             ' inches. IDBH 45 gives DBH 4.5 and BA of about 0.1104.
             rBA = CSng(0.005454 * (CSng(currentRegenItem.LogElements(strKey)) * 0.1) ^ 2)
