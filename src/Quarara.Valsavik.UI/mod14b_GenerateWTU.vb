@@ -43,9 +43,8 @@ Public Module mod14b_GenerateWTU
         GetWestFields(BiggerWestIFields, BiggerWestCFields, whichCalc, blnDoSoundness)
 
         Dim iYear As Integer = VALSAVIK.CurrentMeasurementPeriod.PeriodYear
-        ' Record length follows this tree's own measurement count, while regen and empty records
-        ' use the plot's count.
-        Dim MeasureCount As Integer = atree.Measurements.Count
+        ' Record length follows the plot's measurement count, as regen and empty records do.
+        Dim MeasureCount As Integer = aPlot.Measurements.Count
 
         'loop through the possible historic tree measurements
         Dim ParmCount As Integer = BiggerWestIFields.Length * MeasureCount + 2
