@@ -121,18 +121,21 @@ Public Module mod15_Calc_PlotSumm
 		Dim iPer As Integer = -1
 		For Each iyear As Integer In atree.Measurements.Keys
 			iPer += 1
+			' Growth for this period counts only when the plot status is live in this period and
+			' in the one before it; both are decided afresh for each period.
+			wheredo = False
+			whstprev = Nothing
 			Dim wh As String
 			wh = "PlotStatus"
-			' wheredo becomes True when the plot status is live. It is never reset within this
-			' call, so once set it applies to every later period of this tree.
 			If aPlot.Measurements(iyear).ContainsKey(wh) Then
 				If Not String.IsNullOrEmpty(aPlot.Measurements(iyear)(wh)) Then
-					whstcurr = CInt(aPlot.Measurements(aCFIProj.CurrentMeasurementPeriod.PeriodYear)(wh)).ToString
+					whstcurr = CInt(aPlot.Measurements(iyear)(wh)).ToString
 					iwhere = InStr(1, whTreeCurr, whstcurr, CompareMethod.Text)
 					If iwhere > 0 Then		'its a live tree add to summ array
-						If iPer > 1 Then
-							If Not String.IsNullOrEmpty(aPlot.Measurements(iyear)(wh)) Then
-								whstprev = CInt(aPlot.Measurements(aCFIProj.LastMeasurementPeriod.PeriodYear)(wh)).ToString
+						If iPer > 0 Then
+							Dim kprev = atree.Measurements.Keys.ElementAtOrDefault(iPer - 1)
+							If aPlot.Measurements(kprev).ContainsKey(wh) AndAlso Not String.IsNullOrEmpty(aPlot.Measurements(kprev)(wh)) Then
+								whstprev = CInt(aPlot.Measurements(kprev)(wh)).ToString
 							End If
 						End If
 						iwhere = InStr(1, whTreeCurr, whstprev, CompareMethod.Text)
@@ -285,12 +288,12 @@ Public Module mod15_Calc_PlotSumm
 					If .CUFTNetVolPREV > 0 And .iGMP > 0 Then
 						SummVals(intMeas, 4, 8) += .CUFTNetVolPREV / .iGMP
 					Else
-						SummVals(intMeas, 4, 8) = 0
+						SummVals(intMeas, 4, 8) += 0
 					End If
 					If .BDFTNetVolPREV <> 0 And .iGMP > 0 Then
 						SummVals(intMeas, 4, 9) += .BDFTNetVolPREV / .iGMP
 					Else
-						SummVals(intMeas, 4, 9) = 0
+						SummVals(intMeas, 4, 9) += 0
 					End If
 				Else
 					SummVals(intMeas, 4, 8) = 0
@@ -509,6 +512,7 @@ Public Module mod15_Calc_PlotSumm
 					.DBHPrev = 0
 				Else
 					.DBHPrev = CDbl(atree.CalculatedPeriods(k1).Item(WhichCalc & "DBH"))
+					.TreeQMDPrev = (CDbl(atree.CalculatedPeriods(k1).Item(WhichCalc & "DBH")) ^ 2) * .TreeExpPrev
 				End If
 				If String.IsNullOrEmpty(atree.CalculatedPeriods(k1).Item(WhichCalc & "BA")) OrElse CSng(atree.CalculatedPeriods(k1).Item(WhichCalc & "BA")) < 0! Then
 					.TreeBAPrev = 0
@@ -635,7 +639,9 @@ Public Module mod15_Calc_PlotSumm
 		Dim iDBH As Single
 		wh = "IDBH"
 		If currentRegenItem.LogElements.ContainsKey(wh) Then
-			iDBH = CSng(currentRegenItem.LogElements(wh))
+			If Not String.IsNullOrEmpty(currentRegenItem.LogElements(wh)) Then
+				iDBH = CSng(currentRegenItem.LogElements(wh))
+			End If
 		End If
 		If aperiod.Number < 1 Or aperiod.Number > 10 Then	   '  measurement is out of bounds of what summ Vals knows about
 		End If
