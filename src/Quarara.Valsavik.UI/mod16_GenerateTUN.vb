@@ -93,9 +93,9 @@ Friend Module mod16_GenerateTUN
                         BinaryRecordData.cData(rFieldCounter) = 0
                     End If
                 ElseIf atree.CalculatedPeriods(iMsmtKey).ContainsKey(s) Then
-                    ' Positions 6 and 8 of EastCFields are scaled by 0.01, so a stored 450 is
+                    ' Positions 6 and 10 of EastCFields are scaled by 0.01, so a stored 450 is
                     ' written as 4.5.
-                    If msmtCounter = 6 Or msmtCounter = 8 Then 'cuft , bdft topdob divide by 100
+                    If msmtCounter = 6 Or msmtCounter = 10 Then 'cuft , bdft topdob divide by 100
                         If blnUseSoundness Then
                             If Not String.IsNullOrEmpty(atree.CalculatedPeriods(iMsmtKey).Item(s)) AndAlso CSng(atree.CalculatedPeriods(iMsmtKey).Item(s)) > -1 Then
                                 BinaryRecordData.cData(rFieldCounter) = (100 - CSng(atree.CalculatedPeriods(iMsmtKey).Item(s))) * 0.01
@@ -137,14 +137,14 @@ Friend Module mod16_GenerateTUN
         Next
         s0 = ""
         ' Text line: plot, each Int16 with a trailing comma, the marker ":C:", then each Single
-        ' with a trailing comma. Numbers use the current culture's format.
+        ' with a trailing comma. Single values use the invariant culture's format.
         s0 = s0 & BinaryRecordData.itPlot & ","
         For iFieldCounter = 0 To TotalIFields - 1
             s0 = s0 & BinaryRecordData.iData(iFieldCounter) & ","
         Next
         s0 = s0 & ":C:"
         For rFieldCounter = 0 To TotalCFields - 1
-            s0 = s0 & BinaryRecordData.cData(rFieldCounter) & ","
+            s0 = s0 & BinaryRecordData.cData(rFieldCounter).ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         Next
         swTxtFile.WriteLine(s0)
     End Sub
