@@ -3,6 +3,7 @@ Module mod18_GenLANDFIRE
     ''' <summary>
     ''' This asks the user for the target database and opens a new connection into cnLF, replacing
     ''' any connection the caller passed. The caller owns the returned connection and must close it.
+    ''' If the dialog is cancelled, cnLF is left as passed.
     ''' </summary>
     Public Sub Gen_LANDFIREMain(cn As OleDb.OleDbConnection, ByRef cnLF As OleDb.OleDbConnection, controller As Core.UI.IModuleController)
 
@@ -12,6 +13,7 @@ Module mod18_GenLANDFIRE
 #End Region
 
         LFdbConnectionString = OpenLFdb(LFdbConnectionString)
+        If String.IsNullOrEmpty(LFdbConnectionString) Then Exit Sub
         cnLF = New OleDb.OleDbConnection(LFdbConnectionString)
         cnLF.Open()
 
@@ -39,6 +41,7 @@ Module mod18_GenLANDFIRE
     End Function
 
     Public Sub GenLANDFIRE_1Plot(cn As OleDb.OleDbConnection, cnLF As OleDb.OleDbConnection, controller As Core.UI.IModuleController, aplot As Business.Valsavik.Inventory.IPlot, CurrentMeasurementYear As Integer, ResCode As String, ByRef report As VALSAVIKTextReport)
+        If cnLF Is Nothing Then Exit Sub ' no target database: the file dialog was cancelled
 
 #Region "Declarations"
         Dim LFTableName As String
@@ -122,6 +125,7 @@ Module mod18_GenLANDFIRE
     End Sub   'GenLANDFIRE_1Plot
 
     Public Sub GenLANDFIRE_2Tree(cn As OleDb.OleDbConnection, cnLF As OleDb.OleDbConnection, controller As Core.UI.IModuleController, aplot As Business.Valsavik.Inventory.IPlot, atree As Business.Valsavik.Inventory.ITree, CurrentMeasurementYear As Integer, ResCode As String, ByRef report As VALSAVIKTextReport)
+        If cnLF Is Nothing Then Exit Sub ' no target database: the file dialog was cancelled
 
 #Region "Declarations"
         Dim LFTableName As String
@@ -168,9 +172,9 @@ Module mod18_GenLANDFIRE
                 If LFFieldNumber = "ReservationCode" Then
                     čThisField = čThisField & Replace(ResCode, "'", "''")
                 Else
-                    čThisField = čThisField & "Null"
+                    čThisField = "Null"
                 End If
-                If UCase(LFTableName) = "TEXT" Then
+                If UCase(LFTableName) = "TEXT" AndAlso LFFieldNumber = "ReservationCode" Then
                     čThisField = čThisField + "'"
                 End If
             End If
@@ -202,6 +206,7 @@ Module mod18_GenLANDFIRE
 
 
     Public Sub GenLANDFIRE_3Seedlings(cn As OleDb.OleDbConnection, cnLF As OleDb.OleDbConnection, controller As Core.UI.IModuleController, aplot As Business.Valsavik.Inventory.IPlot, CurrentRegen As Business.Valsavik.Inventory.IRegen, CurrentMeasurementYear As Integer, ResCode As String, ByRef report As VALSAVIKTextReport)
+        If cnLF Is Nothing Then Exit Sub ' no target database: the file dialog was cancelled
 
 #Region "Declarations"
         Dim LFTableName As String
@@ -252,7 +257,7 @@ Module mod18_GenLANDFIRE
                 Else
                     čThisField = "Null"
                 End If
-                If UCase(LFTableName) = "TEXT" Then
+                If UCase(LFTableName) = "TEXT" AndAlso LFFieldNumber = "ReservationCode" Then
                     čThisField = čThisField + "'"
                 End If
             End If
@@ -276,6 +281,7 @@ Module mod18_GenLANDFIRE
 
     End Sub
     Public Sub GenLANDFIRE_4Saplings(cn As OleDb.OleDbConnection, cnLF As OleDb.OleDbConnection, controller As Core.UI.IModuleController, aplot As Business.Valsavik.Inventory.IPlot, CurrentRegen As Business.Valsavik.Inventory.IRegen, CurrentMeasurementYear As Integer, ResCode As String, ByRef report As VALSAVIKTextReport)
+        If cnLF Is Nothing Then Exit Sub ' no target database: the file dialog was cancelled
 
 #Region "Declarations"
         Dim LFTableName As String
@@ -327,7 +333,7 @@ Module mod18_GenLANDFIRE
                 Else
                     čThisField = "Null"
                 End If
-                If UCase(LFTableName) = "TEXT" Then
+                If UCase(LFTableName) = "TEXT" AndAlso LFFieldNumber = "ReservationCode" Then
                     čThisField = čThisField + "'"
                 End If
             End If
@@ -496,7 +502,7 @@ Module mod18_GenLANDFIRE
                     Case "UTMZone"
                         CFIValue = aplot.UTMZone.ToString
                     Case Else
-                        MsgBox("CfIFieldName does not exist in project:" & CFIFieldName) : Stop 'to debug problem & add to code, otherwise tool will finish but the "null" value will be incorrect.
+                        MsgBox("CfIFieldName does not exist in project:" & CFIFieldName) : If System.Diagnostics.Debugger.IsAttached Then Stop 'to debug problem & add to code, otherwise tool will finish but the "null" value will be incorrect.
                 End Select
 
             ElseIf CFITableName = "PlotMeasurements" Or CFITableName = "PlotCustomMeasurements" Then
@@ -514,7 +520,6 @@ Module mod18_GenLANDFIRE
                         Else
                             Exit Sub
                         End If
-                        CFIValue = ThisMeasurement.ToString
                     Else
                         ' For example, text ab'c becomes 'ab''c'. Doubling the quote keeps it
                         ' inside the SQL literal.
@@ -527,8 +532,8 @@ Module mod18_GenLANDFIRE
                         Else
                             ' CInt is used only for the -1 sentinel test, and the original string
                             ' is written unquoted. "12.7" is compared as 13 but written as 12.7.
-                            ' Empty or non-numeric text throws.
-                            If CInt(aplot.Measurements(ThisMeasurement)(CFIFieldName)) <> -1 Then
+                            ' Empty text becomes Null; other non-numeric text throws.
+                            If Not String.IsNullOrEmpty(aplot.Measurements(ThisMeasurement)(CFIFieldName)) AndAlso CInt(aplot.Measurements(ThisMeasurement)(CFIFieldName)) <> -1 Then
                                 CFIValue = aplot.Measurements(ThisMeasurement)(CFIFieldName)
                             Else
                                 CFIValue = "Null"
@@ -569,7 +574,7 @@ Module mod18_GenLANDFIRE
                     Case "SpeciesCode"
                         CFIValue = atree.SpeciesCode.ToString
                     Case Else
-                        MsgBox("CfIFieldName does not exist in project:" & CFIFieldName) : Stop 'to debug problem & add to code, otherwise tool will finish but the "null" value will be incorrect.
+                        MsgBox("CfIFieldName does not exist in project:" & CFIFieldName) : If System.Diagnostics.Debugger.IsAttached Then Stop 'to debug problem & add to code, otherwise tool will finish but the "null" value will be incorrect.
                 End Select
 
             ElseIf CFITableName = "TreeMeasurements" Or CFITableName = "TreeCustomMeasurements" Then
@@ -583,14 +588,14 @@ Module mod18_GenLANDFIRE
                     Else
                         ' Here any negative value becomes Null, not just -1: "-2" gives Null,
                         ' while "0" is written as 0.
-                        If CInt(atree.Measurements(ThisMeasurement)(CFIFieldName)) >= 0 Then
+                        If Not String.IsNullOrEmpty(atree.Measurements(ThisMeasurement)(CFIFieldName)) AndAlso CInt(atree.Measurements(ThisMeasurement)(CFIFieldName)) >= 0 Then
                             CFIValue = atree.Measurements(ThisMeasurement)(CFIFieldName)
                         Else
                             CFIValue = "Null"
                         End If
                     End If
                 Else
-                    MsgBox("CfIFieldName does not exist in project:" & CFIFieldName) : Stop 'to debug problem & add to code, otherwise tool will finish but the "null" value will be incorrect.
+                    MsgBox("CfIFieldName does not exist in project:" & CFIFieldName) : If System.Diagnostics.Debugger.IsAttached Then Stop 'to debug problem & add to code, otherwise tool will finish but the "null" value will be incorrect.
                 End If
 
             ElseIf CFITableName = "TreeCalculations" Then
@@ -602,8 +607,8 @@ Module mod18_GenLANDFIRE
                             CFIValue = "Null"
                         End If
                     Else
-                        If CFIFieldName <> "PerAcreExpanison" Then 'Value was not -1 for all fields, but the PerAcreExpansion field.
-                            If CInt(atree.CalculatedPeriods(ThisMeasurement)(CFIFieldName)) <> -1 Then
+                        If CFIFieldName <> "PerAcreExpansion" Then 'Value was not -1 for all fields, but the PerAcreExpansion field.
+                            If Not String.IsNullOrEmpty(atree.CalculatedPeriods(ThisMeasurement)(CFIFieldName)) AndAlso CInt(atree.CalculatedPeriods(ThisMeasurement)(CFIFieldName)) <> -1 Then
                                 CFIValue = atree.CalculatedPeriods(ThisMeasurement)(CFIFieldName)
                             Else
                                 CFIValue = "Null"
@@ -613,7 +618,7 @@ Module mod18_GenLANDFIRE
                         End If
                     End If
                 Else
-                    MsgBox("CfIFieldName does not exist in project:" & CFIFieldName) : Stop 'to debug problem & add to code, otherwise tool will finish but the "null" value will be incorrect.
+                    MsgBox("CfIFieldName does not exist in project:" & CFIFieldName) : If System.Diagnostics.Debugger.IsAttached Then Stop 'to debug problem & add to code, otherwise tool will finish but the "null" value will be incorrect.
                 End If
             Else    '(CFITableName <> "Override value")
                 If UCase(LANDFIREFieldDataType) = "TEXT" Then
@@ -697,7 +702,7 @@ Module mod18_GenLANDFIRE
                         End If
                     End If
                 Else
-                    MsgBox("CfIFieldName does not exist in project:" & CFIFieldName) : Stop 'to debug problem & add to code, otherwise tool will finish but the "null" value will be incorrect.
+                    MsgBox("CfIFieldName does not exist in project:" & CFIFieldName) : If System.Diagnostics.Debugger.IsAttached Then Stop 'to debug problem & add to code, otherwise tool will finish but the "null" value will be incorrect.
                 End If ' not exist
             Else  '(CFITableName <> "Override value")
                 If UCase(LANDFIREFieldDataType) = "TEXT" Then
@@ -742,6 +747,7 @@ Module mod18_GenLANDFIRE
     ''' one row per code of each mapped column.
     ''' </summary>
     Public Sub LoadLANDFIRECodes(cn As OleDb.OleDbConnection, controller As Core.UI.IModuleController, ResCode As String, cnLF As OleDb.OleDbConnection, ByRef report As VALSAVIKTextReport)
+        If cnLF Is Nothing Then Exit Sub ' no target database: the file dialog was cancelled
 
 #Region "Declarations"
         Dim LFTableName As String
