@@ -59,6 +59,9 @@ Public Module mod19_PopulateDefect
 
             ' JUMS measurements use year before.. that is the last full growing season before the measurement
 
+            ' A measurement without a date is skipped: its row and ToumeyYear stay as they are.
+            If msrMonth = -1 Then Continue For
+
             ' Check if measurement was before June 1, use year before as last growing season
             If (msrMonth <= 5) Then
                 tYear = msrYear - 1
@@ -67,14 +70,14 @@ Public Module mod19_PopulateDefect
             End If
 
             ' get growth
-            If j > 1 Then
-                ' This is the years since the season stored here last time. For example, 2014 -
-                ' 2009 = 5. ToumeyYear only advances in this branch.
+            If j > 0 AndAlso ToumeyYear > 0 Then
+                ' This is the years since the last dated measurement's season. For example,
+                ' 2014 - 2009 = 5. ToumeyYear advances on every dated measurement.
                 tMonth = tYear - ToumeyYear
-                ToumeyYear = tYear
             Else
                 tMonth = 0
             End If
+            ToumeyYear = tYear
 
             Using cmdx As OleDbCommand = cn.CreateCommand
                 ' Rows change only when both periods already hold a LastGrowingSeason, so this
@@ -83,13 +86,14 @@ Public Module mod19_PopulateDefect
                       & tMonth.ToString & ",    PlotMeasurements_1.LastGrowingSeason = " _
                       & tYear.ToString & " WHERE PlotMeasurements.PeriodNumber=" _
                       & j.ToString & " AND       PlotMeasurements_1.PeriodNumber=" _
-                      & (j + 1).ToString & "  AND       PlotMeasurements.LastGrowingSeason Is Not Null AND PlotMeasurements_1.LastGrowingSeason Is Not Null" & ";"
+                      & (j + 1).ToString & "  AND       PlotMeasurements.LastGrowingSeason Is Not Null AND PlotMeasurements_1.LastGrowingSeason Is Not Null AND Plots.PlotNumber = ?" & ";"
 
                 ' Any failure is caught and discarded, so the remaining periods are still
                 ' processed.
                 Try
                     With cmdx
                         .CommandText = qry
+                        .Parameters.AddWithValue("?", plotnum)
                         .ExecuteNonQuery()
                     End With
                 Catch ex As Exception
