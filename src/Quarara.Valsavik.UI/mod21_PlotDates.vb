@@ -36,9 +36,9 @@ Public Module mod21_PlotDates
                 ' Dates from January to April count toward the previous year. For example, 10 Mar
                 ' 2015 gives 2014 and 1 Jun 2015 gives 2015.
                 If Month(CDate(dtMeas(intMeasIdx))) < 5 Then intMeas(intMeasIdx) = Year(CDate(dtMeas(intMeasIdx))) - 1 Else intMeas(intMeasIdx) = Year(CDate(dtMeas(intMeasIdx)))
-                ' Indexes 0 and 1 always get an interval of 0. For years 2004, 2009 and 2014 the
-                ' intervals are 0, 0 and 5.
-                If intMeasIdx > 1 Then intInterval(intMeasIdx) = CInt(intMeas(intMeasIdx)) - CInt(intMeas(intMeasIdx - 1)) Else intInterval(intMeasIdx) = 0
+                ' Index 0 always gets an interval of 0. For years 2004, 2009 and 2014 the
+                ' intervals are 0, 5 and 5.
+                If intMeasIdx > 0 Then intInterval(intMeasIdx) = CInt(intMeas(intMeasIdx)) - CInt(intMeas(intMeasIdx - 1)) Else intInterval(intMeasIdx) = 0
             Else
                 intMeas(intMeasIdx) = 0
                 intInterval(intMeasIdx) = 0
