@@ -28,8 +28,8 @@ Public Module mod90_ErrorCheckData
         Dim strCheck1Val, strCheck2Val As String
         Dim blnValuesValid1, blnValuesValid2 As Boolean
 
-        ' These two values are set only here, not once per rule. A rule whose table matches
-        ' neither branch, or whose field is absent, reuses the previous rule's value.
+        ' These two values are cleared again for each rule. A rule whose table matches
+        ' neither branch, or whose field is absent, has an empty value.
         strCheck1Val = Nothing
         strCheck2Val = Nothing
 
@@ -59,6 +59,8 @@ Public Module mod90_ErrorCheckData
                     ' With no enabled rules, the report is left untouched.
                     If reader.HasRows Then
                         Do While reader.Read()
+                            strCheck1Val = String.Empty
+                            strCheck2Val = String.Empty
                             ' Check the Error Number 
 
                             If Not String.IsNullOrEmpty(reader("Error_Number").ToString) Then
@@ -135,7 +137,7 @@ Public Module mod90_ErrorCheckData
 
                             ' get the first data value
                             If UCase(strCheck1Table) = "TBLTREE" Then
-                                Dim strField = atree.Measurements.Item(intCurrentMeas).Item("Field_Name")
+                                Dim strField = strCheckField1
                                 Select Case strField
                                     Case "Tree_Number"
                                         strCheck1Val = atree.TreeNumber.ToString
@@ -153,7 +155,7 @@ Public Module mod90_ErrorCheckData
                                 'check the second value
                             End If
                             If UCase(strCheck2Table) = "TBLTREE" Then
-                                Dim sfield = atree.Measurements.Item(intCurrentMeas).Item("Field_Name")
+                                Dim sfield = strCheck2Field
                                 Select Case sfield
                                     Case "Tree_Number"
                                         strCheck2Val = atree.TreeNumber.ToString
@@ -193,10 +195,12 @@ Public Module mod90_ErrorCheckData
     End Sub
 
     ''' <summary>
-    ''' Each operator compares FieldValue with strCheckValues as strings.
+    ''' Each operator compares FieldValue with strCheckValues as strings, except that the ordering
+    ''' operators compare numbers when both values are numeric.
     ''' </summary>
     Public Sub CheckValue(ByVal atree As Quarara.Business.Valsavik.Inventory.ITree, ByVal FieldValue As String, ByVal strTableName As String, ByVal strFieldName As String, ByVal strCheckOperand As String, ByVal strCheckValues As String, ByRef blnCheckTrue As Boolean)
 
+        Dim blnNumeric As Boolean = IsNumeric(FieldValue) AndAlso IsNumeric(strCheckValues)
         Select Case strCheckOperand
             Case "EqualTo", "EQ"
                 If FieldValue = strCheckValues Then
@@ -211,25 +215,25 @@ Public Module mod90_ErrorCheckData
                     blnCheckTrue = False
                 End If
             Case "GreaterThan", "GT"
-                If FieldValue > strCheckValues Then
+                If If(blnNumeric, CDbl(FieldValue) > CDbl(strCheckValues), FieldValue > strCheckValues) Then
                     blnCheckTrue = True
                 Else
                     blnCheckTrue = False
                 End If
             Case "LessThan", "LT"
-                If FieldValue < strCheckValues Then
+                If If(blnNumeric, CDbl(FieldValue) < CDbl(strCheckValues), FieldValue < strCheckValues) Then
                     blnCheckTrue = True
                 Else
                     blnCheckTrue = False
                 End If
             Case "GreaterThanOrEqualTo", "GE"
-                If FieldValue >= strCheckValues Then
+                If If(blnNumeric, CDbl(FieldValue) >= CDbl(strCheckValues), FieldValue >= strCheckValues) Then
                     blnCheckTrue = True
                 Else
                     blnCheckTrue = False
                 End If
             Case "LessThanOrEqualTo", "LE"
-                If FieldValue <= strCheckValues Then
+                If If(blnNumeric, CDbl(FieldValue) <= CDbl(strCheckValues), FieldValue <= strCheckValues) Then
                     blnCheckTrue = True
                 Else
                     blnCheckTrue = False
@@ -259,10 +263,9 @@ Public Module mod90_ErrorCheckData
                         Exit For
                     End If
                 Next
-            ' An unrecognised comparator, including the "XX" placeholder, assigns nothing. The
-            ' flag keeps the caller's value, and because the caller declares it outside the loop,
-            ' that can be the previous rule's result.
+            ' An unrecognised comparator, including the "XX" placeholder, sets the flag to False.
             Case Else
+                blnCheckTrue = False
 
         End Select
 
