@@ -155,7 +155,7 @@ Public Module mod91_ProcessRegressions
                                 ' With current period 3, a stored 2 gives 1, while a stored 5, a
                                 ' negative number or a null all give 2 (the current period).
                                 inttestPeriod = reader("CheckPeriodNumber")
-                                If inttestPeriod < 0 Then
+                                If inttestPeriod < 1 Then
                                     inttestPeriod = CType(controller, VALSAVIKController).CFIProject.Periods.CurrentMeasurementPeriod.Number - 1
                                 ElseIf inttestPeriod > CType(controller, VALSAVIKController).CFIProject.Periods.CurrentMeasurementPeriod.Number Then
                                     inttestPeriod = CType(controller, VALSAVIKController).CFIProject.Periods.CurrentMeasurementPeriod.Number - 1
