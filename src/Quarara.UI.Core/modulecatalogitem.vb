@@ -102,6 +102,7 @@ Public Class ModuleCatalogItem
     ''' </summary>
     Public Sub New(ByVal file As String)
         _ID = file
+        SetOrig()
     End Sub
 
 #End Region
@@ -247,7 +248,7 @@ Public Class ModuleCatalogItem
         Dim result As Boolean = False
         Using cm As DbCommand = cn.CreateCommand
             cm.CommandType = CommandType.Text
-            cm.CommandText = "SELECT ID FROM Modules WHERE Modules=[ModuleID]"
+            cm.CommandText = "SELECT ID FROM Modules WHERE ID=@ModuleID"
             Dim paramModules As DbParameter = cm.CreateParameter
             paramModules.DbType = DbType.String
             paramModules.ParameterName = "ModuleID"
