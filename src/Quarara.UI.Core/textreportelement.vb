@@ -73,7 +73,7 @@ Public Class TextReportElement
     Public Overridable Function GetNumberOfLines() As Integer
         ' Counts the NewLine separators in the built text, not the lines. "a" + NewLine + "b"
         ' splits into 2 parts and returns 1, and text with no line break returns 0.
-        Dim s As String() = Me.ToString.Split(New String() {Environment.NewLine}, StringSplitOptions.None)
+        Dim s As String() = If(Me.ToString, String.Empty).Split(New String() {Environment.NewLine}, StringSplitOptions.None)
         Return s.Count - 1
     End Function
 
