@@ -110,6 +110,7 @@ Public Class ConnectionEditPresenter
                 _ProjNavItem.DataStoreConnectionString = opendbfile.FileName
             End If
         End If
+        opendbfile.Dispose()
     End Sub
 
     Friend Sub OnTestConnectionButtonClicked()
@@ -119,12 +120,12 @@ Public Class ConnectionEditPresenter
 
         If Not (String.IsNullOrEmpty(_ProjNavItem.NetProvider)) Then
             If Not (String.IsNullOrEmpty(_View.DatabaseFilePath.Text)) Then
-                factory = DbProviderFactories.GetFactory(_ProjNavItem.NetProvider)
-                connection = factory.CreateConnection
-                ' The test uses the item's connection string. The textbox is only checked for
-                ' being non-empty.
-                connection.ConnectionString = _ProjNavItem.DataStoreConnectionString
                 Try
+                    factory = DbProviderFactories.GetFactory(_ProjNavItem.NetProvider)
+                    connection = factory.CreateConnection
+                    ' The test uses the item's connection string. The textbox is only checked for
+                    ' being non-empty.
+                    connection.ConnectionString = _ProjNavItem.DataStoreConnectionString
                     connection.Open()
                     MessageBox.Show("Test connection  succeeded.", _
                                     "Connection Test", _
