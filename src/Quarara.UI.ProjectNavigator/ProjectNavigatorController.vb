@@ -114,6 +114,7 @@ Public Class ProjectNavigatorController
         End If
         ' Detached after ShowDialog returns, because the form has closed by then.
         RemoveHandler newprojhost.FormClosing, AddressOf ConnectionEditFormClosing
+        newprojhost.Dispose()
     End Sub
 
     Public Sub ShowModifyExistingProject(ByVal projectnavitem As ProjectNavigatorItem)
@@ -135,6 +136,7 @@ Public Class ProjectNavigatorController
                 ProjectNavigator.RefreshTree(ControllerProjectList)
             End If
             RemoveHandler modifyprojhost.FormClosing, AddressOf ConnectionEditFormClosing
+            modifyprojhost.Dispose()
         End If
     End Sub
 
