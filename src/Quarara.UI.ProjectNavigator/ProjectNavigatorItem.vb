@@ -17,6 +17,10 @@ Public Class ProjectNavigatorItem
   ' Class member variables
   ' =================================================================
   Private _ID As String = String.Empty
+  ''' <summary>
+  ''' The ID under which the row is currently stored in the central Projects table.
+  ''' </summary>
+  Private _originalID As String = String.Empty
   Private _AppModule As String = String.Empty
   Private _NetProvider As String = String.Empty
   Private _DataStoreConnectionString As String = String.Empty
@@ -339,6 +343,7 @@ Public Class ProjectNavigatorItem
       If Not .IsDBNull(.GetOrdinal("DataStoreConnectionString")) Then _DataStoreConnectionString = .GetString(.GetOrdinal("DataStoreConnectionString"))
       If Not .IsDBNull(.GetOrdinal("ErrorCheckingModule")) Then _ErrorCheckingModule = .GetString(.GetOrdinal("ErrorCheckingModule"))
     End With
+    _originalID = _ID
 
     CheckConnection()
     ' CanConnect runs CheckConnection again, so a reachable store is opened twice before its
@@ -418,9 +423,15 @@ Public Class ProjectNavigatorItem
         cm.CommandType = CommandType.Text
 
         Dim s1 As String = "UPDATE Projects"
-        Dim s2 As String = "SET AppModule = @AppModule, NetProvider = @NetProvider, DataStoreConnectionString = @DataStoreConnectionString, ErrorCheckingModule = @ErrorCheckingModule"
-        Dim s3 As String = "WHERE (Projects.ID = @ID)"
+        Dim s2 As String = "SET ID = @ID, AppModule = @AppModule, NetProvider = @NetProvider, DataStoreConnectionString = @DataStoreConnectionString, ErrorCheckingModule = @ErrorCheckingModule"
+        Dim s3 As String = "WHERE (Projects.ID = @OriginalID)"
         cm.CommandText = String.Format("{0} {1} {2}", s1, s2, s3)
+
+        Dim p As DbParameter = cm.CreateParameter
+        p.ParameterName = "@OriginalID"
+        p.DbType = DbType.String
+        p.Value = _originalID
+        cm.Parameters.Add(p)
 
         DoInsertUpdate(cm)
 
@@ -473,6 +484,7 @@ Public Class ProjectNavigatorItem
 
     _isDirty = False
     _isNew = False
+    _originalID = _ID
 
   End Sub
 
