@@ -82,7 +82,7 @@ Public Class ProjectNavigatorView
 
     Private Sub ProjectNavigatorTreeView_KeyUp(sender As Object, e As KeyEventArgs) Handles ProjectNavigatorTreeView.KeyUp
         ' Check if the key pressed was Return, then give this event the same 'treatment' as tree view node event
-        If e.KeyCode = Keys.Return Then
+        If e.KeyCode = Keys.Return AndAlso ProjectNavigatorTreeView.SelectedNode IsNot Nothing Then
             ' This needs a selected node. Folder nodes carry no Tag, so the presenter receives
             ' Nothing for them.
             Dim projectNode As ProjectNavigatorItem = CType(ProjectNavigatorTreeView.SelectedNode.Tag, ProjectNavigatorItem)
@@ -97,6 +97,8 @@ Public Class ProjectNavigatorView
         Dim projectNode As ProjectNavigatorItem = CType(e.Node.Tag, ProjectNavigatorItem)
         If e.Button = Windows.Forms.MouseButtons.Left Then
             ViewPresenter.OnProjectNavigatorTreeViewNodeLeftClicked(projectNode)
+        ElseIf e.Button = Windows.Forms.MouseButtons.Right Then
+            ProjectNavigatorTreeView.SelectedNode = e.Node
         End If
     End Sub
 
@@ -112,8 +114,8 @@ Public Class ProjectNavigatorView
             Dim command As RemoveProjectCommand = CType(CType(sender, ToolStripButton).Tag, RemoveProjectCommand)
             ' Is there anything selected?
             Dim selectedProject As ProjectNavigatorItem
-            ' Any exception in this block shows the same selection message, including one from the
-            ' presenter. That covers no selection, a folder node and a presenter failure.
+            ' With no node or a folder node selected, an exception here shows the selection
+            ' message; any other failure shows its own message.
             Try
                 ' Is the selected item a connected project?
                 selectedProject = CType(ProjectNavigatorTreeView.SelectedNode.Tag, ProjectNavigatorItem)
@@ -130,8 +132,12 @@ Public Class ProjectNavigatorView
                     ViewPresenter.OnProjectNavigatorToolstripItemChosen(command)
                 End If
             Catch ex As Exception
-                ' If not then we want to tell the user they must select something to remove
-                MessageBox.Show("Must select a project to remove", "Project Removal: Error")
+                If ProjectNavigatorTreeView.SelectedNode Is Nothing OrElse ProjectNavigatorTreeView.SelectedNode.Tag Is Nothing Then
+                    ' If not then we want to tell the user they must select something to remove
+                    MessageBox.Show("Must select a project to remove", "Project Removal: Error")
+                Else
+                    MessageBox.Show(ex.Message, "Project Removal: Error")
+                End If
 
             End Try
         Else
@@ -147,10 +153,13 @@ Public Class ProjectNavigatorView
         ' ProjectNavigator does not need to know anything about how to display the different
         ' containers.  Simply raise an event that a ToolStrip button was clicked.  Shell code will
         ' handle this event and know what to call to display a container.
-        Dim selectedProject As ProjectNavigatorItem = CType(ProjectNavigatorTreeView.SelectedNode.Tag, ProjectNavigatorItem)
+        Dim selectedProject As ProjectNavigatorItem = Nothing
+        If ProjectNavigatorTreeView.SelectedNode IsNot Nothing Then
+            selectedProject = CType(ProjectNavigatorTreeView.SelectedNode.Tag, ProjectNavigatorItem)
+        End If
 
-        ' The project comes from SelectedNode. A right-click alone does not change the TreeView
-        ' selection, so this is the last selected node, which may be a folder with a Nothing Tag.
+        ' The project comes from SelectedNode. A right-click on a node selects it, so this is the
+        ' right-clicked node, which may be a folder with a Nothing Tag.
         If TypeOf (CType(sender, ToolStripMenuItem).Tag) Is ModifyProjectNodeCommand Then
             Dim command As ModifyProjectNodeCommand = CType(CType(sender, ToolStripMenuItem).Tag, ModifyProjectNodeCommand)
             ' stick the project from the node that was righ clicked
@@ -161,7 +170,9 @@ Public Class ProjectNavigatorView
         ElseIf TypeOf (CType(sender, ToolStripMenuItem).Tag) Is RemoveProjectCommand Then
             Dim command As RemoveProjectCommand = CType(CType(sender, ToolStripMenuItem).Tag, RemoveProjectCommand)
 
-            If Not selectedProject.CanConnect Then
+            If selectedProject Is Nothing Then
+                MessageBox.Show("Must select a project to remove", "Project Removal: Error")
+            ElseIf Not selectedProject.CanConnect Then
                 ViewPresenter.RemoveBrokenLink _
                 (CType(ProjectNavigatorTreeView.SelectedNode.Tag, ProjectNavigatorItem))
                 ProjectNavigatorTreeView.SelectedNode.Remove()
@@ -193,6 +204,7 @@ Public Class ProjectNavigatorView
             ' BeginUpdate suppresses repainting while nodes are added and must be matched by the
             ' EndUpdate below.
             .BeginUpdate()
+            Try
             .Nodes.Clear()
 
             ' assign some images to the folders 
@@ -289,7 +301,9 @@ Public Class ProjectNavigatorView
             ProjectNavigatorTreeView.Sort()
             ' Only the root is expanded, leaving regions visible but collapsed.
             prntNode.Expand()
+            Finally
             ProjectNavigatorTreeView.EndUpdate()
+            End Try
 
         End With
 
@@ -341,9 +355,8 @@ Public Class ProjectNavigatorView
         lnkNode.ToolTipText = tbServerName
 
 
-        ' Here the CFI icon depends on the name being exactly "CFI", case-sensitive, while the
-        ' fill uses ProjectTypeID.
-        If project.ProjectName.Equals("CFI") Then
+        ' Here the CFI icon depends on ProjectTypeID, as in the fill.
+        If project.ProjectTypeID.Equals(1) Then
             ' Later if need to trap for the master project need to make this cfimaster
             lnkNode.ImageKey = "TreeCFIProject"
             lnkNode.SelectedImageKey = "TreeCFIProject"
