@@ -48,6 +48,7 @@ Public Class AppOptionsPanelPresenter
         If Form.DialogResult = System.Windows.Forms.DialogResult.Cancel Then
             Controller.RegisteredAppModuleCatalog.Remove(appModule)
         End If
+        Form.Dispose()
         _View.FillPlugInListView(Controller.RegisteredAppModuleCatalog)
 
     End Sub
@@ -75,6 +76,7 @@ Public Class AppOptionsPanelPresenter
             ' Reset to undo them.
             appModule.Reset()
         End If
+        Form.Dispose()
         _View.FillPlugInListView(Controller.RegisteredAppModuleCatalog)
 
     End Sub
