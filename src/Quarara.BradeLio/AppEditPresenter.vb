@@ -27,6 +27,12 @@ Public Class AppEditPresenter
         ' The binding replaces the designer's type with this instance, so edits write straight
         ' into the module.
         PresenterView.ModuleCatalogItemBindingSource.DataSource = PresenterAppModule
+        AddHandler PresenterView.Disposed, AddressOf OnViewDisposed
+    End Sub
+
+    Private Sub OnViewDisposed(sender As Object, e As System.EventArgs)
+        ' Clearing the WithEvents field detaches OnPropertyChanged from the module.
+        PresenterAppModule = Nothing
     End Sub
 
     ''' <summary>

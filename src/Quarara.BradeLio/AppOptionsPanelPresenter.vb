@@ -71,6 +71,7 @@ Public Class AppOptionsPanelPresenter
         Else
             appModule.SetOrig()
         End If
+        dia.Dispose()
         PresenterView.FillPlugInListView(CType(Controller, QuararaApplicationController).ModuleLibrary)
 
     End Sub
@@ -102,6 +103,7 @@ Public Class AppOptionsPanelPresenter
             appModule.SetOrig()
             If Not PresenterModuleCatalog.Contains(appModule) Then PresenterModuleCatalog.Add(appModule)
         End If
+        dia.Dispose()
 
 
         ' Refilled on both results so the list shows the kept values.
