@@ -36,7 +36,7 @@ Public Class AppOptionsPanel : Inherits Quarara.Controls.OptionsWindow.OptionsPa
     End Sub
 
     Public Sub AddButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddButton.Click
-        Dim BrowseDialog As New OpenFileDialog
+        Using BrowseDialog As New OpenFileDialog
 
         If BrowseDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
 
@@ -47,6 +47,7 @@ Public Class AppOptionsPanel : Inherits Quarara.Controls.OptionsWindow.OptionsPa
             _Presenter.OnAddButtonClick(FileName(0))
 
         End If
+        End Using
 
     End Sub
 
