@@ -143,7 +143,7 @@ Public Class QuararaApplicationContext
 
         ' The title falls back to the assembly name without its extension when ProductName is
         ' empty.
-        Dim aboutDialog As New AboutBox()
+        Using aboutDialog As New AboutBox()
         Dim applicationName As String
         If My.Application.Info.ProductName = "" Then
             applicationName = System.IO.Path.GetFileNameWithoutExtension(My.Application.Info.AssemblyName)
@@ -168,6 +168,7 @@ Public Class QuararaApplicationContext
             .ModuleList = modList
             .ShowDialog()
         End With
+        End Using
     End Sub
 
     Public Sub ShowAbout()
