@@ -6,6 +6,7 @@ Public Class ConnectionEditPresenter
 
     Private WithEvents _View As ConnectionEditView = Nothing
     Private WithEvents _ProjNavItem As ProjectNavigatorItem = Nothing
+    Private _OriginalConnectionString As String = Nothing
 
 
     ''' <summary>
@@ -22,6 +23,7 @@ Public Class ConnectionEditPresenter
         MyBase.New(controller)
         _View = view
         _ProjNavItem = aprojnavitem
+        _OriginalConnectionString = aprojnavitem.DataStoreConnectionString
         ' New items default to OLE DB, so the Access label that SetupView shows matches the
         ' provider used for testing.
         If (aprojnavitem.IsNew) Then
@@ -70,6 +72,7 @@ Public Class ConnectionEditPresenter
     End Sub
 
     Friend Sub OnCancelButtonClicked()
+        _ProjNavItem.DataStoreConnectionString = _OriginalConnectionString
         _View.CloseView()
     End Sub
 
@@ -109,12 +112,12 @@ Public Class ConnectionEditPresenter
         If Not String.IsNullOrEmpty(_ProjNavItem.NetProvider) Then
             If Not String.IsNullOrEmpty(_View.DatabaseFilePath.Text) Then
                 DB = DbProviderFactories.GetFactory(_ProjNavItem.NetProvider).CreateConnection
-                ' The test uses the connection string stored on the item, not the text box, so it
-                ' checks whatever the browse or text-change handlers last stored.
-                DB.ConnectionString = _ProjNavItem.DataStoreConnectionString
                 ' Disposing closes the connection after the test, whether Open succeeded or threw.
                 Using DB
                     Try
+                        ' The test uses the connection string stored on the item, not the text box, so it
+                        ' checks whatever the browse or text-change handlers last stored.
+                        DB.ConnectionString = _ProjNavItem.DataStoreConnectionString
                         DB.Open()
                         MessageBox.Show("Test connection  succeeded.", "Connection Test", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Catch ex As Exception
