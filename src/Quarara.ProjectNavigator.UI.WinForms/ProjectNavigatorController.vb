@@ -139,6 +139,7 @@ Public Class ProjectNavigatorController
             ControllerProjectList.Remove(pni)
         End If
         RemoveHandler connectionEditForm.FormClosing, AddressOf ConnectionEditFormClosing
+        connectionEditForm.Dispose()
     End Sub
 
     Public Sub ShowModifyExistingProject(ByVal projectnavitem As ProjectNavigatorItem)
@@ -162,6 +163,7 @@ Public Class ProjectNavigatorController
                 Me.ProjectNavigator.RefreshTree(ControllerProjectList)
             End If
             RemoveHandler connectionEditForm.FormClosing, AddressOf ConnectionEditFormClosing
+            connectionEditForm.Dispose()
         End If
     End Sub
 
