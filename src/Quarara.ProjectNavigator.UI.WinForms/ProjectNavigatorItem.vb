@@ -524,8 +524,12 @@ Public Class ProjectNavigatorItem
             cn.Open()
             Using cm = cn.CreateCommand
                 cm.CommandType = CommandType.Text
-                cm.CommandText = "SELECT ProjectID FROM tblProjects WHERE ID=[ProjectID]"
-                cm.Parameters.Add(projectid)
+                cm.CommandText = "SELECT ID FROM Projects WHERE (Projects.ID = @ID)"
+                Dim param As Common.DbParameter = cm.CreateParameter
+                param.ParameterName = "@ID"
+                param.DbType = DbType.String
+                param.Value = projectid
+                cm.Parameters.Add(param)
                 Using dr As Common.DbDataReader = cm.ExecuteReader()
                     retval = dr.HasRows
                 End Using
