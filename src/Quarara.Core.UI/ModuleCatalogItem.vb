@@ -252,7 +252,7 @@ Public Class ModuleCatalogItem
 
         Using cm As DbCommand = cn.CreateCommand
             cm.CommandType = CommandType.Text
-            cm.CommandText = "SELECT ID FROM Modules WHERE Modules=[ModuleID]"
+            cm.CommandText = "SELECT ID FROM Modules WHERE        (Modules.ID = @ModuleID)"
 
             Dim p As DbParameter = cm.CreateParameter
             p.DbType = DbType.String
