@@ -15,7 +15,7 @@ Partial Public Class ViewBase
     'Controller und Presenter
     Public Overridable ReadOnly Property ModuleController As IModuleController Implements IView.ModuleController
         Get
-            Return ViewPresenter.ModuleController
+            Return If(ViewPresenter IsNot Nothing, ViewPresenter.ModuleController, ViewModuleController)
         End Get
     End Property
     ''' <summary>
@@ -86,7 +86,7 @@ Partial Public Class ViewBase
 
         Dim ThisId = GetIdValue()
         If obj IsNot Nothing AndAlso Me.GetType.Equals(obj.GetType) AndAlso ThisId IsNot Nothing Then
-            Return DirectCast(obj, ViewBase).GetIdValue().Equals(ThisId)
+            Return ThisId.Equals(DirectCast(obj, ViewBase).GetIdValue())
         Else
             Return False
         End If
