@@ -177,12 +177,13 @@ Partial Public Class WinFormsApplicationContext
   End Sub
 
   ''' <summary>
-  ''' This uses the field, not the SplashScreenManager property, so a manager must have been passed
-  ''' to the constructor or assigned before this is called.
+  ''' This uses the SplashScreenManager property, so a default manager is created when none was
+  ''' passed to the constructor or assigned; that manager still needs a SplashForm, or showing
+  ''' throws.
   ''' </summary>
   Public Overridable Sub ShowSplashScreen() Implements IApplicationContext.ShowSplashScreen
 
-    ContextSplashScreenManager.ShowSplashScreen()
+    SplashScreenManager.ShowSplashScreen()
 
   End Sub
 
@@ -233,7 +234,7 @@ Partial Public Class WinFormsApplicationContext
 
     End Get
     Set(value As IMainForm)
-      If Not (TypeOf value Is Form) Then ThrowMainFormPropertySetValueIsNotCastableToForm(value)
+      If value IsNot Nothing AndAlso Not (TypeOf value Is Form) Then ThrowMainFormPropertySetValueIsNotCastableToForm(value)
       MyBase.MainForm = CType(value, Form)
     End Set
   End Property
