@@ -460,18 +460,18 @@ Public Class AnalysisRun
                 cmd.CommandText = cmdText
                 cmd.ExecuteNonQuery()
 
-                cmdText = "delete rows from FVS_StandInit where groups like ?"
+                cmdText = "delete rows from FVS_StandInit where groups = ?"
                 cmd.CommandText = cmdText
                 cmd.Parameters.Clear()
-                ' The pattern is %name%, so any group whose name contains this one is cleared too.
-                ' For example Run_A also clears Run_AB.
-                cmd.Parameters.AddWithValue("groups", "%" & GroupNameinFVS & "%")
+                ' Only the group with exactly this name is cleared, so Run_A leaves Run_AB
+                ' alone.
+                cmd.Parameters.AddWithValue("groups", GroupNameinFVS)
                 cmd.ExecuteNonQuery()
 
-                cmdText = "delete rows from FVS_GroupAddFilesAndKeywords where groups like ?"
+                cmdText = "delete rows from FVS_GroupAddFilesAndKeywords where groups = ?"
                 cmd.CommandText = cmdText
                 cmd.Parameters.Clear()
-                cmd.Parameters.AddWithValue("groups", "%" & GroupNameinFVS & "%")
+                cmd.Parameters.AddWithValue("groups", GroupNameinFVS)
                 cmd.ExecuteNonQuery()
 
             End Using
@@ -480,7 +480,7 @@ Public Class AnalysisRun
 
         ' Plot numbers are written in the order of the period's plot list, not the order of
         ' actualPlotList. Each matching plot is written once, one per line.
-        Dim writer As New StreamWriter(runPath & "\CFIAnalysisRun.plt", False)
+        Using writer As New StreamWriter(runPath & "\CFIAnalysisRun.plt", False)
         Using Accesscmd As OleDb.OleDbCommand = cn.CreateCommand
             For Each pln As Inventory.IPlotNumberListItem In allPlotList
                 For Each runPlot As Guid In actualPlotList
@@ -506,7 +506,7 @@ Public Class AnalysisRun
                 Next
             Next
         End Using
-        writer.Close()
+        End Using
         If UCase(Mid(FVS, 1, 1)) = "Y" Then
             Using cmd As OleDb.OleDbCommand = cn.CreateCommand
 
@@ -543,7 +543,7 @@ Public Class AnalysisRun
     Public Sub ParameterWriter(perAcreExpansion As Double, runPath As String)
         Dim parentProject As ProjectManagement.IAnalysisProject = ProjectManagement.AnalysisProject.GetAnalysisProject(_Controller, ProjectID)
         Dim proj As ProjectManagement.Project = ProjectManagement.Project.GetProject(_Controller, ProjectID)
-        Dim writer As New StreamWriter(runPath & "\CFIAnalysisRun.txt", False)
+        Using writer As New StreamWriter(runPath & "\CFIAnalysisRun.txt", False)
 
         Dim periods As ProjectManagement.Periods = ProjectManagement.Periods.GetPeriodsForProject(_Controller, ProjectID)
         Dim numberMeasurementPeriods As Integer = periods.Count
@@ -586,7 +586,7 @@ Public Class AnalysisRun
             writer.WriteLine("Plot Acres          " & perAcreExpansion.ToString("F2"))
         End With
 
-        writer.Close()
+        End Using
     End Sub
 
     Public Sub AssignAnalysisRunSpecificationList(list As IAnalysisRunSpecifications)
