@@ -68,7 +68,7 @@ Namespace Analysis
 					Exit For
 				End If
 			Next
-			Remove(Found)
+			If Found IsNot Nothing Then Remove(Found)
 		End Sub
 		Friend Shadows Sub Remove(ByVal foundItem As IAnalysisRunSpecification)
 			' The item is kept so Update can delete its stored row.
