@@ -22,12 +22,15 @@ Namespace Analysis
 				retval = CStr(CallByName(plot, FieldName, CallType.Get))
 			ElseIf plot.GetType().GetProperty("Measurements") IsNot Nothing Then
 				Dim retDict As SortedDictionary(Of Integer, Dictionary(Of String, String)) = CType(CallByName(plot, "Measurements", CallType.Get), SortedDictionary(Of Integer, Dictionary(Of String, String)))
-				' A missing year or field throws KeyNotFoundException.
-				retval = retDict.Item(measurementYear).Item(FieldName)
+				' A missing year or field gives a false result.
+				Dim yearDict As Dictionary(Of String, String) = Nothing
+				If Not retDict.TryGetValue(measurementYear, yearDict) OrElse Not yearDict.TryGetValue(FieldName, retval) Then
+					Return False
+				End If
 			End If
 
 			' The comparison is exact and case-sensitive.
-			If retval.Equals(ValueSet) Then
+			If String.Equals(retval, ValueSet) Then
 				Return True
 			End If
 			Return False
