@@ -453,7 +453,7 @@ Partial Public Class Plot
             Update()
         End If
         ' The flags are cleared whichever branch ran. IsDirty then depends only on the period
-        ' snapshot, which Update refreshes and Insert leaves as it was.
+        ' snapshot, which Update and Insert refresh.
         _isDirty = False
         _isNew = False
         ' Else Not IsDirty - Do Nothing
@@ -598,6 +598,7 @@ Partial Public Class Plot
                 DoInsertUpdate(cm)
             End Using
             InsertPeriods(cn)
+            MakePeriodsSnapshot()
 
         End Using
     End Sub
