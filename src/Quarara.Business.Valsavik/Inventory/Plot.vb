@@ -717,6 +717,7 @@ Namespace Inventory
                 ' Period rows are written after the plot row, on the same connection, because they
                 ' refer to _PlotID and _PlotKey.
                 InsertPeriods(cn)
+                MakePeriodsSnapshot()
 
             End Using
 

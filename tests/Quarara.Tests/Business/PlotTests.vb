@@ -27,6 +27,10 @@ Public Class PlotTests
         Assert.That(saved.GetMeasurementForPeriod(Year1, "PlotMeasKey"), [Is].EqualTo("P000004-01"))
         Assert.That(saved.GetMeasurementForPeriod(Year1, "PlotStatus"), [Is].EqualTo("-1"))
         Assert.That(Facade.GetProjectPlots(SampleDatabase.SampleProjectID).Count, [Is].EqualTo(4))
+        ' A recorder upload saves the same new plot again for each further measurement line.
+        plot.ChangeMeasurement(Year1, "PlotStatus", "1")
+        plot.Save()
+        Assert.That(Facade.GetPlot(plot.PlotID).GetMeasurementForPeriod(Year1, "PlotStatus"), [Is].EqualTo("1"))
     End Sub
 
     <Test>
