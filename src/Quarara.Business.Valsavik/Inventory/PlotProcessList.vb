@@ -94,14 +94,19 @@ Namespace Inventory
             Me.ProcessConnection = New OleDbConnection(controller.DatabaseConnectionString)
             Me.ProcessConnection.Open()
 
-            'Start the Process List for the Manager
-            Using cmd As OleDbCommand = Me.ProcessConnection.CreateCommand
-                cmd.CommandType = CommandType.StoredProcedure
-                cmd.CommandText = "_prjVALSAVIK_GetProcessPlotList"
-                ' The reader outlives the Using block for the command and stays open on
-                ' ProcessConnection until Dispose closes it.
-                Me.ProcessList = cmd.ExecuteReader
-            End Using
+            Try
+                'Start the Process List for the Manager
+                Using cmd As OleDbCommand = Me.ProcessConnection.CreateCommand
+                    cmd.CommandType = CommandType.StoredProcedure
+                    cmd.CommandText = "_prjVALSAVIK_GetProcessPlotList"
+                    ' The reader outlives the Using block for the command and stays open on
+                    ' ProcessConnection until Dispose closes it.
+                    Me.ProcessList = cmd.ExecuteReader
+                End Using
+            Catch
+                Me.ProcessConnection.Close()
+                Throw
+            End Try
 
             ' Moves onto the first row now, so that NextItem always finds the reader already
             ' positioned on a row. With no rows, MoreRecords stays False.
@@ -120,15 +125,20 @@ Namespace Inventory
             Me.ProcessConnection = New OleDbConnection(controller.DatabaseConnectionString)
             Me.ProcessConnection.Open()
 
-            'Start the Process List for the Manager
-            Using cmd As OleDbCommand = Me.ProcessConnection.CreateCommand
-                cmd.CommandType = CommandType.StoredProcedure
-                cmd.CommandText = "_prjVALSAVIK_GetProcessPlotListKeyed"
-                ' OLE DB binds parameters by position, not by name, so the name here only labels
-                ' the single value.
-                cmd.Parameters.AddWithValue("PlotKey", plotKey)
-                Me.ProcessList = cmd.ExecuteReader
-            End Using
+            Try
+                'Start the Process List for the Manager
+                Using cmd As OleDbCommand = Me.ProcessConnection.CreateCommand
+                    cmd.CommandType = CommandType.StoredProcedure
+                    cmd.CommandText = "_prjVALSAVIK_GetProcessPlotListKeyed"
+                    ' OLE DB binds parameters by position, not by name, so the name here only labels
+                    ' the single value.
+                    cmd.Parameters.AddWithValue("PlotKey", plotKey)
+                    Me.ProcessList = cmd.ExecuteReader
+                End Using
+            Catch
+                Me.ProcessConnection.Close()
+                Throw
+            End Try
 
             If Me.ProcessList.HasRows Then
                 Me.MoreRecords = Me.ProcessList.Read
@@ -162,7 +172,8 @@ Namespace Inventory
                             Me.MoreRecords = item.Load(Me.ProcessConnection, Me.ProcessList)
                             Exit Do
                         End If
-                    Loop While Me.ProcessList.Read
+                        Me.MoreRecords = Me.ProcessList.Read
+                    Loop While Me.MoreRecords
 
                 Else
                     item = New PlotProcessListItem(Me.Controller, Me.UseErrorChecking)
