@@ -609,6 +609,8 @@ Namespace Inventory
                 ' first row in Fetch.
                 If PlotID.Equals(dr.GetGuid(dr.GetOrdinal("PlotID"))) Then
 
+                    Dim periodFound As Boolean = False
+
                     ' <summary>
                     ' Find the period year matching the current row's period
                     ' </summary>
@@ -616,8 +618,7 @@ Namespace Inventory
                     For Each tmpperiod As ProjectManagement.ProjectPeriod In _Controller.MeasurementPeriods
 
                         ' The row's ProjectPeriodID must match one of the controller's
-                        ' MeasurementPeriods. When nothing matches, periodyear keeps its value
-                        ' from the previous row, or 0 on the first row.
+                        ' MeasurementPeriods. When nothing matches, the row is skipped.
                         If tmpperiod.PeriodID.Equals(dr.GetGuid(dr.GetOrdinal("ProjectPeriodID"))) Then
 
                             ' <summary>
@@ -625,6 +626,7 @@ Namespace Inventory
                             ' </summary>
                             ' <remarks></remarks>
                             periodyear = tmpperiod.PeriodYear
+                            periodFound = True
 
                             Exit For
 
@@ -636,6 +638,8 @@ Namespace Inventory
                     ' Create new period object 
                     ' </summary>
                     ' <remarks></remarks>
+                    If Not periodFound Then Continue Do
+
                     Dim tmpmeasurements As New Dictionary(Of String, String)
 
                     ' <summary>
@@ -670,10 +674,9 @@ Namespace Inventory
             For Each tmpPeriod As ProjectManagement.ProjectPeriod In _Controller.MeasurementPeriods
                 If Not _PlotMeasurements.ContainsKey(tmpPeriod.PeriodYear) Then
                     Dim tmpDictionary As New Dictionary(Of String, String)
-                    ' Default field names are taken from column ordinal 13 onward. Real rows are
-                    ' read from ordinal 30 onward in LoadPeriodMeasurements, so the two ranges
-                    ' depend on the query's column order.
-                    For index = 13 To dr.FieldCount - 1
+                    ' Default field names are taken from column ordinal 30 onward, the same range
+                    ' that LoadPeriodMeasurements reads for real rows.
+                    For index = 30 To dr.FieldCount - 1
                         tmpDictionary.Add(dr.GetName(index), "-1")
                     Next
                     _PlotMeasurements.Add(tmpPeriod.PeriodYear, tmpDictionary)
