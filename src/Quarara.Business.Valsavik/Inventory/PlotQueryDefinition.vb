@@ -54,7 +54,7 @@ Namespace Inventory
         Public Function RetrieveText() As String Implements IQueryDefinition.RetrieveText
             Dim sql As New StringBuilder
             sql.AppendLine( _
-            "PARAMETERS PlotID Text ( 255 ); ")
+            "PARAMETERS PlotID Guid; ")
             sql.AppendLine( _
             "SELECT Plots.PlotID, Plots.ProjectID, Plots.PlotNumber, Plots.PlotTypeID, Plots.PlotKey, " & _
             "Plots.StateCode, Plots.CountyCode, Plots.ManagementUnit, Plots.Compartment, Plots.QuadSheet, " & _
