@@ -496,7 +496,7 @@ Namespace Inventory
 
 			' Each part is saved and its snapshot refreshed on its own. If a save fails, its
 			' snapshot is left unchanged, so the part still counts as dirty.
-			If LogElementsAreDirty() Then
+			If _isDirty OrElse LogElementsAreDirty() Then
 				Using cn As New OleDb.OleDbConnection(_Controller.DatabaseConnectionString)
 					cn.Open()
 					UpdateRegen(cn)
