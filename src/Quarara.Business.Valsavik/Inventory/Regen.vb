@@ -354,9 +354,9 @@ Public Class Regen
     End Sub
 
     Private Sub Update()
-        ' Only the dictionaries are compared with their snapshots; a change to a scalar property
-        ' alone sets the dirty flag but leaves both writes skipped.
-        If LogElementsAreDirty() Then
+        ' The log write also runs when the dirty flag is set, so a change to a scalar property
+        ' alone still reaches the database.
+        If LogElementsAreDirty() OrElse _isDirty Then
             Using cn As OleDb.OleDbConnection = New OleDb.OleDbConnection(_Controller.DatabaseConnectionString)
                 cn.Open()
                 UpdateRegen(cn)
