@@ -60,13 +60,18 @@ Namespace Inventory
         Public Sub New(ByVal controller As LibraryController, ByVal PlotKey As String)
             _Controller = controller
             ProcessConnection = New OleDbConnection(controller.DatabaseConnectionString)
-            ProcessConnection.Open()
-            Using dbCmd As OleDbCommand = ProcessConnection.CreateCommand()
-                dbCmd.CommandType = CommandType.StoredProcedure
-                dbCmd.CommandText = "_prjVALSAVIK_GetProcessRegenList"
-                dbCmd.Parameters.AddWithValue("PlotKey", PlotKey)
-                ProcessList = dbCmd.ExecuteReader()
-            End Using
+            Try
+                ProcessConnection.Open()
+                Using dbCmd As OleDbCommand = ProcessConnection.CreateCommand()
+                    dbCmd.CommandType = CommandType.StoredProcedure
+                    dbCmd.CommandText = "_prjVALSAVIK_GetProcessRegenList"
+                    dbCmd.Parameters.AddWithValue("PlotKey", PlotKey)
+                    ProcessList = dbCmd.ExecuteReader()
+                End Using
+            Catch
+                ProcessConnection.Dispose()
+                Throw
+            End Try
         End Sub
 
         Function NextItem() As IProcessListItem Implements IProcessList.NextItem
