@@ -127,6 +127,7 @@ Namespace Inventory
             ' clean and existing.
             _isDirty = False
             _isNew = False
+            success = True
             Return success
         End Function
 
