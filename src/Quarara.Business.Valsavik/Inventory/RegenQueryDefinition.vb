@@ -40,7 +40,7 @@ Namespace Inventory
             ' The inner join means a measurement with no matching RegenCustomMeasurements row is
             ' not updated. Only RegenMeasurements columns are set.
             sb.AppendLine(" UPDATE RegenMeasurements INNER JOIN RegenCustomMeasurements ON RegenMeasurements.MeasurementID = RegenCustomMeasurements.MeasurementID")
-            sb.AppendLine(" SET RegenMeasurements.PlotID = [PlotID], RegenMeasurements.ProjectPeriodID = [PeriodID], RegenMeasurements.PlotKey = [PlotKey], RegenMeasurements.PlotNumber = [PlotNumber], RegenMeasurements.MinorPlot = [MinorPlot], RegenMeasurements.IDBH = [IDBH], RegenMeasurements.SpeciesCode = [SpeciesCode], RegenMeasurements.StemCount = [StemCount], RegenMeasurements.Remarks = [Remarks], RegenMeasurements.Created = [CreatedDate], RegenMeasurements. UPDATEd = [ UPDATEdDate], RegenMeasurements.UpdUser = [UpdUser], RegenMeasurements.RetrievalID = [RetrievalID] WHERE (((RegenMeasurements.MeasurementID)=[RegenMeasurementID]));")
+            sb.AppendLine(" SET RegenMeasurements.PlotID = [PlotID], RegenMeasurements.ProjectPeriodID = [PeriodID], RegenMeasurements.PlotKey = [PlotKey], RegenMeasurements.PlotNumber = [PlotNumber], RegenMeasurements.MinorPlot = [MinorPlot], RegenMeasurements.IDBH = [IDBH], RegenMeasurements.SpeciesCode = [SpeciesCode], RegenMeasurements.StemCount = [StemCount], RegenMeasurements.Remarks = [Remarks], RegenMeasurements.Created = [CreatedDate], RegenMeasurements.UPDATEd = [UPDATEdDate], RegenMeasurements.UpdUser = [UpdUser], RegenMeasurements.RetrievalID = [RetrievalID] WHERE (((RegenMeasurements.MeasurementID)=[RegenMeasurementID]));")
 
             Return sb.ToString()
         End Function
@@ -49,7 +49,7 @@ Namespace Inventory
             Dim sb As StringBuilder = New StringBuilder
 
             sb.AppendLine("PARAMETERS RegenID Guid; ")
-            sb.AppendLine("SELECT RegenMeasurements.MeasurementID ")
+            sb.AppendLine("DELETE DISTINCTROW RegenMeasurements.* ")
             ' The left joins keep the measurement row even when no custom or calculation row
             ' exists for it.
             sb.AppendLine("FROM (RegenMeasurements LEFT JOIN RegenCustomMeasurements ON RegenMeasurements.MeasurementID = RegenCustomMeasurements.MeasurementID) LEFT JOIN RegenCalculations ON RegenMeasurements.MeasurementID = RegenCalculations.[CalculationID] ")
