@@ -209,7 +209,7 @@ Namespace Inventory
                     dbCmd.CommandText = "VALSAVIK_GetSpecies"
                     dbCmd.Parameters.AddWithValue("SpeciesCode", speciesCode)
                     Using dbReader As OleDbDataReader = dbCmd.ExecuteReader()
-                        dbReader.Read()
+                        If dbReader.Read() Then
 
                         ' Each column is checked for DBNull separately. A null SpeciesID, for
                         ' example, keeps the random Guid set by the constructor.
@@ -222,6 +222,7 @@ Namespace Inventory
                         If Not dbReader.IsDBNull(dbReader.GetOrdinal("Family")) Then _Family = dbReader.GetString(dbReader.GetOrdinal("Family"))
                         If Not dbReader.IsDBNull(dbReader.GetOrdinal("Genus")) Then _Genus = dbReader.GetString(dbReader.GetOrdinal("Genus"))
                         If Not dbReader.IsDBNull(dbReader.GetOrdinal("Species")) Then _Species = dbReader.GetString(dbReader.GetOrdinal("Species"))
+                        End If
                     End Using
                 End Using
             End Using
