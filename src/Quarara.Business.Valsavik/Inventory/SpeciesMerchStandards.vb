@@ -309,7 +309,7 @@ Namespace Inventory
                     Using dbReader As OleDbDataReader = dbCmd.ExecuteReader()
                         ' Every field below is read only when its column is not DBNull. Otherwise
                         ' the constructor default stays in place.
-                        dbReader.Read()
+                        If Not dbReader.Read() Then Return
 
                         ' GetInt32 requires a 32-bit integer column. A Short or Double column
                         ' throws InvalidCastException instead of being converted.
