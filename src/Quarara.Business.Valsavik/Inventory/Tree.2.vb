@@ -440,7 +440,7 @@ Namespace Inventory
                 PurgeMe()
             ElseIf IsDeleted = True AndAlso IsNew = False Then
                 Delete()
-            ElseIf IsNew = True AndAlso IsDeleted = False Then
+            ElseIf IsNew = True AndAlso IsDeleted = False AndAlso IsPurged = False Then
                 Insert()
             ElseIf IsNew = False AndAlso IsDirty = True Then
                 Update()
@@ -713,6 +713,7 @@ Namespace Inventory
                 InsertPeriods(cn)
 
             End Using
+            MakePeriodsSnapshot()
         End Sub
 
         ''' <summary>
