@@ -375,17 +375,17 @@ Public Class Tree
             PurgeMe()
         ElseIf IsDeleted AndAlso Not IsNew Then
             Delete()
-        ElseIf IsNew AndAlso Not IsDeleted AndAlso IsSavable Then
+        ElseIf IsNew AndAlso Not IsDeleted AndAlso Not IsPurged AndAlso IsSavable Then
             Insert()
+            _isNew = False
         ElseIf Not IsNew AndAlso IsSavable Then
             Update()
             ' Later updates compare against the number just saved when choosing the update
             ' procedure.
             OriginalTreeNumber = _TreeNumber
         End If
-        ' Both flags are cleared after every call, whichever branch ran.
+        ' The dirty flag is cleared after every call, whichever branch ran.
         _isDirty = False
-        _isNew = False
     End Sub
 
     Public Sub Remove() Implements IMeasurementRecord.Remove
@@ -430,7 +430,7 @@ Public Class Tree
                 cmdGetTree.Parameters.AddWithValue("TreeID", treeID)
                 Using dr As OleDb.OleDbDataReader = cmdGetTree.ExecuteReader
                     ' Only the first row is read.
-                    dr.Read()
+                    If Not dr.Read() Then Throw New Exception("Tree ID " & treeID.ToString & " does not exist.")
                     If Not dr.IsDBNull(dr.GetOrdinal("TreeID")) Then _TreeID = dr.GetGuid(dr.GetOrdinal("TreeID"))
                     If Not dr.IsDBNull(dr.GetOrdinal("PlotID")) Then _TreePlotID = dr.GetGuid(dr.GetOrdinal("PlotID"))
                     If Not dr.IsDBNull(dr.GetOrdinal("PlotKey")) Then _TreePlotKey = dr.GetString(dr.GetOrdinal("PlotKey"))
@@ -475,7 +475,7 @@ Public Class Tree
                 cmdGetTree.CommandText = "VALSAVIK_GetTreeByKey"
                 cmdGetTree.Parameters.AddWithValue("TreeKey", treeKey)
                 Using dr As OleDb.OleDbDataReader = cmdGetTree.ExecuteReader
-                    dr.Read()
+                    If Not dr.Read() Then Throw New Exception("Tree key " & treeKey & " does not exist.")
                     If Not dr.IsDBNull(dr.GetOrdinal("TreeID")) Then _TreeID = dr.GetGuid(dr.GetOrdinal("TreeID"))
                     If Not dr.IsDBNull(dr.GetOrdinal("PlotID")) Then _TreePlotID = dr.GetGuid(dr.GetOrdinal("PlotID"))
                     If Not dr.IsDBNull(dr.GetOrdinal("PlotKey")) Then _TreePlotKey = dr.GetString(dr.GetOrdinal("PlotKey"))
@@ -598,6 +598,7 @@ Public Class Tree
             ' also fills in their values through UpdatePeriods.
             InsertPeriods(cn)
         End Using
+        MakePeriodsSnapshot()
 
     End Sub
 

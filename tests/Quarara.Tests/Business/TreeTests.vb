@@ -25,6 +25,10 @@ Public Class TreeTests
         Assert.That(saved.GetMeasurementForPeriod(Year2, "IDBH"), [Is].EqualTo("51"))
         Assert.That(saved.GetMeasurementForPeriod(Year1, "IDBH"), [Is].EqualTo("-1"))
         Assert.That(Facade.GetPlotTrees(PlotID(2)).Count, [Is].EqualTo(3))
+        ' A recorder upload saves the same new tree again for each further measurement line.
+        tree.ChangeMeasurement(Year1, "IDBH", "47")
+        tree.Save()
+        Assert.That(Facade.GetTree(tree.TreeID).GetMeasurementForPeriod(Year1, "IDBH"), [Is].EqualTo("47"))
     End Sub
 
     <Test>
