@@ -55,12 +55,17 @@ Namespace Inventory
             _Controller = controller
             ProcessConnection = New OleDbConnection(controller.DatabaseConnectionString)
             ProcessConnection.Open()
-            Using dbCmd As OleDbCommand = ProcessConnection.CreateCommand()
-                dbCmd.CommandType = CommandType.StoredProcedure
-                dbCmd.CommandText = "_prjVALSAVIK_GetProcessTreeList"
-                dbCmd.Parameters.AddWithValue("PlotKey", plotKey)
-                ProcessList = dbCmd.ExecuteReader()
-            End Using
+            Try
+                Using dbCmd As OleDbCommand = ProcessConnection.CreateCommand()
+                    dbCmd.CommandType = CommandType.StoredProcedure
+                    dbCmd.CommandText = "_prjVALSAVIK_GetProcessTreeList"
+                    dbCmd.Parameters.AddWithValue("PlotKey", plotKey)
+                    ProcessList = dbCmd.ExecuteReader()
+                End Using
+            Catch
+                ProcessConnection.Close()
+                Throw
+            End Try
 
             ' Pre-reads the first row so that NextItem always starts on the current row. With no
             ' rows, MoreRecords stays False and NextItem returns Nothing.
@@ -86,6 +91,7 @@ Namespace Inventory
                                 Exit Do
                             End If
                         Loop While ProcessList.Read
+                        If iReturn Is Nothing Then MoreRecords = False
                     Else
                         ' Without a filter, rows are handed out in query order, one per call.
                         iReturn = New TreeCalculationListItem(Controller, Me.UseErrorChecking)
