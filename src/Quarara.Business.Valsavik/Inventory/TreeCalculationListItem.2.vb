@@ -514,12 +514,13 @@ Namespace Inventory
          End Using
      End Sub
      ''' <summary>
-     ''' Adds a row for every calculated period and then fills in the values. UpdateCalculations
+     ''' Adds a row for every calculated period that has a measurement and then fills in the values. UpdateCalculations
      ''' runs its existence check per period, so it adds nothing twice when this insert has
      ''' succeeded.
      ''' </summary>
      Private Sub InsertCalculations(cn As OleDb.OleDbConnection)
          For Each period As Integer In _TreeCalculatedPeriods.Keys
+             If GetMeasurementForPeriod(period, "MeasurementID") = NO_VALUE Then Continue For
              Dim measPeriod As ProjectManagement.IProjectPeriod = _Controller.MeasurementPeriods.GetPeriodForYear(period)
              InsertCalculation(cn, measPeriod)
          Next
@@ -546,6 +547,7 @@ Namespace Inventory
          ' calculation row is created first where none exists, so the update always has a row to
          ' write to.
          For Each period As Integer In _TreeMeasurements.Keys
+             If GetMeasurementForPeriod(period, "MeasurementID") = NO_VALUE Then Continue For
              Dim measPeriod As ProjectManagement.IProjectPeriod = _Controller.MeasurementPeriods.GetPeriodForYear(period)
              If Not CalculatedExistsInPeriod(_Controller, Me, measPeriod) Then
                  InsertCalculation(cn, measPeriod)
