@@ -614,10 +614,10 @@ Partial Public Class TreeCalculationListItem
     Private Sub InsertCalculation(ByVal cn As OleDbConnection, ByVal aperiod As IProjectPeriod)
         ' Today has no time of day, so every created date is stored as midnight.
         Dim updTime As Date = Today
-        ' The calculation row reuses the measurement's ID. The period must hold a MeasurementID in
-        ' Guid form; an empty string from GetMeasurementForPeriod makes the Guid constructor throw
-        ' FormatException.
-        Dim newMeasRecID As Guid = New Guid(GetMeasurementForPeriod(aperiod.PeriodYear, "MeasurementID"))
+        ' The calculation row reuses the measurement's ID. A period without a MeasurementID in
+        ' Guid form has no measurement row, so no calculation row is added for it.
+        Dim newMeasRecID As Guid
+        If Not Guid.TryParse(GetMeasurementForPeriod(aperiod.PeriodYear, "MeasurementID"), newMeasRecID) Then Return
         Using cmd As OleDbCommand = cn.CreateCommand
             With cmd
                 .CommandType = CommandType.StoredProcedure
@@ -638,6 +638,8 @@ Partial Public Class TreeCalculationListItem
         ' Walks the measurement years. LoadPeriods gives both dictionaries an entry for every
         ' controller period, so these keys match the calculated ones.
         For Each year As Integer In _TreeMeasurements.Keys
+            Dim measID As Guid
+            If Not Guid.TryParse(GetMeasurementForPeriod(year, "MeasurementID"), measID) Then Continue For
             Dim periodToUpdateMeasFor As IProjectPeriod = _Controller.MeasurementPeriods.GetPeriodForYear(year)
             ' CalculatedExistsInPeriod opens its own connection rather than using cn, so each
             ' period opens a second connection. Any row returned counts as existing.
