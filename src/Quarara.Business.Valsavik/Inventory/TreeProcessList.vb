@@ -59,12 +59,17 @@ Namespace Inventory
 
             ProcessConnection = New OleDbConnection(controller.DatabaseConnectionString)
             ProcessConnection.Open()
-            Using dbCmd As OleDbCommand = ProcessConnection.CreateCommand()
-                dbCmd.CommandType = CommandType.StoredProcedure
-                dbCmd.CommandText = "_prjVALSAVIK_GetProcessTreeList"
-                dbCmd.Parameters.AddWithValue("PlotKey", plotKey)
-                ProcessList = dbCmd.ExecuteReader()
-            End Using
+            Try
+                Using dbCmd As OleDbCommand = ProcessConnection.CreateCommand()
+                    dbCmd.CommandType = CommandType.StoredProcedure
+                    dbCmd.CommandText = "_prjVALSAVIK_GetProcessTreeList"
+                    dbCmd.Parameters.AddWithValue("PlotKey", plotKey)
+                    ProcessList = dbCmd.ExecuteReader()
+                End Using
+            Catch
+                ProcessConnection.Close()
+                Throw
+            End Try
 
             ' The first row is read here. NextItem then works on the current row before reading
             ' again.
@@ -90,6 +95,9 @@ Namespace Inventory
                                 Exit Do
                             End If
                         Loop While ProcessList.Read
+                        If iReturn Is Nothing Then
+                            MoreRecords = False
+                        End If
                     Else
                         ' With no accept list, every row is returned in query order.
                         iReturn = New TreeProcessListItem(Controller, Me.UseErrorChecking)
