@@ -379,13 +379,13 @@ Public Class TreeProcessListItem
     ''' <remarks>In reality, this function does not need optimal speed. The number of Periods and 
     ''' fields in a Period calculated value is not going to normally be more than two dozen records.</remarks>
     Public Function HasCalculatedField(fieldName As String) As Boolean Implements ITree.HasCalculatedField
+        If _TreeCalculatedPeriods.Count = 0 Then Return False
         'We are only looking at the calculated values in the most recent period.
         Dim y As Integer = _TreeCalculatedPeriods.Keys.Last 'We are using the most recent period
         'If the last period has this field, we can report true
         If _TreeCalculatedPeriods(y).Keys.Contains(fieldName) Then Return True
 
-        ' As with measurements, only the latest calculated year is checked, and Keys.Last throws
-        ' when there is none.
+        ' As with measurements, only the latest calculated year is checked.
         Return False
     End Function
 
@@ -649,6 +649,7 @@ Public Class TreeProcessListItem
         ' A record just loaded counts as clean and stored, whatever state it had before.
         _isDirty = False
         _isNew = False
+        MakeCalculationsSnapshot()
 
         Return onNextTree
     End Function
@@ -754,6 +755,7 @@ Public Class TreeProcessListItem
             ' values and adds rows for measured years that still lack one.
             InsertCalculations(cn)
         End Using
+        MakeCalculationsSnapshot()
     End Sub
 
     ''' <summary>
