@@ -53,6 +53,7 @@ Namespace ProjectManagement
             End Get
             Set(value As Guid)
                 _RegionID = value
+                OnPropertyChanged("RegionID")
             End Set
         End Property
 
@@ -62,6 +63,7 @@ Namespace ProjectManagement
             End Get
             Set(value As String)
                 _AgencyCode = value
+                OnPropertyChanged("AgencyCode")
             End Set
         End Property
 
@@ -71,6 +73,7 @@ Namespace ProjectManagement
             End Get
             Set(value As String)
                 _AgencyName = value
+                OnPropertyChanged("AgencyName")
             End Set
         End Property
 
@@ -158,6 +161,8 @@ Namespace ProjectManagement
 
         Private Sub New(controller As LibraryController)
             AgencyController = controller
+            _AgencyID = Guid.NewGuid()
+            _isNew = True
 
             AddErrorChecks()
 
@@ -247,7 +252,7 @@ Namespace ProjectManagement
 
                     Using rd As OleDb.OleDbDataReader = cm.ExecuteReader
 
-                        rd.Read()
+                        If Not rd.Read() Then Return
 
                         If Not rd.IsDBNull(rd.GetOrdinal("AgencyID")) Then
                             _AgencyID = rd.GetGuid(rd.GetOrdinal("AgencyID"))
@@ -408,7 +413,7 @@ Namespace ProjectManagement
                     cm.CommandType = CommandType.Text
                     cm.CommandText = CType(AgencyController.QueryDefinitionFactory(Me), AgencyQueryDefinition).AgencyExists
 
-                    cm.Parameters.AddWithValue("AgencyID", AgencyID)
+                    cm.Parameters.AddWithValue("AgencyID", AgenID)
 
                     Dim res As Integer = CInt(cm.ExecuteScalar)
 
