@@ -276,7 +276,12 @@ Namespace ProjectManagement
                     Using dr = cm.ExecuteReader()
                         With dr
                             ' Only the first row is read.
-                            .Read()
+                            If Not .Read() Then
+                                ' No stored row: the object stays a new, unsaved project with this ID.
+                                _ProjectID = projectID
+                                If _AnalysisGenerators Is Nothing Then _AnalysisGenerators = AnalysisGenerators.NewAnalysisGenerators(_Controller)
+                                Return
+                            End If
                             If Not .IsDBNull(.GetOrdinal("ProjectID")) Then _ProjectID = .GetGuid(.GetOrdinal("ProjectID"))
                             If Not .IsDBNull(.GetOrdinal("Description")) Then _Description = .GetString(.GetOrdinal("Description"))
                             If Not .IsDBNull(.GetOrdinal("TUNSize")) Then _TUNFileSize = .GetInt32(.GetOrdinal("TUNSize"))
