@@ -298,6 +298,20 @@ Namespace ProjectManagement
                         End If
                     End Using
                 End Using
+                Using cm As OleDbCommand = cn.CreateCommand
+                    cm.CommandType = CommandType.StoredProcedure
+                    cm.CommandText = "GetAppColumnCodes"
+                    cm.Parameters.AddWithValue("ColumnID", _AppColumnID)
+                    Using dr2 As OleDbDataReader = cm.ExecuteReader
+                        Do While dr2.Read
+                            ' A code row whose code or label is null is skipped.
+                            If Not dr2.IsDBNull(dr2.GetOrdinal("Code")) AndAlso
+                               Not dr2.IsDBNull(dr2.GetOrdinal("CodeLabel")) Then
+                                _CodeList.Add(dr2.GetString(dr2.GetOrdinal("Code")), dr2.GetString(dr2.GetOrdinal("CodeLabel")))
+                            End If
+                        Loop
+                    End Using
+                End Using
             End Using
             ' These flags are cleared even when no row was found.
             _isDirty = False
@@ -315,6 +329,7 @@ Namespace ProjectManagement
             Using cm As OleDbCommand = cn.CreateCommand
                 cm.CommandText = "BO_UpdateAppColumns"
                 DoInsertUpdate(cm)
+                _isDirty = False
             End Using
         End Sub
 
