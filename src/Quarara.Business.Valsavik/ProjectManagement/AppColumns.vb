@@ -132,7 +132,10 @@ Public Class AppColumns
     Private Sub OnColItemChanged(ByVal sender As Object,
                      ByVal e As System.ComponentModel.PropertyChangedEventArgs)
         'We have to renotify any listener that this item has changed.
-        OnListChanged(New ListChangedEventArgs(ListChangedType.ItemChanged, Me.IndexOf(sender)))
+        Dim index = Me.IndexOf(sender)
+        If index >= 0 Then
+            OnListChanged(New ListChangedEventArgs(ListChangedType.ItemChanged, index))
+        End If
     End Sub
 
 End Class
