@@ -216,7 +216,7 @@ Namespace ProjectManagement
         Private Sub New(ByVal controller As LibraryController,
                         ByVal parentproject As Project)
             _Controller = controller
-            _PeriodID = parentproject.ProjectID
+            _PeriodID = Guid.NewGuid()
             _ProjectID = parentproject.ProjectID
             AddErrorChecks()
             ErrorCheckRules.CheckRules()
