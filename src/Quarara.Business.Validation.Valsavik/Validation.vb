@@ -362,7 +362,7 @@ Public Class Validation
         Dim _description As XmlElement = _d.CreateElement(prefix, "Description", ns)
         Dim _message As XmlElement = _d.CreateElement(prefix, "Message", ns)
 
-        _idAttr.Value = Me.ProjectID.ToString
+        _idAttr.Value = Me.ValidationID.ToString
         _projectidEl.InnerText = Me.ProjectID.ToString
         ' ToString writes the enum member name and "True"/"False" for the Booleans. For example, a
         ' sequence number of 3 becomes "3".
