@@ -99,7 +99,7 @@ Public Class ValidationCollection
                 Exit For
             End If
         Next
-        Me.Remove(foundItem)
+        If foundItem IsNot Nothing Then Me.Remove(foundItem)
     End Sub
 
     ''' <summary>
