@@ -142,6 +142,7 @@ Public Class TreeEditPresenter
         Dim banswer As MsgBoxResult = MessageBox.Show(String.Format("Data for Tree {0} changed but not saved. Do you want to save?", _Tree.TreeNumber), String.Format("Save Tree {0} Changes", _Tree.TreeNumber), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
         If banswer = vbYes Then
             _Tree.Save()
+            _Edited = True
         End If
     End Sub
 End Class
