@@ -313,7 +313,9 @@ Partial Public Class AnalysisRunEditView
     End Sub
 
     Private Sub SpecificationsListView_DoubleClick(sender As Object, e As EventArgs) Handles SpecificationsListView.DoubleClick
-        _Presenter.OnListItemSelected(CType(CType(sender, Windows.Forms.ListView).SelectedItems(0).Tag, Business.Valsavik.Analysis.IAnalysisRunSpecification))
+        If CType(sender, Windows.Forms.ListView).SelectedItems.Count > 0 Then
+            _Presenter.OnListItemSelected(CType(CType(sender, Windows.Forms.ListView).SelectedItems(0).Tag, Business.Valsavik.Analysis.IAnalysisRunSpecification))
+        End If
     End Sub
 
     Private Sub Label3_Click(sender As Object, e As EventArgs) Handles Label3.Click

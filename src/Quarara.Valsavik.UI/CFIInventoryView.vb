@@ -100,8 +100,10 @@ Public Class CFIInventoryView
 
     Private Sub PlotListView_DoubleClick(sender As Object, e As EventArgs) Handles InventoryPlotListView.DoubleClick
         ' Tag holds the IProjectPlot stored by FillPlotList. Only the first selected row is
-        ' passed, and this needs at least one selected item.
-        _Presenter.OnListItemSelected(CType(CType(sender, System.Windows.Forms.ListView).SelectedItems.Item(0).Tag, IProjectPlot))
+        ' passed; an empty selection does nothing.
+        If CType(sender, System.Windows.Forms.ListView).SelectedItems.Count > 0 Then
+            _Presenter.OnListItemSelected(CType(CType(sender, System.Windows.Forms.ListView).SelectedItems.Item(0).Tag, IProjectPlot))
+        End If
     End Sub
 
     Private Sub InventoryToolStrip_ButtonClick(sender As Object, e As EventArgs) Handles PlotTallyToolStripButton.Click, BlankTallyToolStripButton.Click, PlotListingToolStripButton.Click, PlotErrorCheckToolStripButton.Click, PlotFDRParameterToolStripButton.Click, PlotFDRUploadToolStripButton.Click, PlotFDRDownloadToolStripButton.Click
