@@ -79,6 +79,7 @@ Public Class CFIAnalysisPresenter
     End If
     ' Detaches the closing handler once the modal dialog has returned.
     RemoveHandler newAnalysisRunEditViewForm.FormClosing, AddressOf AnalysisRunEditViewFormClosing
+    newAnalysisRunEditViewForm.Dispose()
 
   End Sub
 
@@ -155,6 +156,7 @@ Public Class CFIAnalysisPresenter
     If existingAnalysisRunEditViewForm.DialogResult = DialogResult.OK Then
     End If
     RemoveHandler existingAnalysisRunEditViewForm.FormClosing, AddressOf AnalysisRunEditViewFormClosing
+    existingAnalysisRunEditViewForm.Dispose()
 
   End Sub
 
@@ -186,14 +188,16 @@ Public Class CFIAnalysisPresenter
     If copiedAnalysisRunEditViewForm.ShowDialog() = DialogResult.OK Then
     End If
     RemoveHandler copiedAnalysisRunEditViewForm.FormClosing, AddressOf AnalysisRunEditViewFormClosing
+    copiedAnalysisRunEditViewForm.Dispose()
   End Sub
 
   Sub OnViewPrintFile(printFile As String)
     Try
-      Dim fileViewer As New FileViewer
-      fileViewer.ReportFilePath = printFile
-      fileViewer.Text = "Plot Analysis Run Viewer"
-      fileViewer.ShowDialog()
+      Using fileViewer As New FileViewer
+        fileViewer.ReportFilePath = printFile
+        fileViewer.Text = "Plot Analysis Run Viewer"
+        fileViewer.ShowDialog()
+      End Using
     Catch ex As Exception
       Logger.Error("Error viewing a Analysis Run Print File.", ex)
       ShowAnalysisRunError("Analysis Run Print File", "viewing")
