@@ -135,6 +135,7 @@ Public Module mod91_ProcessRegressions
                 Using reader As OleDbDataReader = cmd.ExecuteReader()
                     If reader.HasRows Then
                         Do While reader.Read()
+                            strRegressionCheckValue = String.Empty
                             ' Check the table name 
                             If Not String.IsNullOrEmpty(reader("CheckTableName").ToString) Then
                                 strCriteriaTableName = reader("CheckTableName")
@@ -209,9 +210,8 @@ Public Module mod91_ProcessRegressions
                             ElseIf UCase(strCriteriaTableName) = "TREECALCULATIONS" Then
                                 strRegressionCheckValue = atree.CalculatedPeriods.Item(imeas).Item(strCriteriaFieldName)
                             End If
-                            ' strRegressionCheckValue is not reset for each row. If a table name
-                            ' matches none of the branches, the value left by the previous
-                            ' criterion is compared.
+                            ' strRegressionCheckValue is reset for each row; a table name that
+                            ' matches no branch compares an empty value.
                             CheckCriteriaValue(strRegressionCheckValue, strCriteriaFieldName, strRegressionCheckComparator, strRegressionCheckValues, blnCheckTrue)
                             ' flag as not valid if any of the criteria match fails
                             If Not blnCheckTrue Then
