@@ -80,7 +80,7 @@ Partial Public Class ProjectNavigatorView
 
     Private Sub ProjectNavigatorTreeView_KeyUp(sender As Object, e As KeyEventArgs) _
     Handles ProjectNavigatorTreeView.KeyUp
-        If e.KeyCode = Keys.Enter Then
+        If e.KeyCode = Keys.Enter AndAlso Me.ProjectNavigatorTreeView.SelectedNode IsNot Nothing Then
             ' Only project nodes carry a Tag, so selectedItem is Nothing for the root and grouping
             ' nodes.
             Dim selectedItem = CType(Me.ProjectNavigatorTreeView.SelectedNode.Tag, ProjectNavigatorItem)
@@ -96,6 +96,8 @@ Partial Public Class ProjectNavigatorView
 
         If e.Button = Windows.Forms.MouseButtons.Left Then
             ViewPresenter.OnProjectNavigatorTreeViewNodeLeftClicked(selectedItem)
+        ElseIf e.Button = Windows.Forms.MouseButtons.Right Then
+            Me.ProjectNavigatorTreeView.SelectedNode = e.Node
         End If
     End Sub
 
@@ -109,7 +111,8 @@ Partial Public Class ProjectNavigatorView
             Try
                 ' Broken links are taken out of the tree here directly and never reach the remove
                 ' command. If no node or only a grouping node is selected, the cast Tag is Nothing
-                ' and the resulting exception ends in the message below.
+                ' and the resulting exception ends in the selection message below; any other
+                ' failure shows its own message.
                 If Not CType(Me.ProjectNavigatorTreeView.SelectedNode.Tag, ProjectNavigatorItem).CanConnect Then
                     ViewPresenter.RemoveBrokenLink(CType(Me.ProjectNavigatorTreeView.SelectedNode.Tag, ProjectNavigatorItem))
                     Me.ProjectNavigatorTreeView.SelectedNode.Remove()
@@ -120,7 +123,11 @@ Partial Public Class ProjectNavigatorView
                 End If
 
             Catch ex As Exception
-                MessageBox.Show("Must select a project to remove", "Project Removal: Error")
+                If Me.ProjectNavigatorTreeView.SelectedNode Is Nothing OrElse Me.ProjectNavigatorTreeView.SelectedNode.Tag Is Nothing Then
+                    MessageBox.Show("Must select a project to remove", "Project Removal: Error")
+                Else
+                    MessageBox.Show(ex.Message, "Project Removal: Error")
+                End If
             End Try
 
         Else
@@ -131,7 +138,12 @@ Partial Public Class ProjectNavigatorView
     Private Sub ProjectNavigatorTreeMenuStrip_ItemClick(sender As Object, e As EventArgs) _
     Handles ModifyProjectNodeToolStripMenuItem.Click, RemoveProjectNodeToolStripMenuItem.Click
 
-        Dim projectItem = CType(ProjectNavigatorTreeView.SelectedNode.Tag, ProjectNavigatorItem)
+        ' A right-click selects its node, so this is the right-clicked node; a grouping node or
+        ' no node gives Nothing.
+        Dim projectItem As ProjectNavigatorItem = Nothing
+        If ProjectNavigatorTreeView.SelectedNode IsNot Nothing Then
+            projectItem = CType(ProjectNavigatorTreeView.SelectedNode.Tag, ProjectNavigatorItem)
+        End If
 
         ' Exit Sub keeps a modify request from falling through to the remove check below.
         If (TypeOf CType(sender, ToolStripMenuItem).Tag Is ModifyProjectNodeCommand) Then
@@ -146,6 +158,10 @@ Partial Public Class ProjectNavigatorView
         If (TypeOf CType(sender, ToolStripMenuItem).Tag Is RemoveProjectCommand) Then
             Dim command = DirectCast(CType(sender, ToolStripMenuItem).Tag, RemoveProjectCommand)
 
+            If projectItem Is Nothing Then
+                MessageBox.Show("Must select a project to remove", "Project Removal: Error")
+                Exit Sub
+            End If
             If Not projectItem.CanConnect Then
                 ViewPresenter.RemoveBrokenLink(projectItem)
                 Me.ProjectNavigatorTreeView.SelectedNode.Remove()
@@ -160,6 +176,7 @@ Partial Public Class ProjectNavigatorView
 
     Friend Sub FillProjectNavigatorTreeView(list As ProjectNavigatorItemCollection)
         Me.ProjectNavigatorTreeView.BeginUpdate()
+        Try
         ' The whole tree is rebuilt from the list, so any expansion state is lost.
         Me.ProjectNavigatorTreeView.Nodes.Clear()
         ' Nodes without their own image key use these, so grouping nodes show a closed folder, or
@@ -267,7 +284,9 @@ Partial Public Class ProjectNavigatorView
         Me.ProjectNavigatorTreeView.Sort()
         ' Only the root is expanded; deeper levels start collapsed.
         rootNode.Expand()
-        Me.ProjectNavigatorTreeView.EndUpdate()
+        Finally
+            Me.ProjectNavigatorTreeView.EndUpdate()
+        End Try
     End Sub
 
     ''' <summary>
