@@ -22,6 +22,10 @@ Public Class ProjectNavigatorItem
     ''' database in FetchProjectIDAndInfo.
     ''' </summary>
     Private _ID As String = String.Empty
+    ''' <summary>
+    ''' The ID under which the row is currently stored in the central Projects table.
+    ''' </summary>
+    Private _originalID As String = String.Empty
     Private _AppModule As String = String.Empty
     Private _NetProvider As String = String.Empty
     Private _DataStoreConnectionString As String = String.Empty
@@ -365,6 +369,7 @@ Public Class ProjectNavigatorItem
             If Not .IsDBNull(.GetOrdinal("DataStoreConnectionString")) Then _DataStoreConnectionString = .GetString(.GetOrdinal("DataStoreConnectionString"))
             If Not .IsDBNull(.GetOrdinal("ErrorCheckingModule")) Then _ErrorCheckingModule = .GetString(.GetOrdinal("ErrorCheckingModule"))
         End With
+        _originalID = _ID
         CheckConnection()
         ' CanConnect runs CheckConnection a second time, so the database is opened twice
         ' before the detail fetch.
@@ -427,9 +432,14 @@ Public Class ProjectNavigatorItem
             Using cm = cn.CreateCommand
                 cm.CommandType = CommandType.Text
                 Dim cmtxt1 As String = "UPDATE Projects"
-                Dim cmtxt2 As String = "SET AppModule = @AppModule, NetProvider = @NetProvider, DataStoreConnectionString = @DataStoreConnectionString, ErrorCheckingModule = @ErrorCheckingModule"
-                Dim cmtxt3 As String = "WHERE (Projects.ID = @ID)"
+                Dim cmtxt2 As String = "SET ID = @ID, AppModule = @AppModule, NetProvider = @NetProvider, DataStoreConnectionString = @DataStoreConnectionString, ErrorCheckingModule = @ErrorCheckingModule"
+                Dim cmtxt3 As String = "WHERE (Projects.ID = @OriginalID)"
                 cm.CommandText = String.Format("{0} {1} {2}", cmtxt1, cmtxt2, cmtxt3)
+                Dim param As Common.DbParameter = cm.CreateParameter
+                param.ParameterName = "@OriginalID"
+                param.DbType = DbType.String
+                param.Value = _originalID
+                cm.Parameters.Add(param)
                 DoInsertUpdate(cm)
             End Using
         End Using
@@ -476,6 +486,7 @@ Public Class ProjectNavigatorItem
             ' stays new or dirty and the next Save tries again.
             _isDirty = False
             _isNew = False
+            _originalID = _ID
 
         End With
     End Sub
@@ -494,7 +505,7 @@ Public Class ProjectNavigatorItem
                 param = cm.CreateParameter
                 param.ParameterName = "@ID"
                 param.DbType = DbType.String
-                param.Value = _ID
+                param.Value = _originalID
                 cm.Parameters.Add(param)
                 cm.ExecuteNonQuery()
             End Using
