@@ -78,7 +78,7 @@ Public Class ConnectionEditPresenter
 
     Friend Sub OnBrowseButtonClicked()
 
-        Dim FileDlg As New OpenFileDialog
+        Using FileDlg As New OpenFileDialog
         FileDlg.Filter = "CFI Databases|*.mdb"
         FileDlg.Title = "Select Project Database File"
         If FileDlg.ShowDialog = DialogResult.OK Then
@@ -100,6 +100,7 @@ Public Class ConnectionEditPresenter
                 _ProjNavItem.DataStoreConnectionString = FileDlg.FileName
             End If
         End If
+        End Using
 
     End Sub
 

@@ -304,18 +304,18 @@ Public Class ProjectNavigatorItem
 #Region "ProjectNavigatorItem Private Methods"
 
     ''' <summary>
-    ''' _canConnect is set to True before Open and back to False on any exception from Open.
-    ''' Using closes the connection either way. Only Open is guarded, so errors from GetFactory
-    ''' or from setting the connection string reach the caller.
+    ''' _canConnect is set to True before Open and back to False on any exception from either.
+    ''' Using closes the connection either way. Setting the connection string and Open are
+    ''' guarded; errors from GetFactory reach the caller.
     ''' </summary>
     Private Sub CheckConnection()
         Dim cn As Common.DbConnection = Nothing
         If Not String.IsNullOrEmpty(_NetProvider) Then
             cn = Common.DbProviderFactories.GetFactory(_NetProvider).CreateConnection
-            cn.ConnectionString = _DataStoreConnectionString
             _canConnect = True
             Using (cn)
                 Try
+                    cn.ConnectionString = _DataStoreConnectionString
                     cn.Open()
                 Catch ex As Exception
                     _canConnect = False
