@@ -27,8 +27,8 @@ Namespace Analysis
                 'else check to see if item exists in Plot's measurement dictionary
             ElseIf plot.GetType().GetProperty("Measurements") IsNot Nothing Then
                 Dim data As SortedDictionary(Of Integer, Dictionary(Of String, String)) = CallByName(plot, "Measurements", CallType.Get)
-                ' Both the year and the field must be present in Measurements. A missing key
-                ' throws KeyNotFoundException instead of failing the rule.
+                ' A missing year or field fails the rule.
+                If Not data.ContainsKey(measurementYear) OrElse Not data(measurementYear).ContainsKey(FieldName) Then Return False
                 thePlotValue = data(measurementYear)(FieldName)
             End If
 
@@ -64,6 +64,7 @@ Namespace Analysis
                 'else check to see if item exists in Plot's measurement dictionary
             ElseIf plot.GetType().GetProperty("Measurements") IsNot Nothing Then
                 Dim data As SortedDictionary(Of Integer, Dictionary(Of String, String)) = CallByName(plot, "Measurements", CallType.Get)
+                If Not data.ContainsKey(measurementYear) OrElse Not data(measurementYear).ContainsKey(FieldName) Then Return False
                 thePlotValue = data(measurementYear)(FieldName)
             End If
 
@@ -72,7 +73,7 @@ Namespace Analysis
             ' ValueSet.
             If CType(thePlotValue, Integer) > CType(ValueSet, Integer) Then
                 Return True
-            ElseIf thePlotValue.Equals(ValueSet) Then
+            ElseIf String.Equals(thePlotValue, ValueSet) Then
                 Return True
             End If
             Return False
@@ -121,6 +122,7 @@ Namespace Analysis
                 'else check to see if item exists in Plot's measurement dictionary
             ElseIf plot.GetType().GetProperty("Measurements") IsNot Nothing Then
                 Dim data As SortedDictionary(Of Integer, Dictionary(Of String, String)) = CallByName(plot, "Measurements", CallType.Get)
+                If Not data.ContainsKey(measurementYear) OrElse Not data(measurementYear).ContainsKey(FieldName) Then Return False
                 thePlotValue = data(measurementYear)(FieldName)
             End If
 
@@ -185,6 +187,7 @@ Namespace Analysis
                 'else check to see if item exists in Plot's measurement dictionary
             ElseIf plot.GetType().GetProperty("Measurements") IsNot Nothing Then
                 Dim data As SortedDictionary(Of Integer, Dictionary(Of String, String)) = CallByName(plot, "Measurements", CallType.Get)
+                If Not data.ContainsKey(measurementYear) OrElse Not data(measurementYear).ContainsKey(FieldName) Then Return False
                 thePlotValue = data(measurementYear)(FieldName)
             End If
 
@@ -222,6 +225,7 @@ Namespace Analysis
                 'else check to see if item exists in Plot's measurement dictionary
             ElseIf plot.GetType().GetProperty("Measurements") IsNot Nothing Then
                 Dim data As SortedDictionary(Of Integer, Dictionary(Of String, String)) = CallByName(plot, "Measurements", CallType.Get)
+                If Not data.ContainsKey(measurementYear) OrElse Not data(measurementYear).ContainsKey(FieldName) Then Return False
                 thePlotValue = data(measurementYear)(FieldName)
             End If
 
@@ -256,6 +260,7 @@ Namespace Analysis
                 'else check to see if item exists in Plot's measurement dictionary
             ElseIf plot.GetType().GetProperty("Measurements") IsNot Nothing Then
                 Dim data As SortedDictionary(Of Integer, Dictionary(Of String, String)) = CallByName(plot, "Measurements", CallType.Get)
+                If Not data.ContainsKey(measurementYear) OrElse Not data(measurementYear).ContainsKey(FieldName) Then Return False
                 thePlotValue = data(measurementYear)(FieldName)
             End If
 
@@ -263,7 +268,7 @@ Namespace Analysis
             ' branch is reached.
             If CType(thePlotValue, Integer) < CType(ValueSet, Integer) Then
                 Return True
-            ElseIf thePlotValue.Equals(ValueSet) Then
+            ElseIf String.Equals(thePlotValue, ValueSet) Then
                 Return True
             End If
             Return False
@@ -291,12 +296,13 @@ Namespace Analysis
                 'else check to see if item exists in Plot's measurement dictionary
             ElseIf plot.GetType().GetProperty("Measurements") IsNot Nothing Then
                 Dim data As SortedDictionary(Of Integer, Dictionary(Of String, String)) = CallByName(plot, "Measurements", CallType.Get)
+                If Not data.ContainsKey(measurementYear) OrElse Not data(measurementYear).ContainsKey(FieldName) Then Return False
                 thePlotValue = data(measurementYear)(FieldName)
             End If
 
             ' This is a plain ordinal string comparison with no integer conversion. "5" and "05"
             ' count as different, and non-numeric values never throw here.
-            If Not thePlotValue.Equals(ValueSet) Then
+            If Not String.Equals(thePlotValue, ValueSet) Then
                 Return True
             End If
             Return False
@@ -340,6 +346,7 @@ Namespace Analysis
                 'else check to see if item exists in Plot's measurement dictionary
             ElseIf plot.GetType().GetProperty("Measurements") IsNot Nothing Then
                 Dim data As SortedDictionary(Of Integer, Dictionary(Of String, String)) = CallByName(plot, "Measurements", CallType.Get)
+                If Not data.ContainsKey(measurementYear) OrElse Not data(measurementYear).ContainsKey(FieldName) Then Return False
                 thePlotValue = data(measurementYear)(FieldName)
             End If
 
@@ -398,6 +405,7 @@ Namespace Analysis
                 'else check to see if item exists in Plot's measurement dictionary
             ElseIf plot.GetType().GetProperty("Measurements") IsNot Nothing Then
                 Dim data As SortedDictionary(Of Integer, Dictionary(Of String, String)) = CallByName(plot, "Measurements", CallType.Get)
+                If Not data.ContainsKey(measurementYear) OrElse Not data(measurementYear).ContainsKey(FieldName) Then Return False
                 thePlotValue = data(measurementYear)(FieldName)
             End If
 
