@@ -436,13 +436,16 @@ Namespace Inventory
             ' there, so the caller can load the next item from that row.
             Do
                 If PlotID.Equals(dr.GetGuid(dr.GetOrdinal("PlotID"))) = True Then
-                    'find the period year
+                    'find the period year; a row whose period matches none is skipped
+                    Dim _periodFound As Boolean = False
                     For Each _period As ProjectPeriod In _Controller.MeasurementPeriods
                         If _period.PeriodID.Equals(dr.GetGuid(dr.GetOrdinal("ProjectPeriodID"))) = True Then
                             _periodYear = _period.PeriodYear
+                            _periodFound = True
                             Exit For
                         End If
                     Next
+                    If Not _periodFound Then Continue Do
                     _measurements = New Dictionary(Of String, String)
                     ' A second row that maps to the same period year makes Add throw, because the
                     ' key already exists.
@@ -461,7 +464,7 @@ Namespace Inventory
             For Each _projectPeriod As ProjectPeriod In _Controller.MeasurementPeriods
                 If _PlotMeasurements.ContainsKey(_projectPeriod.PeriodYear) = False Then
                     Dim _emptyMeasurements As New Dictionary(Of String, String)
-                    For i As Integer = 13 To dr.FieldCount - 1 'remaining fields are measurements
+                    For i As Integer = 30 To dr.FieldCount - 1 'remaining fields are measurements, as in LoadPeriodMeasurements
                         _emptyMeasurements.Add(dr.GetName(i), NO_VALUE)
                     Next
                     _PlotMeasurements.Add(_projectPeriod.PeriodYear, _emptyMeasurements)
