@@ -23,7 +23,7 @@ Namespace ProjectManagement
         Private RegionController As LibraryController = Nothing
 #Region "enterprise"
         ''' <summary>
-        ''' Has no setter and only Fetch changes it, so a region from NewRegion keeps Guid.Empty.
+        ''' Has no setter. NewRegion gives a new Guid and Fetch replaces it with the stored one.
         ''' </summary>
         Private _RegionID As Guid = Guid.Empty
         Private _RegionCode As String = String.Empty
@@ -66,6 +66,7 @@ Namespace ProjectManagement
             End Get
             Set(ByVal value As String)
                 _RegionCode = value
+                OnPropertyChanged("RegionCode")
             End Set
         End Property
 
@@ -75,6 +76,7 @@ Namespace ProjectManagement
             End Get
             Set(ByVal value As String)
                 _RegionName = value
+                OnPropertyChanged("RegionName")
             End Set
         End Property
 
@@ -84,6 +86,7 @@ Namespace ProjectManagement
             End Get
             Set(ByVal value As String)
                 _AreaName = value
+                OnPropertyChanged("AreaName")
             End Set
         End Property
 
@@ -94,6 +97,7 @@ Namespace ProjectManagement
             End Get
             Set(ByVal value As Integer)
                 _RegionIndex = value
+                OnPropertyChanged("RegionIndex")
             End Set
         End Property
 #End Region
@@ -182,6 +186,8 @@ Namespace ProjectManagement
         Private Sub New(controller As LibraryController)
             ' Assigned first because ErrorCheckRules below reads the controller.
             RegionController = controller
+            _RegionID = Guid.NewGuid()
+            _isNew = True
             ' Add Error Checks
             AddErrorChecks()
             ErrorCheckRules.CheckRules()
@@ -249,11 +255,10 @@ Namespace ProjectManagement
                     ' reading.
                     cm.Parameters.AddWithValue("RegionID", regID)
                     Using sdr As OleDbDataReader = cm.ExecuteReader
-                        ' The result of Read is not checked, so if no row matches, the column
-                        ' reads below throw and an unknown ID fails here. Columns holding DBNull
-                        ' are skipped, and the field keeps its default: empty string, the
+                        ' When no row matches, the fields keep their defaults. Columns holding
+                        ' DBNull are skipped, and the field keeps its default: empty string, the
                         ' construction date, "N/A" or 0.
-                        sdr.Read()
+                        If Not sdr.Read() Then Return
                         ' populate the Properties with what's returned from the query
                         If Not sdr.IsDBNull(sdr.GetOrdinal("RegionID")) Then _RegionID = sdr.GetGuid(sdr.GetOrdinal("RegionID"))
                         If Not sdr.IsDBNull(sdr.GetOrdinal("RegionCode")) Then RegionCode = sdr.GetString(sdr.GetOrdinal("RegionCode"))
@@ -266,6 +271,8 @@ Namespace ProjectManagement
                         If Not sdr.IsDBNull(sdr.GetOrdinal("UpdUser")) Then _UpdUser = sdr.GetString(sdr.GetOrdinal("UpdUser"))
                         If Not sdr.IsDBNull(sdr.GetOrdinal("RetrievalID")) Then _RetrievalID = sdr.GetInt32(sdr.GetOrdinal("RetrievalID"))
                     End Using
+                    ' The setters above mark the region dirty; a loaded region is clean.
+                    _isDirty = False
                 End Using
             End Using
         End Sub
