@@ -441,6 +441,7 @@ Public Class GenerateCFITunFile
                         ' gaps or repeats, matching the row number. A missing index was set to
                         ' -99, so it always fails this check.
                         If (recordCount <> cfiIndex) Then
+                            BLKWriter.Close()
                             ThrowCFIIndexOutOfSequenceException(cfiIndex, recordCount, blkReader("SpeciesCode").ToString)
                         End If
                         'WoodlandSpecies  
