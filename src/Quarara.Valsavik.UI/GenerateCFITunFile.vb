@@ -817,15 +817,15 @@ Public Class GenerateCFITunFile
 
         rec_string = ""
         ' Text copy of the same values: the plot, the shorts, the ":C:" marker, then the
-        ' singles, each followed by a comma. CStr uses the current culture, so the decimal
-        ' separator follows the machine's regional settings.
+        ' singles, each followed by a comma. The singles use the invariant culture, so the
+        ' decimal separator is always a point.
         rec_string &= CStr(tunData.ITPlot) & ","
         For i As Integer = 0 To tunData.IData.Length - 1
             rec_string &= CStr(CInt(tunData.IData(i))) & ","
         Next
         rec_string &= ":C:"
         For i As Integer = 0 To tunData.CData.Length - 1
-            rec_string &= CStr(tunData.CData(i)) & ","
+            rec_string &= tunData.CData(i).ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         Next
 
         CFITreeDumpFile.WriteLine(rec_string)
