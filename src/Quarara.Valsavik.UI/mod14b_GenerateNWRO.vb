@@ -133,7 +133,7 @@ Public Module mod14b_GenerateNWRO
         ' last included, is followed by a comma.
         tmpStr += ":C:"
         For i = 0 To rFieldCount - 1
-            tmpStr += CStr(tmpData.CData(i)) & ","
+            tmpStr += tmpData.CData(i).ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         Next
         swTxtFile.WriteLine(tmpStr)
 
@@ -237,7 +237,7 @@ Public Module mod14b_GenerateNWRO
         Next i
         tmpPeriod += ":C:"
         For i = 0 To rFPeriodCount - 1
-            tmpPeriod += CStr(tmpData.CData(i)) & ","
+            tmpPeriod += tmpData.CData(i).ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         Next
         swTxtFile.WriteLine(tmpPeriod)
     End Sub
@@ -296,7 +296,7 @@ Public Module mod14b_GenerateNWRO
         Next i
         tmpStr += ":C:"
         For i = 0 To rFieldCount - 1
-            tmpStr += CStr(tmpData.CData(i)) & ","
+            tmpStr += tmpData.CData(i).ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         Next
         swTxtFile.WriteLine(tmpStr)
 

@@ -181,14 +181,14 @@ Public Module mod14b_GenerateWTU
         Dim TextOut As String = ""
 
         ' Every value is followed by a comma, so ":C:" comes after a trailing comma and separates
-        ' coded from calculated values. Numbers use the current culture's formatting.
+        ' coded from calculated values. Calculated values use the invariant culture's format.
         TextOut = TextOut & CurrentRecord.ITPlot & ","
         For I = 0 To ParmCount - 1
             TextOut = TextOut & CurrentRecord.IData(I) & ","
         Next
         TextOut = TextOut & ":C:"
         For I = 0 To CalcCount - 1
-            TextOut = TextOut & CurrentRecord.CData(I) & ","
+            TextOut = TextOut & CurrentRecord.CData(I).ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         Next
 
         swTxtFile.WriteLine(TextOut)
@@ -297,7 +297,7 @@ Public Module mod14b_GenerateWTU
         Next
         TextOut = TextOut & ":C:"
         For I = 0 To CalcCount - 1
-            TextOut = TextOut & CurrentRecord.CData(I) & ","
+            TextOut = TextOut & CurrentRecord.CData(I).ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         Next
 
         swTxtFile.WriteLine(TextOut)
@@ -360,7 +360,7 @@ Public Module mod14b_GenerateWTU
         Next
         TextOut = TextOut & ":C:"
         For I = 0 To CalcCount - 1
-            TextOut = TextOut & CurrentRecord.CData(I) & ","
+            TextOut = TextOut & CurrentRecord.CData(I).ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         Next
 
         swTxtFile.WriteLine(TextOut)

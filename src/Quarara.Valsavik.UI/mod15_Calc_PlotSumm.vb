@@ -766,9 +766,9 @@ Public Module mod15_Calc_PlotSumm
 						' Fields 1 to 15 end with a comma and field 16 with a space, so the SET
 						' list closes cleanly before the WHERE clause.
 						If Not jj = 16 Then
-							RecSum = RecSum + sumvar(jj) + SummVals(ii, irow, jj).ToString + ","
+							RecSum = RecSum + sumvar(jj) + SummVals(ii, irow, jj).ToString(System.Globalization.CultureInfo.InvariantCulture) + ","
 						Else
-							RecSum = RecSum + sumvar(jj) + reineke(ii, irow).ToString + " "
+							RecSum = RecSum + sumvar(jj) + reineke(ii, irow).ToString(System.Globalization.CultureInfo.InvariantCulture) + " "
 						End If
 
 					Next

@@ -225,7 +225,7 @@ Friend Module mod16_GenerateTUN
         Next
         s0 = s0 & ":C:"
         For rFieldCounter = 0 To TotalCFields - 1
-            s0 = s0 & BinaryRecordData.cData(rFieldCounter) & ","
+            s0 = s0 & BinaryRecordData.cData(rFieldCounter).ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         Next
         swTxtFile.WriteLine(s0)
     End Sub
@@ -269,7 +269,7 @@ Friend Module mod16_GenerateTUN
         Next
         s0 = s0 & ":C:"
         For rFieldCounter = 0 To TotalCFields - 1
-            s0 = s0 & BinaryRecordData.cData(rFieldCounter) & ","
+            s0 = s0 & BinaryRecordData.cData(rFieldCounter).ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
         Next
         swTxtFile.WriteLine(s0)
     End Sub
