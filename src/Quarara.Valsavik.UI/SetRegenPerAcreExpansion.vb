@@ -81,7 +81,8 @@ Public Class SetRegenPerAcreExpansion : Inherits ProcessingStepBase
 
                 End If
 
-                If CurrentRegen.CalcElements.ContainsKey("PerAcreExpansion") Then
+                ' A minor plot that has no expansion leaves the element unchanged.
+                If CurrentRegen.CalcElements.ContainsKey("PerAcreExpansion") AndAlso Processor.PerAcreExpansionList.ContainsKey(minorPlot) Then
 
                     CurrentRegen.ChangeCalcElement("PerAcreExpansion", Processor.PerAcreExpansionList(minorPlot).ToString())
 

@@ -87,8 +87,9 @@ Public Class SetTreePerAcreExpansion : Inherits ProcessingStepBase
 
                         End If
 
-                        ' Periods without a PerAcreExpansion field are left unchanged.
-                        If CurrentTree.CalculatedPeriods(k).ContainsKey("PerAcreExpansion") Then
+                        ' Periods without a PerAcreExpansion field, or with a minor plot that has
+                        ' no expansion, are left unchanged.
+                        If CurrentTree.CalculatedPeriods(k).ContainsKey("PerAcreExpansion") AndAlso Processor.PerAcreExpansionList.ContainsKey(minorPlot) Then
                             Dim perAcreExpansion As Single
                             perAcreExpansion = Processor.PerAcreExpansionList(minorPlot)
 
