@@ -184,15 +184,15 @@ Public Class SpeciesRegression
         ' of them must be met. If no strata belong to that period, the regression counts as
         ' fitting and this returns True.
         If RegressionStrata Is Nothing Then Return True
+        ' The strata items are shared objects, so the measured context is copied onto each one
+        ' before it is read. The year goes onto every item first, because the period filter
+        ' reads it for an item stored without a period.
         For Each StrataItem In RegressionStrata
             StrataItem.MeasuredPeriodYear = MeasuredPeriodYear
         Next
         For Each StrataItem In RegressionStrata.Where(Function(s) s.PeriodNumber = RegressionController.CFIProject.Periods.GetPeriodForYear(MeasuredPeriodYear).Number).Select(Function(s) s)
-            ' The strata items are shared objects, so the measured context is copied onto each
-            ' one before IsMet reads it.
             StrataItem.MeasuredPlot = MeasuredPlot
             StrataItem.MeasuredTree = MeasuredTree
-            StrataItem.MeasuredPeriodYear = MeasuredPeriodYear
             If Not StrataItem.IsMet Then Return False
         Next
         Return True

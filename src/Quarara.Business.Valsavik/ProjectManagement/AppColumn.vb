@@ -258,6 +258,13 @@ Namespace ProjectManagement
 
             ' The code lookup uses the ID read just above, so the ID must be loaded before this
             ' query runs.
+            FetchCodeList(cn)
+        End Sub
+
+        ''' <summary>
+        ''' Fills the code list of the column whose ID is loaded, on the caller's open connection.
+        ''' </summary>
+        Private Sub FetchCodeList(ByVal cn As OleDbConnection)
             Using cm As OleDbCommand = cn.CreateCommand
                 cm.CommandType = CommandType.StoredProcedure
                 cm.CommandText = "GetAppColumnCodes"
@@ -298,20 +305,7 @@ Namespace ProjectManagement
                         End If
                     End Using
                 End Using
-                Using cm As OleDbCommand = cn.CreateCommand
-                    cm.CommandType = CommandType.StoredProcedure
-                    cm.CommandText = "GetAppColumnCodes"
-                    cm.Parameters.AddWithValue("ColumnID", _AppColumnID)
-                    Using dr2 As OleDbDataReader = cm.ExecuteReader
-                        Do While dr2.Read
-                            ' A code row whose code or label is null is skipped.
-                            If Not dr2.IsDBNull(dr2.GetOrdinal("Code")) AndAlso
-                               Not dr2.IsDBNull(dr2.GetOrdinal("CodeLabel")) Then
-                                _CodeList.Add(dr2.GetString(dr2.GetOrdinal("Code")), dr2.GetString(dr2.GetOrdinal("CodeLabel")))
-                            End If
-                        Loop
-                    End Using
-                End Using
+                FetchCodeList(cn)
             End Using
             ' These flags are cleared even when no row was found.
             _isDirty = False
