@@ -114,6 +114,8 @@ Public Interface IValsavikBusinessFacade
     ''' </summary>
     Function NewPlot(projectID As Guid) As IPlot
 
+    Function NewPlot(projectID As Guid, plotID As Guid) As IPlot
+
     Function GetPlot(plotID As Guid) As IPlot
 
     Function NewPlotNumberList() As IPlotNumberList

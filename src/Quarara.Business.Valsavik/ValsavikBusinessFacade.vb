@@ -215,6 +215,10 @@ Public Class ValsavikBusinessFacade
         Return Plot.NewPlot(Controller, projectID)
     End Function
 
+    Function NewPlot(projectID As Guid, plotID As Guid) As IPlot Implements IValsavikBusinessFacade.NewPlot
+        Return Plot.NewPlot(Controller, projectID, plotID)
+    End Function
+
     Function GetPlot(plotID As Guid) As IPlot Implements IValsavikBusinessFacade.GetPlot
         Return Plot.GetPlot(Controller, plotID)
     End Function

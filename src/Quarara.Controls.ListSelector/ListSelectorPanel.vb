@@ -247,14 +247,14 @@ Public Class ListSelectorPanel
             End If
         Else
             If SingleAddTextBox.ContainsFocus Then
-                ' Without autocomplete the typed text is compared with the items themselves, so
-                ' this is enabled only when the items are strings.
-                MoveSelectedRightButton.Enabled = SourceList.Contains(SingleAddTextBox.Text)
+                ' Without autocomplete the typed text is compared with the display text of the
+                ' items, as the move itself does.
+                MoveSelectedRightButton.Enabled = BuildAutoCompleteList(SourceList).Contains(SingleAddTextBox.Text)
             Else
                 MoveSelectedRightButton.Enabled = SourceListListBox.SelectedItems.Count() <= SourceList.Count AndAlso SourceListListBox.SelectedItems.Count() > 0
             End If
             If SingleRemoveTextBox.ContainsFocus Then
-                MoveSelectedLeftButton.Enabled = SelectedList.Contains(SingleRemoveTextBox.Text)
+                MoveSelectedLeftButton.Enabled = BuildAutoCompleteList(SelectedList).Contains(SingleRemoveTextBox.Text)
             Else
                 MoveSelectedLeftButton.Enabled = SelectedListListBox.SelectedItems.Count() <= SelectedList.Count AndAlso SelectedListListBox.SelectedItems.Count() > 0
             End If
@@ -262,18 +262,15 @@ Public Class ListSelectorPanel
     End Sub
 
     Private Function BuildAutoCompleteList(ByVal items As IList) As String()
-        Dim Builder As New StringBuilder
+        Dim Builder As New List(Of String)
         If Not String.IsNullOrEmpty(DisplayMember) Then
             For I As Integer = 0 To items.Count - 1
-                Builder.Append(CallByName(items(I), DisplayMember, Microsoft.VisualBasic.CallType.Get))
-                If I < items.Count - 1 Then Builder.Append(",")
+                ' Each display value is one entry, also one that contains a comma.
+                Builder.Add(CStr(CallByName(items(I), DisplayMember, Microsoft.VisualBasic.CallType.Get)))
             Next
         End If
 
-        ' Display values are joined with commas and split again, so a value that itself contains a
-        ' comma becomes several entries. Example: "Red" and "Blue" give "Red,Blue", then {"Red",
-        ' "Blue"}.
-        Return Builder.ToString.Split(New Char() {","c})
+        Return Builder.ToArray
     End Function
 
     Private Sub AddAllButton_Click(sender As Object, e As EventArgs) Handles MoveAllRightButton.Click

@@ -105,7 +105,8 @@ Public Class WorkspaceBase
 
   Public Overridable Sub Clear() Implements IWorkspace.Clear
 
-    For Each view As IView In Controls
+    ' A view that closes leaves Controls at once, so the views are taken from a copy.
+    For Each view As IView In Controls.Cast(Of IView).ToArray()
       view.CloseView()
     Next
     ' Cleared here so the workspace ends empty whatever each view did on CloseView.

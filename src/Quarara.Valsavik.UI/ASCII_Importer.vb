@@ -138,8 +138,8 @@ Module ASCII_Importer
 
     ''' <summary>
     ''' Returns the plot whose ID is in field 1, loading it if it exists and otherwise creating a
-    ''' new plot in the current project. The Guid constructor throws FormatException when the field
-    ''' is not a valid GUID.
+    ''' new plot with that ID in the current project. The Guid constructor throws FormatException
+    ''' when the field is not a valid GUID.
     ''' </summary>
     Private Function GetPlot(controller As IModuleController, plotdata As String()) As IPlot
         Dim aplot As IPlot = Nothing
@@ -149,7 +149,7 @@ Module ASCII_Importer
         If CFIDBF.PlotExists(plotid) Then
             aplot = CFIDBF.GetPlot(plotid)
         Else
-            aplot = CFIDBF.NewPlot(DirectCast(controller, VALSAVIKController).CFIProject.ProjectID)
+            aplot = CFIDBF.NewPlot(DirectCast(controller, VALSAVIKController).CFIProject.ProjectID, plotid)
             ' A blank plot number is stored as Integer.MinValue. CInt throws on text that is not a
             ' number.
             If String.IsNullOrEmpty(plotdata(PlotHeaderIndex.PlotNumber)) Then
@@ -516,16 +516,11 @@ Module ASCII_Importer
 
 
                                     'If we get here then the data to follow will be associated with the current plot.
-                                    If Not currentPlot Is Nothing AndAlso currentPlot.IsDirty Then
-                                        'The data is kept synchronized, so changing from one plot record to another is ok.
-                                    Else
-                                        'In SQL world we go to the database here and retrieve the required plot record for processing on this pass thru
-                                        currentPlot = GetPlot(controller, plotdata)
-                                    End If
+                                    'The data is kept synchronized, so changing from one plot record to another is ok.
+                                    'In SQL world we go to the database here and retrieve the required plot record for processing on this pass thru
+                                    currentPlot = GetPlot(controller, plotdata)
 
-                                    ' Header done. currentPlot is the previous plot if that one
-                                    ' still had unsaved changes, otherwise the plot for this
-                                    ' header.
+                                    ' Header done. currentPlot is the plot for this header.
                                     progBar.SecondaryProgressBar.Value = 1
 
 

@@ -394,7 +394,7 @@ Public Class CalculateSiteIndex
 
                 X1 = BX1 * (Math.Log(SIAge) - Math.Log(100))
                 X2 = BX2 * (SIAge ^ 2 - 10000)
-                X3 = BX3 * (Ht ^ 3 - 1000000.0)
+                X3 = BX3 * (SIAge ^ 3 - 1000000.0)
                 X4 = BX4 * (SIHeight / SIAge - SIHeight / 100)
                 X5 = BX5 * (SIHeight / SIAge ^ 2 - SIHeight / 10000)
                 X6 = BX6 * (SIHeight / SIAge ^ 2.5 - SIHeight / 100000)

@@ -220,6 +220,12 @@ Public Class CalculateVolumes
                 ErrorCode = True
 
             End Select
+            ' The zero volumes of an equation that failed are reported, and the flag is cleared
+            ' for the next period.
+            If ErrorCode Then
+              OnStepProcessing(ProcessEventArgsMessage.Show, String.Format("{0}Unable to calculate volume with equation {1} for species {2} of tree {3} on plot {4}.", Space(6), VolEq, CurrentTree.SpeciesCode, CurrentTree.TreeNumber, CurrentPlot.PlotNumber))
+              ErrorCode = False
+            End If
           Else
 
             trBdFtVol = Constants.ZERO

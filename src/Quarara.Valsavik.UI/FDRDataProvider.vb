@@ -1189,7 +1189,7 @@ Public Module FDRDataProvider
             currentplot = bfacade.GetPlot(currentplotid)
         Else
             'If an existing plot is not identified then create a new plot and set the plot number to the data file reading.
-            currentplot = bfacade.NewPlot(bfacade.CFIProject.ProjectID)
+            currentplot = bfacade.NewPlot(bfacade.CFIProject.ProjectID, currentplotid)
             ' An empty plot number in a new plot's header is stored as Int32.MinValue.
             If String.IsNullOrEmpty(plotdata(PlotHeaderIndex.PlotNumber)) Then
                 currentplot.PlotNumber = Int32.MinValue

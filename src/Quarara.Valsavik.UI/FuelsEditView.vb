@@ -32,14 +32,14 @@ Public Class FuelsEditView
     Private Const _PanelLabel As String = "Fuels Edit Panel"
     Private _Presenter As FuelsEditViewPresenter = Nothing
 
-    Public Sub New(controller As IModuleController)
+    Public Sub New(controller As IModuleController, atree As ITree)
         MyBase.New()
 
         ' This call is required by the designer.
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        _Presenter = New FuelsEditViewPresenter(controller, Me)
+        _Presenter = New FuelsEditViewPresenter(controller, Me, atree)
     End Sub
 
     Private Sub FuelsEditView_CurrentPrincipalChanged(sender As Object, e As EventArgs) Handles Me.CurrentPrincipalChanged
@@ -114,9 +114,10 @@ Public Class FuelsEditViewPresenter
         EnableOKApplyButtons(_Tree.isDirty)
     End Sub
 
-    Public Sub New(ByVal controller As IModuleController, ByVal view As FuelsEditView)
+    Public Sub New(ByVal controller As IModuleController, ByVal view As FuelsEditView, ByVal atree As ITree)
         MyBase.New(controller)
         _View = view
+        _Tree = atree
         _BusObjectService = CType(ModuleController, VALSAVIKController).BusinessFacade
 
         _ViewIsLoading = True

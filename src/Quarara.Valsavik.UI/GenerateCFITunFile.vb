@@ -113,14 +113,18 @@ Public Class GenerateCFITunFile
 
                     OnStepProcessing("Regen")
 
-                    If (referenceLineNeeded = True) Then
+                    'Write the TUN file record for the regen in this plot, and increment the tree count way to signal
+                    ' A regen of another period is skipped and steps the count back, so the
+                    ' reference line is written only once a record has been written under the
+                    ' current count.
+                    Dim regenOrdinal As Integer = TUNTreeCount
+                    BuildTUNFileRecordForRegen()
+
+                    If (referenceLineNeeded = True AndAlso TUNTreeCount = regenOrdinal) Then
                         referenceLineNeeded = False
                         'Write the reference file record for the plot
                         BuildPlotReferenceDataRecordForRegen()
                     End If
-
-                    'Write the TUN file record for the regen in this plot, and increment the tree count way to signal
-                    BuildTUNFileRecordForRegen()
 
                     'move to the next regen
                     SetCurrentRegen(regenlist.NextItem())
@@ -670,7 +674,7 @@ Public Class GenerateCFITunFile
                     End If
                     .Add("CalcCUFTTopDOB")
                     .Add("CalcCUFTGrossVol")
-                    .Add("CalcTotalHeight")
+                    .Add("CalcBDFTHeight")
                     If (useSoundness = True) Then
                         .Add("CalcBDFTSoundness")
                     Else

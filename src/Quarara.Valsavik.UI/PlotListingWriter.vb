@@ -81,7 +81,7 @@ Public Class PlotListingWriter
     End Sub
 
     ''' <summary>
-    ''' Builds one element tree per plot, in the order of PlotIDNumberList.
+    ''' Builds one element tree per plot, in the order of PlotIDNumberList, and writes each.
     ''' </summary>
     Public Overrides Sub GenerateReport()
 
@@ -89,7 +89,7 @@ Public Class PlotListingWriter
         Dim Page As PlotListingTitleElement = Nothing
         Dim DataSection As PlotListingElement = Nothing
         Dim ChildNode As TextReportElement = Nothing
-        Dim typeofreport As ReportType
+        Dim typeofreport As ReportType = ReportType.PlotListing
 
         'Assemble Page
         If Not (PlotIDNumberList Is Nothing) Then
@@ -118,6 +118,7 @@ Public Class PlotListingWriter
                         Dim curRegen As IRegen = Controller.BusinessFacade.GetRegen(pre.RegenKey)
                     Next
                 End If
+                Write(ParentNode.ToString)
             Next
         End If
 

@@ -646,7 +646,7 @@ Public Module mod09_Calculate_Site_Index
 				temp2 = 0.6297251
 				temp3 = beta3 * (Math.Log(iage) - Math.Log(100.0#))
 				temp4 = alph2 * (iage ^ 2 - 10000.0#)
-				temp5 = betab2 * (age ^ 3 - 1000000.0#)
+				temp5 = betab2 * (iage ^ 3 - 1000000.0#)
 				temp6 = int1 * (SIHeight / iage - SIHeight / 100.0#)
 				temp7 = int2 * (SIHeight / iage ^ 2 - SIHeight / 10000.0#)
 				temp8 = int3 * (SIHeight / iage ^ 2.5 - SIHeight / 100000.0#)

@@ -375,7 +375,7 @@ Public Module mod17_GenFVSDb
                         strGroupValue = strGroupValue & EscapeSqlText(tName) & "_" & "Null "
                     End If
                 Else
-                    Exit Sub
+                    Exit For
                 End If
             End If
         Next
@@ -967,36 +967,40 @@ Public Module mod17_GenFVSDb
 
                 ' each problem code of the tree measurement is compared with the CFI codes of the damage conversion table
                 Dim myProblemVal As Integer
-                If String.IsNullOrEmpty(atree.Measurements(iyear).Item("Problem1")) = False Then
-                    myProblemVal = CType(atree.Measurements.Item(iyear).Item("Problem1"), Integer)
-                End If
                 Dim damageMatchFound As Boolean = False
-                For iData As Integer = 1 To 20
-                    If strDamageConvert(iData, 3) <> "" Then
-                        If myProblemVal = CType(strDamageConvert(iData, 3), Integer) Then
-                            DamageVal = strDamageConvert(iData, 2)
-                            _report.WriteLine("Found match in Problem1 ," & myProblemVal.ToString & "," & DamageVal.ToString)
-                            If String.IsNullOrEmpty(atree.Measurements.Item(iyear).Item("Severity1")) = False Then
-                                If CType(atree.Measurements.Item(iyear).Item("Severity1"), Integer) > 0 Then
-                                    SeverityVal = "3"
-                                    _report.WriteLine("Found match in Severity1 ," & myProblemVal.ToString & "," & SeverityVal.ToString)
+                ' Each damage slot starts at its own problem: Damage1 at Problem1, Damage2 at
+                ' Problem2 and Damage3 at Problem3. Without a match the next problem is tried.
+                If DamageField = 1 Then
+                    If String.IsNullOrEmpty(atree.Measurements(iyear).Item("Problem1")) = False Then
+                        myProblemVal = CType(atree.Measurements.Item(iyear).Item("Problem1"), Integer)
+                    End If
+                    For iData As Integer = 1 To 20
+                        If strDamageConvert(iData, 3) <> "" Then
+                            If myProblemVal = CType(strDamageConvert(iData, 3), Integer) Then
+                                DamageVal = strDamageConvert(iData, 2)
+                                _report.WriteLine("Found match in Problem1 ," & myProblemVal.ToString & "," & DamageVal.ToString)
+                                If String.IsNullOrEmpty(atree.Measurements.Item(iyear).Item("Severity1")) = False Then
+                                    If CType(atree.Measurements.Item(iyear).Item("Severity1"), Integer) > 0 Then
+                                        SeverityVal = "3"
+                                        _report.WriteLine("Found match in Severity1 ," & myProblemVal.ToString & "," & SeverityVal.ToString)
+                                    Else
+                                        SeverityVal = "0"
+                                        _report.WriteLine("Found match in Severity1 Else ," & myProblemVal.ToString & "," & SeverityVal.ToString)
+                                    End If
+                                    damageMatchFound = True
+                                    _report.WriteLine("Exiting Sub1" & DamageVal & "," & SeverityVal)
+                                    Exit Sub
                                 Else
-                                    SeverityVal = "0"
-                                    _report.WriteLine("Found match in Severity1 Else ," & myProblemVal.ToString & "," & SeverityVal.ToString)
+                                    SeverityVal = "Null"
+
                                 End If
-                                damageMatchFound = True
-                                _report.WriteLine("Exiting Sub1" & DamageVal & "," & SeverityVal)
-                                Exit Sub
-                            Else
-                                SeverityVal = "Null"
 
                             End If
 
                         End If
-
-                    End If
-                Next
-                If damageMatchFound = False Then
+                    Next
+                End If
+                If damageMatchFound = False AndAlso DamageField <= 2 Then
                     If String.IsNullOrEmpty(atree.Measurements.Item(iyear).Item("Problem2")) = False Then
                         myProblemVal = CType(atree.Measurements.Item(iyear).Item("Problem2"), Integer)
                     End If

@@ -599,9 +599,9 @@ Public Class AnalysisRun
 
 #Region "Notifications"
     ''' <summary>
-    ''' The copy gets the same specification collection object, not a separate copy, since
-    ''' AssignAnalysisRunSpecificationList only casts and stores the reference. Setting the
-    ''' properties marks the new run as changed.
+    ''' The copy gets specifications of its own, new ones under its own run ID with the values of
+    ''' this run's, so saving or deleting the copy leaves this run's specifications alone. Setting
+    ''' the properties marks the new run as changed.
     ''' </summary>
     Public Function CopyAnalysisRun(ByVal parentproject As ProjectManagement.IProject) As IAnalysisRun Implements IAnalysisRun.CopyAnalysisRun
         Dim run As AnalysisRun = AnalysisRun.NewAnalysisRun(_Controller, CType(parentproject, ProjectManagement.Project))
@@ -622,7 +622,15 @@ Public Class AnalysisRun
         run.PlotSelectionBasis = PlotSelectionBasis
         run.PlotList = PlotList
 
-        run.AssignAnalysisRunSpecificationList(AnalysisRunSpecificationsList)
+        For Each spec As IAnalysisRunSpecification In AnalysisRunSpecificationsList
+            With run.AnalysisRunSpecificationsList.Add(run.RunID)
+                .MeasurementYear = spec.MeasurementYear
+                .ProjectPeriodID = spec.ProjectPeriodID
+                .FieldNameID = spec.FieldNameID
+                .ComparisonTypeID = spec.ComparisonTypeID
+                .ValueSet = spec.ValueSet
+            End With
+        Next
         Return run
     End Function
 

@@ -474,6 +474,16 @@ Namespace Inventory
             Return plt
         End Function
 
+        ''' <summary>
+        ''' A new plot under the ID it was recorded with, so a file imported again finds it.
+        ''' </summary>
+        Public Shared Function NewPlot(controller As LibraryController, projectID As Guid, plotID As Guid) As Plot
+            Dim plt As Plot = NewPlot(controller, projectID)
+
+            plt._PlotID = plotID
+            Return plt
+        End Function
+
         Public Shared Function GetPlot(controller As LibraryController, plotID As Guid) As Plot
             Return New Plot(controller, plotID)
         End Function

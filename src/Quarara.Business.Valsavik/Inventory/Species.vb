@@ -199,7 +199,6 @@ Namespace Inventory
         ''' <summary>
         ''' Only the first row returned is read. Column names must match the output of
         ''' VALSAVIK_GetSpecies, because GetOrdinal throws for a name that is not present.
-        ''' SpeciesName is not among the columns read, so it keeps String.Empty.
         ''' </summary>
         Private Sub Fetch(ByVal speciesCode As Int16)
             Using myConnection As OleDbConnection = New OleDbConnection(_Controller.DatabaseConnectionString)
@@ -217,6 +216,7 @@ Namespace Inventory
                         ' GetInt32 does not convert types. The column must come back as a 32-bit
                         ' integer, or InvalidCastException is thrown.
                         If Not dbReader.IsDBNull(dbReader.GetOrdinal("SpeciesCode")) Then _SpeciesCode = dbReader.GetInt32(dbReader.GetOrdinal("SpeciesCode"))
+                        If Not dbReader.IsDBNull(dbReader.GetOrdinal("SpeciesName")) Then _SpeciesName = dbReader.GetString(dbReader.GetOrdinal("SpeciesName"))
                         If Not dbReader.IsDBNull(dbReader.GetOrdinal("CoopSpeciesCode")) Then _CoopSpeciesCode = dbReader.GetString(dbReader.GetOrdinal("CoopSpeciesCode"))
                         If Not dbReader.IsDBNull(dbReader.GetOrdinal("NickName")) Then _NickName = dbReader.GetString(dbReader.GetOrdinal("NickName"))
                         If Not dbReader.IsDBNull(dbReader.GetOrdinal("Family")) Then _Family = dbReader.GetString(dbReader.GetOrdinal("Family"))

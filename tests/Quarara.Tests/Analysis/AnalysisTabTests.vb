@@ -122,6 +122,7 @@ Public Class AnalysisTabTests
 
     <Test>
     Public Sub AddedRunIsListedAndSavedEditCancelLeavesItAndApplyAndOkSaveChanges()
+        Dim typedEntries As String() = Nothing
         WhenShown(" - Analysis Run", Sub(dialog)
                                          Enter(dialog, "TitleTextBox", "Plots 1 and 2")
                                          ShowTab(dialog, "TabPage1")
@@ -132,7 +133,10 @@ Public Class AnalysisTabTests
                                          AddSpecification(dialog, "PlotMeasurements", "StandAge", ComparatorType.GreaterThan,
                                                           Sub(editor) Enter(editor, "TextBox1", "50"))
                                          AddSpecification(dialog, "PlotMeasurements", "PlotStatus", ComparatorType.InList,
-                                                          Sub(editor) MoveRight(editor, "1,Forested"))
+                                                          Sub(editor)
+                                                              typedEntries = FindControl(Of TextBox)(editor, "SingleAddTextBox").AutoCompleteCustomSource.Cast(Of String).ToArray
+                                                              MoveRight(editor, "1,Forested")
+                                                          End Sub)
                                          ClickButton(dialog, "OK")
                                      End Sub)
         Click("AddRunToolStripButton")
@@ -143,6 +147,8 @@ Public Class AnalysisTabTests
         Assert.That(saved.PlotList, [Is].EqualTo("1,2"))
         Dim specs = saved.AnalysisRunSpecificationsList.Cast(Of IAnalysisRunSpecification).Select(Function(s) s.FieldName & " " & s.ComparisonTypeID.ToString & " " & s.ValueSet)
         Assert.That(specs, [Is].EquivalentTo({"StandAge GreaterThan 50", "PlotStatus InList 1,Forested"}))
+        ' A code's display text holds a comma and is still one entry to type.
+        Assert.That(typedEntries, Has.Member("1,Forested"))
 
         SelectRun("Plots 1 and 2")
         WhenShown("Plots 1 and 2 - Analysis Run", Sub(dialog)
@@ -175,6 +181,8 @@ Public Class AnalysisTabTests
         Click("CopyAnalysisRunToolStripButton")
         Assert.That(ListedRuns(), [Is].EqualTo({SampleRun, SampleRun & " (Copy)"}))
         Assert.That(StoredRun(SampleRun & " (Copy)").Description, [Is].EqualTo(StoredRun(SampleRun).Description))
+        ' The copy has a specification of its own.
+        Assert.That(StoredRun(SampleRun & " (Copy)").AnalysisRunSpecificationsList.Cast(Of IAnalysisRunSpecification).Single.ValueSet, [Is].EqualTo(StoredRun(SampleRun).AnalysisRunSpecificationsList.Cast(Of IAnalysisRunSpecification).Single.ValueSet))
 
         SelectRun(SampleRun & " (Copy)")
         WhenShown("Removing Analysis Run", Sub(box) ClickButton(box, "Cancel"))

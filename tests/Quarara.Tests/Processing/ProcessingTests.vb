@@ -149,6 +149,7 @@ Public Class ProcessingTests
 
     <Test>
     Public Sub TheTunStepWritesTheReferenceTextTunAndBlockFilesBesideTheDatabase()
+        Value("UPDATE TreeCalculations SET CalcBDFTHeight = 64 WHERE TreeMeasKey = 'P000001-0001-01'")
         Process(ProcessingView(), True, "Generate CFI TUN")
 
         ' One reference line per plot: plot, first record, last growing seasons (none for plot 3,
@@ -159,7 +160,10 @@ Public Class ProcessingTests
                                               "0000000003 00010 2003 0000 0001 0009 0010"}))
         ' Ten records (six trees, four regeneration) of the Northwestern layout: the plot, 2 + 11 * 2
         ' shorts and 13 * 2 singles.
-        Assert.That(File.ReadAllLines(Path.Combine(Folder, "0PCR_CFI.TXT")).Length, [Is].EqualTo(10))
+        Dim text = File.ReadAllLines(Path.Combine(Folder, "0PCR_CFI.TXT"))
+        Assert.That(text.Length, [Is].EqualTo(10))
+        ' The ninth single of the first period is the board-foot height, not the total height (98).
+        Assert.That(text(0).Split({":C:"}, StringSplitOptions.None)(1).Split(","c)(8), [Is].EqualTo("64"))
         Assert.That(New FileInfo(Path.Combine(Folder, "0PCR_CFI.NTU")).Length, [Is].EqualTo(10 * (4 + 24 * 2 + 26 * 4)))
         Dim block = File.ReadAllLines(Path.Combine(Folder, "0PCR_CFI.BLK"))
         Assert.That(block(0), Does.StartWith("202 (202) Douglas-fir"))
@@ -171,6 +175,11 @@ Public Class ProcessingTests
         ' Problem code 25 is the first FVSDamageCodes label in label order (Broken top: 96); a
         ' severity above 0 is severity 3.
         Value("UPDATE TreeMeasurements SET Problem1 = 25, Severity1 = 2 WHERE TreeMeasKey = 'P000001-0001-02'")
+        ' Damage2 takes Problem2 (root disease: 60); a second grouping column that no plot has ends
+        ' the groups.
+        Value("UPDATE FVSInitializationData SET ColumnID = 'B40A9D63-643A-5E12-9154-CBC8F5F6E1D0' WHERE FVSFieldName = 'Damage2'")
+        Value("UPDATE TreeMeasurements SET Problem2 = 11, Severity2 = 1 WHERE TreeMeasKey = 'P000001-0001-02'")
+        Value("INSERT INTO FVSInitializationData (FieldNumber, FVSTableName, FVSFieldName, FVSFieldDataType, ColumnID) VALUES (2, 'Groups', 'TreeRemarks', 'TEXT', 'AFEC40DE-0AEF-575E-99D6-33A2AEB83FCC')")
         Process(ProcessingView(), True, "Generate FVSDb")
 
         Assert.That(Value("SELECT COUNT(*) FROM FVS_StandInit"), [Is].EqualTo(3))
@@ -182,6 +191,7 @@ Public Class ProcessingTests
         Assert.That(Value("SELECT COUNT(*) FROM FVS_TreeInit WHERE Tree_ID > 0"), [Is].EqualTo(6))
         Assert.That(Value("SELECT Tree_Count FROM FVS_TreeInit WHERE Stand_ID = 'PLT000001' AND Tree_ID = 0"), [Is].EqualTo(450))
         Assert.That(Value("SELECT Damage1 || '/' || Severity1 FROM FVS_TreeInit WHERE Stand_ID = 'PLT000001' AND Tree_ID = 1"), [Is].EqualTo("96/3"))
+        Assert.That(Value("SELECT Damage2 || '/' || Severity2 FROM FVS_TreeInit WHERE Stand_ID = 'PLT000001' AND Tree_ID = 1"), [Is].EqualTo("60/3"))
     End Sub
 
     <Test>
@@ -205,7 +215,9 @@ Public Class ProcessingTests
     Public Sub ImportAsciiAddsAndUpdatesPlotsTreesAndRegeneration()
         Dim view = ProcessingView()
         Dim data = Path.Combine(Folder, "plots.csv")
+        ' A header with no measurement record (a new plot 5) leaves the next header its own plot.
         File.WriteAllLines(data, {
+            "0,B1B2B3B4-0000-4000-8000-000000000005,2,5,7,25,2014,1,GH",
             "0,C471D7CF-EF79-582D-AF7C-7906F2034053,2,1,7,23,2014,1,GH",
             "1,A0C47DD7-799D-57B1-A008-02EAA8B09BD1,11,2,1,15,180,2,1240,TSHE/GASH,80,,,,,,,,,1,100,,75,,12,,Remeasured",
             "2,7DB4B29F-76CB-5656-B5F9-7D68A39D3210,1,1,202,-1,0,0,-1,142,173,-1,0,0,-1,55,65,-1,98,114,-1,-1,0,0,0,0,0,0,-1,-1,40,45,-1,-1,-1,-1,-1,Top checked",
@@ -223,6 +235,8 @@ Public Class ProcessingTests
         Assert.That(Value("SELECT IDBH || ' ' || TotalHeight FROM TreeMeasurements WHERE TreeMeasKey = 'P000001-0001-02'"), [Is].EqualTo("173 114"))
         Assert.That(Value("SELECT StemCount FROM RegenMeasurements WHERE RegenMeasKey = 'P000001-02-1-202-10'"), [Is].EqualTo(7))
         Assert.That(Value("SELECT IDBH FROM TreeMeasurements WHERE TreeMeasKey = 'P000004-0001-02'"), [Is].EqualTo(112))
+        ' The new plot keeps the ID of its record, so importing the file again finds it.
+        Assert.That(Value("SELECT PlotNumber FROM Plots WHERE PlotID = 'A0A10334-74C1-56C8-A8CA-927D0F332FF6'"), [Is].EqualTo(4))
     End Sub
 
 #End Region
@@ -276,12 +290,32 @@ Public Class ProcessingTests
     End Sub
 
     <Test>
+    Public Sub TheBrickellEquationTakesTheCubeOfTheAge()
+        Value("UPDATE Species SET SpeciesCode = 108 WHERE SpeciesCode = 122")
+        Value("UPDATE SpeciesMerchantabilityStandards SET SpeciesCode = 108, SiteIndexEquation = 'SI_BRICKELL' WHERE SpeciesCode = 122")
+        Value("UPDATE PlotMeasurements SET SISpecies = 108 WHERE PlotMeasKey = 'P000002-01'")
+        RunSteps("Calculate Site Index")
+
+        ' 105 ft at 90 years: the age terms -1.929 + 4.175 - 1.671 (6.167E-06 * (90^3 - 100^3)),
+        ' the height terms -7.504 + 23.468 - 11.027, so 1.0295 + 0.62973 * 110.51 = 70.6.
+        Assert.That(Value("SELECT CalcSiteIndex FROM PlotMeasurements WHERE PlotMeasKey = 'P000002-01'"), [Is].EqualTo(71))
+    End Sub
+
+    <Test>
     Public Sub TheKempsEquationStoresItsCubicVolume()
         Value("UPDATE SpeciesMerchantabilityStandards SET VolumeEquation = 'Kemps' WHERE SpeciesCode = 202")
         RunSteps("Populate DBH", "Calculate Total Tree Heights", "Calculate Tree Volume")
 
         ' Douglas-fir of 17.1 in and 112 ft: 0.204 * 17.1^2 * 112 / 100 - 0.749 = 66.06.
         Assert.That(Calculation("P000001-0001-02", "CalcCUFTGrossVol"), [Is].EqualTo(66.06).Within(0.001))
+    End Sub
+
+    <Test>
+    Public Sub AVolumeEquationThatCannotBeCalculatedIsReported()
+        Value("UPDATE SpeciesMerchantabilityStandards SET VolumeEquation = 'Unknown' WHERE SpeciesCode = 202")
+        Dim log = Process(ProcessingView(), True, "Populate DBH", "Calculate Tree Volume")
+
+        Assert.That(log, Does.Contain("Unable to calculate volume with equation Unknown for species 202 of tree 1 on plot 1."))
     End Sub
 
     <Test>

@@ -178,6 +178,7 @@ Public Class InventoryReportsTests
         Assert.That(Query("SELECT Remarks FROM RegenMeasurements WHERE MeasurementID = 'AAAAAAAA-BBBB-CCCC-DDDD-EEEEEEEEEEEE'"), [Is].EqualTo("By the creek"))
         Assert.That(Query("SELECT Crew FROM PlotMeasurements WHERE PlotMeasKey = 'P000002-02'"), [Is].EqualTo("CD"))
         Assert.That(Query("SELECT PlotRemarks FROM PlotMeasurements WHERE PlotMeasKey = 'P000004-02'"), [Is].EqualTo("New plot"))
+        Assert.That(Query("SELECT PlotNumber FROM Plots WHERE PlotID = '12345678-90AB-CDEF-1234-567890ABCDEF'"), [Is].EqualTo("4"))
         Assert.That(Query("SELECT IDBH FROM TreeMeasurements WHERE TreeMeasKey = 'P000004-0001-02'"), [Is].EqualTo("60"))
 
         Dim logView = Application.OpenForms.Cast(Of Form).Single(Function(f) f.Text = "Upload Log")
