@@ -1,5 +1,3 @@
-Imports System.Text
-
 Public Class ListSelectorPanel
 
     Public Event ListChanged(ByVal sender As Object, ByVal e As EventArgs)
