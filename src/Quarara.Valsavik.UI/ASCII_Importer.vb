@@ -593,12 +593,12 @@ Module ASCII_Importer
 
     ''' <summary>
     ''' Fixed-width reader for that one file. It takes the first character of the line (Mid is
-    ''' 1-based) and stores it in slot 2.
+    ''' 1-based) and stores it in the record type slot.
     ''' </summary>
     Private Sub SplitFixed_ECherokee92PLT(ByVal dataFileRecord As String, ByVal strFileName As String)
         '  Fixed Format Sample (ECherokee92PLT)   
         If strFileName = "CF010F92.PLT" Then
-            recordValues(2) = Mid(dataFileRecord, 1, 1) 'Record Identifier
+            recordValues(_RecordTypeIndex) = Mid(dataFileRecord, 1, 1) 'Record Identifier
         End If
 
 

@@ -996,11 +996,11 @@ Public Class CalculateVolumes
       If iStemcount = 1 Then x = 1 Else If iStemcount > 1 Then x = 0.0
     End If
 
-    ' Volume is only computed when the species minimum is at least 5 in; otherwise the zero set
+    ' Volume is only computed when the DBH reaches the species minimum; otherwise the zero set
     ' by the caller stays. D2H here is not divided by 1000. Example: dbh 10, height 20, x = 1
     ' gives D2H = 2000 with cube root about 12.60, and (−0.29013 + 1.5889 + 0.14489)^3 ≈ 3.01
     ' cubic feet.
-    If MinDBH >= 5 Then
+    If dbh >= MinDBH Then
       D2H = dbh ^ 2 * ht
 
       CalcCUFTVolume = (-0.29013 + 0.126114 * (D2H ^ 0.333333) + 0.14489 * x) ^ 3

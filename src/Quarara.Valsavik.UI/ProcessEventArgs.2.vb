@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Event data for IProcessStep.StepProcessing, carrying the StepComplete flag.
 ''' </summary>
-Public Class ProcessEventArgs
+Partial Public Class ProcessEventArgs
     Inherits EventArgs
 
     Public Property StepComplete As Boolean

@@ -2,7 +2,7 @@
 ''' Carries a progress message and whether it should be shown. Neither value can change after
 ''' construction.
 ''' </summary>
-Public Class ProcessEventArgs
+Partial Public Class ProcessEventArgs
     Inherits EventArgs
 
     Private ProcessMessage As String

@@ -1149,8 +1149,8 @@ Public Module mod10_Volumes
         End If
 
 
-        ' When MinDBH is below 5, CalcCUFTVolume is never assigned and keeps the caller's zero.
-        If MinDBH >= 5 Then
+        ' Below MinDBH, CalcCUFTVolume is never assigned and keeps the caller's zero.
+        If dbh >= MinDBH Then
             Dim BV As Single = dbh ^ 2 * ht
             ' Example: dbh 10, ht 20, ab 1 gives BV 2000, cube root ≈ 12.599, bracket ≈ 1.444,
             ' volume ≈ 3.01 cu ft.

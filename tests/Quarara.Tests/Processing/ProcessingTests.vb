@@ -311,6 +311,19 @@ Public Class ProcessingTests
     End Sub
 
     <Test>
+    Public Sub TheHardwoodEquationGivesVolumeFromTheSpeciesMinimumDiameterUp()
+        Value("UPDATE SpeciesMerchantabilityStandards SET VolumeEquation = 'SWHardwoods', CUFTMinDBH = 4 WHERE SpeciesCode = 202")
+        RunSteps("Populate DBH", "Calculate Total Tree Heights", "Calculate Tree Volume")
+
+        ' 17.1 in and 112 ft, no stem count recorded: (-0.29013 + 0.126114 * (17.1^2 * 112)^(1/3))^3 = 52.51.
+        Assert.That(Calculation("P000001-0001-02", "CalcCUFTGrossVol"), [Is].EqualTo(52.51).Within(0.01))
+
+        Value("UPDATE SpeciesMerchantabilityStandards SET CUFTMinDBH = 18 WHERE SpeciesCode = 202")
+        RunSteps("Calculate Tree Volume")
+        Assert.That(Calculation("P000001-0001-02", "CalcCUFTGrossVol"), [Is].EqualTo(0))
+    End Sub
+
+    <Test>
     Public Sub AVolumeEquationThatCannotBeCalculatedIsReported()
         Value("UPDATE SpeciesMerchantabilityStandards SET VolumeEquation = 'Unknown' WHERE SpeciesCode = 202")
         Dim log = Process(ProcessingView(), True, "Populate DBH", "Calculate Tree Volume")
